@@ -1,0 +1,54 @@
+Partial Class Dialog27
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents denumireMarfa As TextBox
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents Label54 As System.Windows.Forms.Label
+    Friend WithEvents Label55 As System.Windows.Forms.Label
+    Friend WithEvents vcodTarifar As PictureBox
+    Friend WithEvents greutateNeta As NumericUpDown
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents refDeclarantMarfa As TextBox
+    Friend WithEvents GroupBox7 As GroupBox
+    Friend WithEvents Label58 As Label
+    Friend WithEvents GreutateBrutaTotala As Label
+    Friend WithEvents Label59 As Label
+    Friend WithEvents ValoareLeiTotala As Label
+    Friend WithEvents Label60 As Label
+    Friend WithEvents Label61 As Label
+    Friend WithEvents GroupBox8 As GroupBox
+    Friend WithEvents VerifyRez As Label
+    Friend WithEvents vobservatiiDocument As PictureBox
+    Friend WithEvents col_tipDocument As DataGridViewTextBoxColumn
+    Friend WithEvents col_tipDocumentText As DataGridViewTextBoxColumn
+    Friend WithEvents col_numarDocument As DataGridViewTextBoxColumn
+    Friend WithEvents col_dataDocument As DataGridViewTextBoxColumn
+    Friend WithEvents col_observatii As DataGridViewTextBoxColumn
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents vgreutateBruta As PictureBox
+    Friend WithEvents MenunotificariAnterioare As ContextMenuStrip
+    Friend WithEvents ModificanotificareAnterioara As ToolStripMenuItem
+    Friend WithEvents StergenotificareAnterioara As ToolStripMenuItem
+    Friend WithEvents MenudocumenteTransport As ContextMenuStrip
+    Friend WithEvents ModificadocumentTransport As ToolStripMenuItem
+    Friend WithEvents StergedocumentTransport As ToolStripMenuItem
+    Friend WithEvents MenubunuriTransportate As ContextMenuStrip
+    Friend WithEvents ModificabunTransportat As ToolStripMenuItem
+    Friend WithEvents StergebunTransportat As ToolStripMenuItem
+    Friend WithEvents vvaloareLeiFaraTva As PictureBox
+    Friend WithEvents vgreutateNeta As PictureBox
+    Friend WithEvents vcodTaraOrgTransport As PictureBox
+    Friend WithEvents vpartenerComercialcodTara As PictureBox
+    Friend WithEvents vdataTransport As PictureBox
+    Friend WithEvents DataGridView10 As System.Windows.Forms.DataGridView
+    Friend WithEvents col_sgKey As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col_sgName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col_sgCodTarifar As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents vFinalcodPostal As System.Windows.Forms.PictureBox
+    Friend WithEvents vStartcodPostal As System.Windows.Forms.PictureBox
+    Friend WithEvents btnExportXML As Button
+    Friend WithEvents btnImportXML As Button
+End Class

@@ -1,0 +1,57 @@
+Partial Class Dialog7
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bfurnizor As System.Windows.Forms.ComboBox
+    Friend WithEvents bcontract As System.Windows.Forms.TextBox
+    Friend WithEvents btnRenuntaAb As System.Windows.Forms.Button
+    Friend WithEvents btnSavAb As System.Windows.Forms.Button
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents DataGridView4 As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridView5 As System.Windows.Forms.DataGridView
+    Friend WithEvents btnAddAc As System.Windows.Forms.Button
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents czi As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents Label50 As System.Windows.Forms.Label
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents cmon As System.Windows.Forms.ComboBox
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents cval As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents ccontract As System.Windows.Forms.ComboBox
+    Friend WithEvents btnRenuntaAc As System.Windows.Forms.Button
+    Friend WithEvents btnSavAc As System.Windows.Forms.Button
+    Friend WithEvents Label55 As System.Windows.Forms.Label
+    Friend WithEvents cum As System.Windows.Forms.ComboBox
+    Friend WithEvents cper As System.Windows.Forms.ComboBox
+    Friend WithEvents MenuAb As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AbModifica As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AbSterge As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuAc As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AcModifica As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AcSterge As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents bult_luna As System.Windows.Forms.ComboBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents cult_luna As System.Windows.Forms.ComboBox
+    Friend WithEvents bnume As System.Windows.Forms.ComboBox
+    Friend WithEvents cnume As System.Windows.Forms.ComboBox
+    Friend WithEvents AbAddAc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents acid As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents accontract As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents acnume As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents acper As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents acval As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents curm As System.Windows.Forms.Label
+    Friend WithEvents burm As System.Windows.Forms.Label
+    Friend WithEvents bper As System.Windows.Forms.ComboBox
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents cnotif As System.Windows.Forms.CheckBox
+    Friend WithEvents vfnume As System.Windows.Forms.PictureBox
+    Friend WithEvents vfcui As System.Windows.Forms.PictureBox
+    Friend WithEvents vfcaen As System.Windows.Forms.PictureBox
+    Friend WithEvents vfiban As System.Windows.Forms.PictureBox
+    Friend WithEvents vfres As System.Windows.Forms.PictureBox
+End Class

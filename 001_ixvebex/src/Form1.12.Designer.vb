@@ -1,0 +1,57 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents sptip As DataGridViewTextBoxColumn
+    Friend WithEvents spdetalii As DataGridViewTextBoxColumn
+    Friend WithEvents spstare_text As DataGridViewTextBoxColumn
+    Friend WithEvents spanafId As DataGridViewTextBoxColumn
+    Friend WithEvents spsolicitare As DataGridViewTextBoxColumn
+    Friend WithEvents spsolicitat As DataGridViewTextBoxColumn
+    Friend WithEvents spintrebare As DataGridViewTextBoxColumn
+    Friend WithEvents spemail_sp_stare As DataGridViewTextBoxColumn
+    Friend WithEvents spplati As DataGridViewTextBoxColumn
+    Friend WithEvents spusn As DataGridViewTextBoxColumn
+    Friend WithEvents spvCompensari As ToolStripMenuItem
+    Friend WithEvents RaportRectificative As ToolStripMenuItem
+    Friend WithEvents StergeStatusPlati As ToolStripMenuItem
+    Friend WithEvents SpvStergeStatusPlati As ToolStripMenuItem
+    Friend WithEvents v_trtr_tipop As ToolStripMenuItem
+    Friend WithEvents TrConfirmari As ToolStripMenuItem
+    Friend WithEvents TrConfirmare As ToolStripMenuItem
+    Friend WithEvents TrModificare As ToolStripMenuItem
+    Friend WithEvents TrStergere As ToolStripMenuItem
+    Friend WithEvents TrActiuni As ToolStripMenuItem
+    Friend WithEvents TrConfirmare1 As ToolStripMenuItem
+    Friend WithEvents TrModificare1 As ToolStripMenuItem
+    Friend WithEvents TrStergere1 As ToolStripMenuItem
+    Friend WithEvents DeclCautaLu As ToolStripMenuItem
+    Friend WithEvents SpvCautaLu As ToolStripMenuItem
+    Friend WithEvents FaCautaLu As ToolStripMenuItem
+    Friend WithEvents TrCautaLu As ToolStripMenuItem
+    Friend WithEvents AcCautaLu As ToolStripMenuItem
+    Friend WithEvents v_fafirma_l As ToolStripMenuItem
+    Friend WithEvents v_faaviz_id As ToolStripMenuItem
+    Friend WithEvents DePreia As ToolStripMenuItem
+    Friend WithEvents FaPreia As ToolStripMenuItem
+    Friend WithEvents TrPreia As ToolStripMenuItem
+    Friend WithEvents FaModifica As ToolStripMenuItem
+    Friend WithEvents FaCopiazaDatele As ToolStripMenuItem
+    Friend WithEvents FaCompuneFactura As ToolStripMenuItem
+    Friend WithEvents TrCompuneTransport As ToolStripMenuItem
+    Friend WithEvents TrModifica As ToolStripMenuItem
+    Friend WithEvents TrCopiazaDatele As ToolStripMenuItem
+    Friend WithEvents TrCorectie As ToolStripMenuItem
+    Friend WithEvents FaCompuneTr As ToolStripMenuItem
+    Friend WithEvents fiid As DataGridViewTextBoxColumn
+    Friend WithEvents fifirma As DataGridViewTextBoxColumn
+    Friend WithEvents fiali As DataGridViewTextBoxColumn
+    Friend WithEvents fi_id As DataGridViewTextBoxColumn
+    Friend WithEvents firegcom As DataGridViewTextBoxColumn
+    Friend WithEvents fiadresa As DataGridViewTextBoxColumn
+    Friend WithEvents ficert As DataGridViewTextBoxColumn
+    Friend WithEvents fivector As DataGridViewTextBoxColumn
+    Friend WithEvents fiobs As DataGridViewTextBoxColumn
+    Friend WithEvents fires As DataGridViewTextBoxColumn
+    Friend WithEvents fitrez As DataGridViewTextBoxColumn
+    Friend WithEvents ficaen As DataGridViewTextBoxColumn
+End Class

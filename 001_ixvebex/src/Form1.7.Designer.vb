@@ -1,0 +1,49 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuInstrumente As ContextMenuStrip
+    Friend WithEvents spvbtninstrumente As Button
+    Friend WithEvents spvMenuInstrumente As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents spvSolicitareNoua As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SpAfisareColoane As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StergeSPV As ToolStripMenuItem
+    Friend WithEvents IncearcaDinNouSPV As ToolStripMenuItem
+    Friend WithEvents ibox As LinkLabel
+    Friend WithEvents spvupd As Label
+    Friend WithEvents spvibox As Label
+    Friend WithEvents Button_OPFVOnline As Button
+    Friend WithEvents IgnoraVerificarea As ToolStripMenuItem
+    Friend WithEvents Button_VerificareD394 As Button
+    Friend WithEvents IncearcaToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents RaportDeclartiiToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TiparesteMenu As ToolStripMenuItem
+    Friend WithEvents TiparesteDeclaratiiToate As ToolStripMenuItem
+    Friend WithEvents TiparesteRecipiseToate As ToolStripMenuItem
+    Friend WithEvents TiparesteToate As ToolStripMenuItem
+    Friend WithEvents paneldesearch As Panel
+    Friend WithEvents defsearch As RichTextBox
+    Friend WithEvents panelspsearch As Panel
+    Friend WithEvents spfsearch As RichTextBox
+    Friend WithEvents spvTiparesteToate As ToolStripMenuItem
+    Friend WithEvents spvIncearcaDinNou As ToolStripMenuItem
+    Friend WithEvents Button_Inbox As Button
+    Friend WithEvents TiparesteDeclaratia As ToolStripMenuItem
+    Friend WithEvents VerificareTVA As ToolStripMenuItem
+    Friend WithEvents v_deamef As ToolStripMenuItem
+    Friend WithEvents upd As System.Windows.Forms.Label
+    Friend WithEvents btn_update As System.Windows.Forms.Button
+    Friend WithEvents RaportToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents spvDatorii As ToolStripMenuItem
+    Friend WithEvents v_spsolicitare As ToolStripMenuItem
+    Friend WithEvents spvNeconcordante As ToolStripMenuItem
+    Friend WithEvents ListaPlatiToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents StatusStrip1 As StatusStrip
+    Friend WithEvents statuslabel As ToolStripStatusLabel
+    Friend WithEvents statustel As ToolStripStatusLabel
+    Friend WithEvents pgr As ToolStripProgressBar
+    Friend WithEvents TransmiteEmailToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents tabcf As TabPage
+    Friend WithEvents DataGridView3 As DataGridView
+    Friend WithEvents fibtninstrumente As Button
+    Friend WithEvents panelfisearch As Panel
+End Class

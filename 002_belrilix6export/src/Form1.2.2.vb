@@ -1,0 +1,16 @@
+Partial Public Class Form1
+    Partial Public Class Receipt
+        Public Sub New()
+            FirmId = 0
+            TaxpayerId = 0
+            [Date] = Date.MinValue
+            ZNumber = 0
+            recip_id = 0
+            recip_data = Date.MinValue
+            ItemCount = 0
+            Total = 0
+            coteZ = New SortedDictionary(Of String, ReceiptLine)
+            PaymentLines = New SortedDictionary(Of String, Decimal)
+        End Sub
+    End Class
+End Class
