@@ -630,8 +630,8 @@ Partial Public Class Dialog13
                             Next
                             ns = nr
                     End Select
-                    For Each fv In fir(kvp.Key).v
-                        If fv.obe.StartsWith(s) Then e1 = True : Exit For
+                    For Each fvi In fir(kvp.Key).v
+                        If fvi.obe.StartsWith(s) Then e1 = True : Exit For
                     Next
                     If Not e1 Then
                         fir(kvp.Key).v.Add(New oFiv With {.obe = s, .vechi = ns, .nou = "Indisponibil"})

@@ -39,9 +39,9 @@ Partial Public Class Dialog13
         ' to render the Romanian diacritics in the labels.
         FontFactory.RegisterDirectory(System.Environment.GetEnvironmentVariable("windir") & "\Fonts")
         Dim F11 As Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-        Dim F9B As Font = FontFactory.GetFont("Arial", "Identity-H", 9, Font.BOLD)
+        Dim F9B As Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
         Dim F8 As Font = FontFactory.GetFont("Arial", "Identity-H", 8)
-        Dim F6G As Font = FontFactory.GetFont("Arial", "Identity-H", 6, Font.NORMAL, New BaseColor(Color.Gray))
+        Dim F6G As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
 
         Dim excel As New ExcelPackage()
         Dim x As String() = {"0", "5", "9", "19", "T"}

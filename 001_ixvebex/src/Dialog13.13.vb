@@ -241,9 +241,9 @@ Partial Public Class Dialog13
             ' print Romanian diacritics.
             FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
             Dim fontHeading As Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-            Dim fontColHeading As Font = FontFactory.GetFont("Arial", "Identity-H", 9, Font.BOLD)
+            Dim fontColHeading As Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
             Dim fontReg As Font = FontFactory.GetFont("Arial", "Identity-H", 8)
-            Dim fontFoot As Font = FontFactory.GetFont("Arial", "Identity-H", 6, Font.NORMAL, New BaseColor(System.Drawing.Color.Gray))
+            Dim fontFoot As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(System.Drawing.Color.Gray))
             Dim myP As New Paragraph("Raport sume ce pot fi compensate", fontHeading)
             myP.Alignment = Element.ALIGN_CENTER
             Dim myT As New PdfPTable(w.Length)

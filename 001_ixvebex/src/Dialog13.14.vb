@@ -131,7 +131,7 @@ Partial Public Class Dialog13
                 Exit Sub
             End Try
 
-            writer.PdfVersion = PdfWriter.PDF_VERSION_1_7
+            writer.PdfVersion = PdfWriter.VERSION_1_7
 
             document.AddTitle("Compensare")
             document.AddCreator("IxveBex")
@@ -185,7 +185,7 @@ Partial Public Class Dialog13
                 Dim signature = PdfFormField.CreateSignature(writer)
                 ' A 120 by 30 box spanning y+40 down to y+10, placed above the current position,
                 ' over the signature line.
-                signature.SetWidget(New iTextSharp.text.Rectangle(document.LeftMargin, yPosition + 40, document.LeftMargin + 120, yPosition + 40 - 30), PdfAnnotation.HIGHLIGHT_OUTLINE)
+                signature.SetWidget(New iTextSharp.text.Rectangle(document.LeftMargin, yPosition + 40, document.LeftMargin + 120, yPosition + 40 - 30), PdfAnnotation.HighlightOutline)
                 signature.FieldName = "Signature1"
                 signature.Flags = PdfAnnotation.FLAGS_PRINT
                 signature.SetPage()

@@ -1,3 +1,4 @@
+Imports Xml = System.Xml
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Text
@@ -241,9 +242,9 @@ Partial Public Class Dialog13
                 ' diacritics in the headings and names. The Arial files come from the Fonts folder
                 ' registered above.
                 Dim fnth As Font = FontFactory.GetFont("Arial", "Identity-H", 12),
-                    fntc As Font = FontFactory.GetFont("Arial", "Identity-H", 9, Font.BOLD),
+                    fntc As Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD),
                     fntt As Font = FontFactory.GetFont("Arial", "Identity-H", 8),
-                    fnts As Font = FontFactory.GetFont("Arial", "Identity-H", 6, Font.NORMAL,
+                    fnts As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL,
                                                        New BaseColor(Color.Gray))
                 Dim trc As Integer = 0
                 For Each trz As oRtrz In lrtrz

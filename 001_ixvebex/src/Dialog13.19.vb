@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Bson
 Imports MongoDB.Driver
 Imports MongoDB.Driver.GridFS

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.Xml
 Imports MongoDB.Bson
 Imports MongoDB.Driver

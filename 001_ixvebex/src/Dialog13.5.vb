@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Net.Mail
@@ -41,9 +42,9 @@ Partial Public Class Dialog13
         ' is needed for Romanian diacritics such as ș and ț.
         FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
         Dim f10 As Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-        Dim f8b As Font = FontFactory.GetFont("Arial", "Identity-H", 9, Font.BOLD)
+        Dim f8b As Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
         Dim f8 As Font = FontFactory.GetFont("Arial", "Identity-H", 8)
-        Dim f6gr As Font = FontFactory.GetFont("Arial", "Identity-H", 6, Font.NORMAL, New BaseColor(Color.Gray))
+        Dim f6gr As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
         Dim xlp As New ExcelPackage
         Dim cr As Integer = 0
         bgw.ReportProgress(0, New Object() {0, "Centralizare firme"})

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.IO
 Imports iTextSharp.text.pdf
 Imports iTextSharp.text
@@ -512,7 +513,7 @@ Partial Public Class Dialog13
             e.Result = ex.Message
             Exit Sub
         End Try
-        writer.PdfVersion = PdfWriter.PDF_VERSION_1_7
+        writer.PdfVersion = PdfWriter.VERSION_1_7
         D.AddTitle("Raport Sume")
         D.AddCreator("IxveBex")
         Dim oEvents As New proces.pdfevents

@@ -1,3 +1,4 @@
+Imports MongoDB.Driver
 Imports System.ComponentModel
 Imports System.IO
 Imports iTextSharp.text
@@ -33,7 +34,7 @@ Partial Public Class Dialog13
 
         FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
         Dim hdrFont As Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-        Dim headFont As Font = FontFactory.GetFont("Arial", "Identity-H", 9, Font.BOLD)
+        Dim headFont As Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
         Dim txtFont As Font = FontFactory.GetFont("Arial", "Identity-H", 8)
         Dim minorFont As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
 

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.ComponentModel
 Imports System.Text.RegularExpressions
 Imports MongoDB.Driver

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.ComponentModel
 Imports System.IO
 Imports SharpCompress.Archives.Zip

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.Data.OleDb
 Imports System.Text.RegularExpressions
 Imports System.Xml

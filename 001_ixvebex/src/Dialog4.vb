@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.IO
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf
@@ -630,7 +631,7 @@ Public Class Dialog4
                 Form1.pr.probleme(ex.Message)
                 Exit Sub
             End Try
-            pw.PdfVersion = PdfWriter.PDF_VERSION_1_7
+            pw.PdfVersion = PdfWriter.VERSION_1_7
             doc.AddTitle("Imputernicire")
             doc.AddCreator("IxveBex")
             doc.Open()
@@ -765,7 +766,7 @@ Public Class Dialog4
                 ' y+10 and y+40 from the current position. At y=500 it spans 510 to 540.
                 Dim yPosition = pw.GetVerticalPosition(True)
                 Dim sig1 As PdfFormField = PdfFormField.CreateSignature(pw)
-                sig1.SetWidget(New Rectangle(doc.LeftMargin, yPosition + 40, doc.LeftMargin + 120, yPosition + 40 - 30), PdfAnnotation.HIGHLIGHT_OUTLINE)
+                sig1.SetWidget(New Rectangle(doc.LeftMargin, yPosition + 40, doc.LeftMargin + 120, yPosition + 40 - 30), PdfAnnotation.HighlightOutline)
                 sig1.FieldName = "Signature1"
                 sig1.Flags = PdfAnnotation.FLAGS_PRINT
                 sig1.SetPage()

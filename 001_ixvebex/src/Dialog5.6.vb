@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.Text.RegularExpressions
 Imports System.Runtime.InteropServices
 Imports WK.Libraries.BetterFolderBrowserNS

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Driver
 Imports MongoDB.Bson
 Imports System.ComponentModel

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports SharpCompress
 Imports SharpCompress.Archives
 Imports SharpCompress.Archives.Zip
@@ -149,8 +150,8 @@ Public Class Dialog6
         If newcell <> lastcell Then
             If e.RowIndex >= 0 Then
 
-                Dim my As String = DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
-                ntext = Form1.dgvtext(my)
+                Dim mytext As String = DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+                ntext = Form1.dgvtext(mytext)
             End If
             If ntext = "" Then
                 ToolTip1.RemoveAll()

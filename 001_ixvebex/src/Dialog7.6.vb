@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Driver
 Imports MongoDB.Driver.Builders
 Imports MongoDB.Driver.Linq

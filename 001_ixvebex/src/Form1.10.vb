@@ -319,7 +319,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub btnpp_Click(sender As Object, e As EventArgs) Handles tvpp.Click, fvpp.Click
+    Private Sub btnpp_Click(sender As Object, e As EventArgs) Handles tvpp.Click, fvpp.Click, depp.Click
         ' The first two letters of the control name, "tv" or "fv", are the _id of its document in
         ' "up". That document must exist, or myUp is Nothing below.
         Dim myid = sender.Name.Substring(0, 2)

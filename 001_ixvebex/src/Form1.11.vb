@@ -22,28 +22,28 @@ Partial Public Class Form1
                 stext = "declarații"
                 idata = DataGridView1.Rows.Count
                 stext0 = defsearch.Text
-                Dim colde As IMongoCollection(Of oDe) = db.GetCollection(Of oDe)("de")
+                Dim colde As IMongoCollection(Of oDe) = pr.db.GetCollection(Of oDe)("de")
                 ifound = colde.CountDocuments(myFiltersDe)
                 icount = colde.CountDocuments(Builders(Of oDe).Filter.Empty)
             Case "fafsc"
                 stext = "facturi"
                 idata = DataGridView4.Rows.Count
                 stext0 = fafsearch.Text
-                Dim colfa As IMongoCollection(Of oFa) = db.GetCollection(Of oFa)("fa")
+                Dim colfa As IMongoCollection(Of oFa) = pr.db.GetCollection(Of oFa)("fa")
                 ifound = colfa.CountDocuments(myFiltersFa)
                 icount = colfa.CountDocuments(Builders(Of oFa).Filter.Empty)
             Case "trfsc"
                 stext = "transporturi"
                 idata = DataGridView5.Rows.Count
                 stext0 = trfsearch.Text
-                Dim coltr As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+                Dim coltr As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
                 ifound = coltr.CountDocuments(myFiltersTr)
                 icount = coltr.CountDocuments(Builders(Of oTr).Filter.Empty)
             Case "fifsc"
                 stext = "firme"
                 idata = DataGridView3.Rows.Count
                 stext0 = fifsearch.Text
-                Dim colcf As IMongoCollection(Of oCf) = db.GetCollection(Of oCf)("cf")
+                Dim colcf As IMongoCollection(Of oCf) = pr.db.GetCollection(Of oCf)("cf")
                 ifound = colcf.CountDocuments(myFiltersCf)
                 ' Firms are counted with _id <> -1 rather than an empty filter, so a document with
                 ' _id -1 never adds to the total.
@@ -52,14 +52,14 @@ Partial Public Class Form1
                 stext = "mesaje SPV"
                 idata = DataGridView2.Rows.Count
                 stext0 = spfsearch.Text
-                Dim colsp As IMongoCollection(Of oSp) = db.GetCollection(Of oSp)("sp")
+                Dim colsp As IMongoCollection(Of oSp) = pr.db.GetCollection(Of oSp)("sp")
                 ifound = colsp.CountDocuments(myFiltersSp)
                 icount = colsp.CountDocuments(Builders(Of oSp).Filter.Empty)
             Case "acfsc"
                 stext = "activități"
                 idata = DataGridView6.Rows.Count
                 stext0 = acfsearch.Text
-                Dim colac As IMongoCollection(Of oAc) = db.GetCollection(Of oAc)("ac")
+                Dim colac As IMongoCollection(Of oAc) = pr.db.GetCollection(Of oAc)("ac")
                 ifound = colac.CountDocuments(myFiltersAc)
                 icount = colac.CountDocuments(Builders(Of oAc).Filter.Empty)
         End Select
@@ -132,17 +132,17 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Form1_FormClosing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.FormClosing
         pr.closing = True
-        If Not IsNothing(bgt) Then
+        If Not IsNothing(pr.bgt) Then
             e.Cancel = True
-            bgt.CancelAsync()
-            If Not IsNothing(bgt_pr) Then bgt_pr.CancelAsync()
+            pr.bgt.CancelAsync()
+            If Not IsNothing(pr.bgt_pr) Then pr.bgt_pr.CancelAsync()
         Else
-            set_save_user()
+            pr.set_save_user()
         End If
     End Sub
 
     Private Sub DeschideDeclaratia_Click(sender As Object, e As EventArgs) Handles DeschideDeclaratia.Click, DeschideRecipisa.Click, DeschideXml.Click, DeschideZip.Click, DeschidePDFEditabil.Click
-        Dim iObj As ObjectId = Object0
+        Dim iObj As ObjectId = pr.Object0
         Dim fext As String = ""
         If sender.Name = "DeschideDeclaratia" Then
             iObj = myClickDe.file_PDF
@@ -165,8 +165,8 @@ Partial Public Class Form1
             fext = "_recip.pdf"
         End If
         ' Object0 marks a missing file. If the chosen kind has no stored file, nothing is opened.
-        If iObj <> Object0 Then
-            Dim s8 As String = str_firma(myClickDe.firma)
+        If iObj <> pr.Object0 Then
+            Dim s8 As String = pr.str_firma(myClickDe.firma)
             Dim s9 As String = myClickDe.tip
             ' The firm name is capped at 30 characters. For A4200 the first 10 characters of amef
             ' are added to the type, but only when amef has at least 10. The name is "<firma>
@@ -176,7 +176,7 @@ Partial Public Class Form1
             Dim s20 As String = s8 & " " & myClickDe.cui & " " & s9 & " " & myClickDe.luna & " " & myClickDe._id.ToString
             ' "?" is not allowed in Windows file names.
             s20 = s20.Replace("?", "")
-            openfileObjectId(iObj, s20 & fext)
+            pr.openfileObjectId(iObj, s20 & fext)
         End If
 
     End Sub
@@ -184,18 +184,18 @@ Partial Public Class Form1
     Private Sub TiparesteDeclaratia_Click(sender As Object, e As EventArgs) Handles TiparesteRecipisa.Click, TiparesteDeclaratia.Click, TiparesteSPV.Click, TiparestePerechea.Click, FaTipareste.Click, TrTipareste.Click
         Select Case sender.name
             Case "TiparesteDeclaratia"
-                print_decl(myClickDe)
+                pr.print_decl(myClickDe)
             Case "TiparesteRecipisa"
-                print_recip(myClickDe)
+                pr.print_recip(myClickDe)
             Case "TiparestePerechea"
-                print_decl(myClickDe)
-                print_recip(myClickDe)
+                pr.print_decl(myClickDe)
+                pr.print_recip(myClickDe)
             Case "TiparesteSPV"
-                print_spv(myClickSp)
+                pr.print_spv(myClickSp)
             Case "FaTipareste"
-                print_factura(myClickFa)
+                pr.print_factura(myClickFa)
             Case "TrTipareste"
-                print_transport(myClickTr)
+                pr.print_transport(myClickTr)
         End Select
     End Sub
 
@@ -212,18 +212,18 @@ Partial Public Class Form1
             ' The first two letters of the button name pick the table, e.g. "FaExport" gives "Fa".
             Select Case sender.Name.ToString.Substring(0, 2)
                 Case "De"
-                    a0 = export_de(myClickDe, , tag0)
+                    a0 = pr.export_de(myClickDe, , tag0)
                 Case "Fa"
-                    a0 = export_fa(myClickFa, , tag0)
+                    a0 = pr.export_fa(myClickFa, , tag0)
                 Case "Tr"
-                    a0 = export_tr(myClickTr, , tag0)
+                    a0 = pr.export_tr(myClickTr, , tag0)
                 Case "Sp"
-                    a0 = export_sp(myClickSp, , tag0)
+                    a0 = pr.export_sp(myClickSp, , tag0)
             End Select
             ' The export result ends with "ok" on success. Any other last element is shown as the
             ' problem. If no case matched, the last element is "" and probleme gets an empty text.
             If a0(a0.Length - 1) <> "ok" Then
-                probleme(a0(a0.Length - 1))
+                pr.probleme(a0(a0.Length - 1))
             End If
         End If
     End Sub
@@ -256,24 +256,24 @@ Partial Public Class Form1
         Dim s01 = CStr(e.Argument(1))
         Select Case s00
             Case "De"
-                Dim mylist = db.GetCollection(Of oDe)("de").Find(myFiltersDe).Sort(mySortDe).Limit(myLimit).ToList
+                Dim mylist = pr.db.GetCollection(Of oDe)("de").Find(myFiltersDe).Sort(mySortDe).Limit(pr.myLimit).ToList
                 For Each itemDe In mylist
-                    export_de(itemDe,, s01)
+                    pr.export_de(itemDe,, s01)
                 Next
             Case "Fa"
-                Dim mylist = db.GetCollection(Of oFa)("fa").Find(myFiltersFa).Sort(mySortFa).Limit(myLimit).ToList
+                Dim mylist = pr.db.GetCollection(Of oFa)("fa").Find(myFiltersFa).Sort(mySortFa).Limit(pr.myLimit).ToList
                 For Each itemFa In mylist
-                    export_fa(itemFa,, s01)
+                    pr.export_fa(itemFa,, s01)
                 Next
             Case "Tr"
-                Dim mylist = db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+                Dim mylist = pr.db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
                 For Each itemTr In mylist
-                    export_tr(itemTr,, s01)
+                    pr.export_tr(itemTr,, s01)
                 Next
             Case "Sp"
-                Dim mylist = db.GetCollection(Of oSp)("sp").Find(myFiltersSp).Sort(mySortSp).Limit(myLimit).ToList
+                Dim mylist = pr.db.GetCollection(Of oSp)("sp").Find(myFiltersSp).Sort(mySortSp).Limit(pr.myLimit).ToList
                 For Each itemSp In mylist
-                    export_sp(itemSp,, s01)
+                    pr.export_sp(itemSp,, s01)
                 Next
         End Select
     End Sub
@@ -287,23 +287,23 @@ Partial Public Class Form1
     Private Sub StergeStatusPlati_Click(sender As Object, e As EventArgs) Handles StergeStatusPlati.Click
         With myClickDe
             .pl_data = Nothing
-            .email_pl_id = Object0
-            .sms_pl_id = Object0
+            .email_pl_id = pr.Object0
+            .sms_pl_id = pr.Object0
             .email_pl_stare = 0
             .sms_pl_stare = 0
         End With
         ' ReplaceOne writes the whole in-memory record, so any other field changed in the database
         ' since it was loaded is overwritten too.
-        db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
+        pr.db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
     End Sub
     Private Sub Reanalizeaza_Click(sender As Object, e As EventArgs) Handles Reanalizeaza.Click
-        Dim colde As IMongoCollection(Of oDe) = db.GetCollection(Of oDe)("de")
+        Dim colde As IMongoCollection(Of oDe) = pr.db.GetCollection(Of oDe)("de")
         ' The first analysis decides the path. If it does not end in state 19, the state is reset
         ' to 5 and the record is analysed again before being saved.
-        analyse_de(myClickDe)
+        pr.analyse_de(myClickDe)
         If myClickDe.stare_tip <> 19 Then
             myClickDe.stare_tip = 5
-            analyse_de(myClickDe)
+            pr.analyse_de(myClickDe)
         End If
         colde.ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
     End Sub
@@ -317,16 +317,16 @@ Partial Public Class Form1
         End If
     End Sub
     Private Sub reanalizeazatoate_bw(sender As System.Object, e As System.ComponentModel.DoWorkEventArgs)
-        Dim colde As IMongoCollection(Of oDe) = db.GetCollection(Of oDe)("de")
-        Dim mylist = colde.Find(myFiltersDe).Sort(mySortDe).Limit(myLimit).ToList
+        Dim colde As IMongoCollection(Of oDe) = pr.db.GetCollection(Of oDe)("de")
+        Dim mylist = colde.Find(myFiltersDe).Sort(mySortDe).Limit(pr.myLimit).ToList
         For Each itemDe In mylist
             ' Only records in states 19, 20, 21 or 22 are re-analysed. Others in the list are left
             ' untouched.
             If itemDe.stare_tip = 19 Or itemDe.stare_tip = 21 Or itemDe.stare_tip = 20 Or itemDe.stare_tip = 22 Then
-                analyse_de(itemDe)
+                pr.analyse_de(itemDe)
                 If itemDe.stare_tip <> 19 Then
                     itemDe.stare_tip = 5
-                    analyse_de(itemDe)
+                    pr.analyse_de(itemDe)
                 End If
                 colde.ReplaceOne(Builders(Of oDe).Filter.Eq("_id", itemDe._id), itemDe)
             End If
@@ -341,15 +341,15 @@ Partial Public Class Form1
     Private Sub ModificaFirmaDe_Click(sender As Object, e As EventArgs) Handles ModificaFirmaDe.Click
         ' FirstOrDefault gives Nothing when no firm has this cui, and that Nothing is passed to
         ' the dialog as is.
-        Dim mycf As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", myClickDe.cui)).FirstOrDefault
+        Dim mycf As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", myClickDe.cui)).FirstOrDefault
         Dim dc7 As New Dialog7
         dc7.myCf = mycf
         dc7.ShowDialog()
     End Sub
 
     Private Sub Ignora_Click(sender As Object, e As EventArgs) Handles IgnoraVerificarea.Click
-        decl_pregatire(myClickDe)
-        db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
+        pr.decl_pregatire(myClickDe)
+        pr.db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
     End Sub
 
     Private Sub DePreia_Click(sender As Object, e As EventArgs) Handles DePreia.Click
@@ -357,33 +357,33 @@ Partial Public Class Form1
             ' Taking a declaration sets state 0 and records the current user as its owner.
             .stare_tip = 0
             .stare_text = "Preluată"
-            .usn = myUsername
+            .usn = pr.myUsername
         End With
-        db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
+        pr.db.GetCollection(Of oDe)("de").ReplaceOne(Builders(Of oDe).Filter.Eq("_id", myClickDe._id), myClickDe)
     End Sub
     Private Sub VerificareTVA_Click(sender As Object, e As EventArgs) Handles VerificareTVA.Click
-        verificaretva(myClickDe)
+        pr.verificaretva(myClickDe)
     End Sub
 
     Private Sub CopiazaDatele_Click(sender As Object, e As EventArgs) Handles CopiazaDatele.Click
-        decl_copy(myClickDe)
+        pr.decl_copy(myClickDe)
     End Sub
 
     Private Sub StergeDecl_Click(sender As Object, e As EventArgs) Handles StergeDecl.Click
-        Dim colde As IMongoCollection(Of oDe) = db.GetCollection(Of oDe)("de")
+        Dim colde As IMongoCollection(Of oDe) = pr.db.GetCollection(Of oDe)("de")
         ' A declaration with both PDF and receipt, in state 20 or 21, cannot be deleted while it
         ' is the only record with its recip_id. With a second record on the same recip_id, the
         ' count is 2 and deletion is allowed after confirmation.
-        If myClickDe.file_PDF <> Object0 AndAlso myClickDe.file_recip <> Object0 Then
+        If myClickDe.file_PDF <> pr.Object0 AndAlso myClickDe.file_recip <> pr.Object0 Then
             If (myClickDe.stare_tip = 20) Or (myClickDe.stare_tip = 21) Then
                 If colde.CountDocuments(Builders(Of oDe).Filter.Eq("recip_id", myClickDe.recip_id)) = 1 Then
-                    probleme("Perechea declarație + recipisă nu poate fi ștearsă deoarece este unică și transmisă cu succes.")
+                    pr.probleme("Perechea declarație + recipisă nu poate fi ștearsă deoarece este unică și transmisă cu succes.")
                     Exit Sub
                 End If
             End If
         End If
         If MessageBox.Show("Șterge definitiv declarația / recipisa?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-            decl_sterge(myClickDe)
+            pr.decl_sterge(myClickDe)
             showtabel(False)
         End If
     End Sub

@@ -20,13 +20,13 @@ Partial Public Class Form1
             ' The query reuses myFiltersDe, mySortDe and myLimit, so only records those settings
             ' select are candidates for deletion. Changing any of the three here changes which
             ' declarations get removed.
-            Dim myDes = db.GetCollection(Of oDe)("de").Find(myFiltersDe).Sort(mySortDe).Limit(myLimit).ToList
+            Dim myDes = pr.db.GetCollection(Of oDe)("de").Find(myFiltersDe).Sort(mySortDe).Limit(pr.myLimit).ToList
             For Each dee As oDe In myDes
                 ' Each button has its own state set: states 10, 11, 12, 13 and 22 count as errors,
                 ' and state 0 counts as awaiting analysis. Records in any other state are never
                 ' touched.
                 If (sender.Name = "StergeToateCuErori" AndAlso (dee.stare_tip = 10 Or dee.stare_tip = 11 Or dee.stare_tip = 12 Or dee.stare_tip = 13 Or dee.stare_tip = 22)) Or (sender.Name = "StergeToateInAnaliza" AndAlso dee.stare_tip = 0) Then
-                    decl_sterge(dee)
+                    pr.decl_sterge(dee)
                 End If
             Next
             ' The grid is refreshed once after the whole loop, not after each deletion.
@@ -47,7 +47,7 @@ Partial Public Class Form1
     Private Sub AdaugaSolicitareSPV_Click(sender As Object, e As EventArgs) Handles AdaugaSolicitareSPV.Click
         ' If no cf record matches the clicked declaration's cui, FirstOrDefault returns Nothing
         ' and Dialog11 receives Nothing.
-        Dim myCf As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", myClickDe.cui)).FirstOrDefault
+        Dim myCf As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", myClickDe.cui)).FirstOrDefault
         Call New Dialog11 With {.filters = False, .myCf = myCf}.ShowDialog()
 
     End Sub
@@ -90,17 +90,17 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ReseteazaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeReseteazaColoane.Click
-        tbl_col("defirma", 120, True)
-        tbl_col("decui", 56, False)
-        tbl_col("deluna", 50, True)
-        tbl_col("detip", 45, True)
-        tbl_col("deamef", 130, False)
-        tbl_col("destare_text", 318, True)
-        tbl_col("derecip_id", 63, False)
-        tbl_col("derecip_data", 63, False)
-        tbl_col("deemail_de_stare", 50, False)
-        tbl_col("deplati", 50, True)
-        tbl_col("deusn", 100, False)
+        pr.tbl_col("defirma", 120, True)
+        pr.tbl_col("decui", 56, False)
+        pr.tbl_col("deluna", 50, True)
+        pr.tbl_col("detip", 45, True)
+        pr.tbl_col("deamef", 130, False)
+        pr.tbl_col("destare_text", 318, True)
+        pr.tbl_col("derecip_id", 63, False)
+        pr.tbl_col("derecip_data", 63, False)
+        pr.tbl_col("deemail_de_stare", 50, False)
+        pr.tbl_col("deplati", 50, True)
+        pr.tbl_col("deusn", 100, False)
 
         ' The menu is closed explicitly, because item clicks are otherwise kept open by
         ' MenuTbl_Closing.
@@ -131,7 +131,7 @@ Partial Public Class Form1
     Sub pin_MouseHover(sender As Object, e As EventArgs)
         ' The first four characters of the control name are dropped, so names must be longer than
         ' four characters.
-        pininfo(sender.name.ToString.Substring(4))
+        pr.pininfo(sender.name.ToString.Substring(4))
     End Sub
 
 
@@ -142,7 +142,7 @@ Partial Public Class Form1
             ' startupdate runs on the UI thread. The button stays disabled until it returns, which
             ' blocks a second click.
             btn_update.Enabled = False
-            startupdate()
+            pr.startupdate()
             btn_update.Enabled = True
         Else
             Application.Restart()
@@ -173,7 +173,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button_Outbox_Click(sender As Object, e As EventArgs)
+    Private Sub Button_Outbox_Click(sender As Object, e As EventArgs) Handles Button_Outbox.Click
         If Not Dialog17.Visible Then
             Call Dialog17.Show(Me)
         End If
@@ -190,11 +190,11 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button_Dukintegrator_Click(sender As Object, e As EventArgs) Handles Button_Dukintegrator.Click
-        dukintegrator()
+        pr.dukintegrator()
     End Sub
 
     Private Sub Button_VerificareD394_Click(sender As Object, e As EventArgs) Handles Button_VerificareD394.Click
-        verificaretva(Nothing)
+        pr.verificaretva(Nothing)
     End Sub
 
     Private Sub Button_OPFVOnline_Click(sender As Object, e As EventArgs) Handles Button_OPFVOnline.Click
@@ -235,12 +235,12 @@ Partial Public Class Form1
             Loop While (myproc.Length <> 0)
             ' regedit /S imports arr.reg without a prompt. Process.Start does not wait for it, so
             ' the certificate step below can run before the import finishes.
-            Process.Start("regedit", "/S " & AppData & "arr.reg")
+            Process.Start("regedit", "/S " & pr.AppData & "arr.reg")
             ' mfp.cer is added to the current user's Root store, which Windows can answer with its
             ' own confirmation prompt.
             Dim store As X509Store = New X509Store(StoreName.Root, StoreLocation.CurrentUser)
             store.Open(OpenFlags.ReadWrite)
-            store.Add(New X509Certificate2(X509Certificate.CreateFromCertFile(AppData & "mfp.cer")))
+            store.Add(New X509Certificate2(X509Certificate.CreateFromCertFile(pr.AppData & "mfp.cer")))
             store.Close()
             ' An empty result tells ar_ready the work succeeded. Any exception's message is passed
             ' through instead.
@@ -256,7 +256,7 @@ Partial Public Class Form1
         If MyResult = "" Then
             MessageBox.Show("Optimizarea Adobe a fost efectuată.", "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
-            probleme("Optimizarea a eșuat. " & MyResult)
+            pr.probleme("Optimizarea a eșuat. " & MyResult)
         End If
 
     End Sub
@@ -272,29 +272,29 @@ Partial Public Class Form1
         Dim hti As DataGridView.HitTestInfo = DataGridView4.HitTest(e.X, e.Y)
         If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell Then
             mycell = New Point(hti.RowIndex, hti.ColumnIndex)
-            Dim collFa As IMongoCollection(Of oFa) = db.GetCollection(Of oFa)("fa")
+            Dim collFa As IMongoCollection(Of oFa) = pr.db.GetCollection(Of oFa)("fa")
             ' Cells(0) holds the record's ObjectId as text. The record is reloaded from the
             ' database so the menu reflects its current state. If the record no longer exists, no
             ' menu is shown.
             myClickFa = collFa.Find(Builders(Of oFa).Filter.Eq("_id", New ObjectId(DataGridView4.Rows(hti.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
             If IsNothing(myClickFa) Then Exit Sub
             ' PDF opening needs the XML file and a state other than 0 or 10.
-            FaDeschidePDF.Enabled = myClickFa.file_XML <> Object0 AndAlso myClickFa.stare_tip <> 0 AndAlso Not myClickFa.stare_tip = 10
-            FaDeschideXML.Enabled = myClickFa.file_XML <> Object0
-            FaDeschideZIP.Enabled = myClickFa.file_ZIP <> Object0
-            FaTipareste.Enabled = myClickFa.file_XML <> Object0
+            FaDeschidePDF.Enabled = myClickFa.file_XML <> pr.Object0 AndAlso myClickFa.stare_tip <> 0 AndAlso Not myClickFa.stare_tip = 10
+            FaDeschideXML.Enabled = myClickFa.file_XML <> pr.Object0
+            FaDeschideZIP.Enabled = myClickFa.file_ZIP <> pr.Object0
+            FaTipareste.Enabled = myClickFa.file_XML <> pr.Object0
             FaMarcheazaCaNou.Visible = myClickFa.stare_tip = 20 Or myClickFa.stare_tip = 21
             FaMarcheazaCaNou.Text = "Marchează ca " & (If(myClickFa.nou, "văzut", "nou"))
             ' Editing is offered only for UBL or CN invoices in state 1, 12 or 13.
             FaModifica.Visible = ((myClickFa.standard = "UBL" Or myClickFa.standard = "CN") AndAlso (myClickFa.stare_tip = 1 Or myClickFa.stare_tip = 12 Or myClickFa.stare_tip = 13))
             FaCopiazaDatele.Visible = myClickFa.tip = "T"
-            FaCopiazaDatele.Enabled = (myClickFa.standard = "UBL" Or myClickFa.standard = "CN") AndAlso myClickFa.stare_tip <> 21 AndAlso myClickFa.file_XML <> Object0
+            FaCopiazaDatele.Enabled = (myClickFa.standard = "UBL" Or myClickFa.standard = "CN") AndAlso myClickFa.stare_tip <> 21 AndAlso myClickFa.file_XML <> pr.Object0
             FaCompuneTr.Visible = FaCopiazaDatele.Enabled
-            FaExport.Enabled = myClickFa.file_XML <> Object0 Or myClickFa.file_ZIP <> Object0
+            FaExport.Enabled = myClickFa.file_XML <> pr.Object0 Or myClickFa.file_ZIP <> pr.Object0
             FaIncearcaDinNou.Visible = myClickFa.stare_tip <> 1 AndAlso myClickFa.stare_tip <> 20 AndAlso myClickFa.stare_tip <> 21 AndAlso myClickFa.stare_tip <> 22
             ' Taking over is offered only for state 10 records whose usn is a different user.
-            FaPreia.Visible = (myClickFa.stare_tip = 10 AndAlso myClickFa.usn <> myUsername)
-            FaTransmiteEmail.Enabled = myClickFa.file_XML <> Object0 Or myClickFa.file_ZIP <> Object0
+            FaPreia.Visible = (myClickFa.stare_tip = 10 AndAlso myClickFa.usn <> pr.myUsername)
+            FaTransmiteEmail.Enabled = myClickFa.file_XML <> pr.Object0 Or myClickFa.file_ZIP <> pr.Object0
             FaTransmiteObiectie.Visible = ((myClickFa.stare_tip = 20 Or myClickFa.stare_tip = 21) AndAlso myClickFa.tip = "P" AndAlso myClickFa.standard <> "RASP")
             FaIgnoraVerificarea.Visible = False
             If myClickFa.stare_tip = 12 Then
@@ -412,25 +412,25 @@ Partial Public Class Form1
     End Sub
 
     Private Sub faResetareToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FaReseteazaColoane.Click
-        tbl_col("fatip", 40, True)
-        tbl_col("facif", 56, False)
-        tbl_col("fafirma_f", 110, True)
-        tbl_col("facif_f", 56, False)
-        tbl_col("fafirma_c", 110, True)
-        tbl_col("facif_c", 56, False)
-        tbl_col("fafirma_l", 110, False)
-        tbl_col("fafact_id", 60, False)
-        tbl_col("fafact_data", 63, False)
-        tbl_col("fafact_sum", 60, True)
-        tbl_col("fafact_ctr", 100, False)
-        tbl_col("fafact_ord", 100, False)
-        tbl_col("faaviz_id", 60, False)
-        tbl_col("fastare_text", 235, True)
-        tbl_col("farecip_id", 70, False)
-        tbl_col("famesaj_id", 70, False)
-        tbl_col("farecip_data", 63, True)
-        tbl_col("faemail_fa_stare", 50, False)
-        tbl_col("fausn", 100, False)
+        pr.tbl_col("fatip", 40, True)
+        pr.tbl_col("facif", 56, False)
+        pr.tbl_col("fafirma_f", 110, True)
+        pr.tbl_col("facif_f", 56, False)
+        pr.tbl_col("fafirma_c", 110, True)
+        pr.tbl_col("facif_c", 56, False)
+        pr.tbl_col("fafirma_l", 110, False)
+        pr.tbl_col("fafact_id", 60, False)
+        pr.tbl_col("fafact_data", 63, False)
+        pr.tbl_col("fafact_sum", 60, True)
+        pr.tbl_col("fafact_ctr", 100, False)
+        pr.tbl_col("fafact_ord", 100, False)
+        pr.tbl_col("faaviz_id", 60, False)
+        pr.tbl_col("fastare_text", 235, True)
+        pr.tbl_col("farecip_id", 70, False)
+        pr.tbl_col("famesaj_id", 70, False)
+        pr.tbl_col("farecip_data", 63, True)
+        pr.tbl_col("faemail_fa_stare", 50, False)
+        pr.tbl_col("fausn", 100, False)
         faMenuTbl.Close()
     End Sub
 

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.IO
 Imports System.Drawing.Printing
 Imports MongoDB.Bson

@@ -14,7 +14,7 @@ Partial Public Class Form1
       Dim hti As DataGridView.HitTestInfo = DataGridView5.HitTest(e.X, e.Y)
       If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell Then
          mycell = New Point(hti.RowIndex, hti.ColumnIndex)
-         Dim coll As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+         Dim coll As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
          ' The record is reloaded from the database by the id in column 0, so the menu reflects
          ' its current state rather than the grid's copy. If the record is no longer found, no
          ' menu is shown.
@@ -32,17 +32,17 @@ Partial Public Class Form1
          TrStergere1.Enabled = trdata >= Date.Today
          TrCorectie.Enabled = trdata >= Date.Today
          ' Opening the PDF needs a stored XML file and a state other than 0 or 10.
-         TrDeschidePDF.Enabled = myClickTr.file_XML <> Object0 AndAlso (myClickTr.stare_tip <> 0 AndAlso (myClickTr.stare_tip <> 10))
-         TrDeschideXML.Enabled = myClickTr.file_XML <> Object0
-         TrTipareste.Enabled = myClickTr.file_XML <> Object0
+         TrDeschidePDF.Enabled = myClickTr.file_XML <> pr.Object0 AndAlso (myClickTr.stare_tip <> 0 AndAlso (myClickTr.stare_tip <> 10))
+         TrDeschideXML.Enabled = myClickTr.file_XML <> pr.Object0
+         TrTipareste.Enabled = myClickTr.file_XML <> pr.Object0
          TrMarcheazaCaNou.Visible = myClickTr.stare_tip = 20
          TrMarcheazaCaNou.Text = "Marchează ca " & If(myClickTr.nou, "văzut", "nou")
          TrModifica.Visible = myClickTr.ver = 2 AndAlso (myClickTr.stare_tip = 1 Or myClickTr.stare_tip = 12 Or myClickTr.stare_tip = 13)
-         TrCopiazaDatele.Enabled = myClickTr.ver = 2 AndAlso myClickTr.file_XML <> Object0
-         TrExport.Enabled = myClickTr.file_XML <> Object0
+         TrCopiazaDatele.Enabled = myClickTr.ver = 2 AndAlso myClickTr.file_XML <> pr.Object0
+         TrExport.Enabled = myClickTr.file_XML <> pr.Object0
          TrIncearcaDinNou.Visible = myClickTr.stare_tip <> 20 AndAlso myClickTr.stare_tip <> 22 AndAlso myClickTr.stare_tip <> 1
-         TrPreia.Visible = myClickTr.stare_tip = 10 AndAlso myClickTr.usn <> myUsername
-         TrTransmiteEmail.Enabled = myClickTr.file_XML <> Object0
+         TrPreia.Visible = myClickTr.stare_tip = 10 AndAlso myClickTr.usn <> pr.myUsername
+         TrTransmiteEmail.Enabled = myClickTr.file_XML <> pr.Object0
          TrIgnoraVerificarea.Visible = False
          If myClickTr.stare_tip = 12 Then
             TrIgnoraVerificarea.Text = "Continuă transmiterea"
@@ -152,20 +152,20 @@ Partial Public Class Form1
    ''' trrecip_uit start visible.
    ''' </summary>
    Private Sub TrReseteazaColoane_Click(sender As Object, e As EventArgs) Handles TrReseteazaColoane.Click
-      tbl_col("trfirma", 120, True)
-      tbl_col("trcif", 56, False)
-      tbl_col("trfirma_p", 120, True)
-      tbl_col("trfirma_t", 120, False)
-      tbl_col("trtr_tipop", 40, False)
-      tbl_col("trvehicul", 60, False)
-      tbl_col("trtr_data", 63, False)
-      tbl_col("trtr_ref", 60, False)
-      tbl_col("trstare_text", 135, True)
-      tbl_col("trrecip_uit", 120, True)
-      tbl_col("trrecip_id", 68, False)
-      tbl_col("trrecip_data", 63, False)
-      tbl_col("tremail_tr_stare", 50, False)
-      tbl_col("trusn", 100, False)
+      pr.tbl_col("trfirma", 120, True)
+      pr.tbl_col("trcif", 56, False)
+      pr.tbl_col("trfirma_p", 120, True)
+      pr.tbl_col("trfirma_t", 120, False)
+      pr.tbl_col("trtr_tipop", 40, False)
+      pr.tbl_col("trvehicul", 60, False)
+      pr.tbl_col("trtr_data", 63, False)
+      pr.tbl_col("trtr_ref", 60, False)
+      pr.tbl_col("trstare_text", 135, True)
+      pr.tbl_col("trrecip_uit", 120, True)
+      pr.tbl_col("trrecip_id", 68, False)
+      pr.tbl_col("trrecip_data", 63, False)
+      pr.tbl_col("tremail_tr_stare", 50, False)
+      pr.tbl_col("trusn", 100, False)
       TrMenuTbl.Close()
    End Sub
 
@@ -185,7 +185,7 @@ Partial Public Class Form1
          Dim bglist As New List(Of String)
          bglist.AddRange(od.FileNames)
          Dim bg As New BackgroundWorker
-         AddHandler bg.DoWork, AddressOf bg_drag
+         AddHandler bg.DoWork, AddressOf pr.bg_drag
          AddHandler bg.RunWorkerCompleted, AddressOf bg_drag_ready
          ' The selected files go to the same bg_drag worker, which runs off the UI thread.
          bg.RunWorkerAsync(New Object() {bglist, False, "tr"})
@@ -193,17 +193,17 @@ Partial Public Class Form1
    End Sub
 
    Private Sub TrDeschidePDF_Click(sender As Object, e As EventArgs) Handles TrDeschidePDF.Click, TrDeschideXML.Click
-      Dim coll As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+      Dim coll As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
       Select Case sender.Name
          Case "TrDeschidePDF"
-            Dim ex As New exml(myClickTr.file_XML, db)
+            Dim ex As New exml(myClickTr.file_XML, pr.db)
             ex.myTr = myClickTr
-            Dim dest As Object = outfolder(False) & tr_filename() & "_transport.pdf"
+            Dim dest As Object = pr.outfolder(False) & tr_filename() & "_transport.pdf"
             ex.buildTransportPDF(dest)
             ' The PDF is opened only if the file was actually written.
             If System.IO.File.Exists(dest) Then Process.Start(dest)
          Case "TrDeschideXML"
-            openfileObjectId(myClickTr.file_XML, tr_filename() & ".xml")
+            pr.openfileObjectId(myClickTr.file_XML, tr_filename() & ".xml")
       End Select
       ' Opening either the PDF or the XML marks the record as seen.
       coll.UpdateOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), Builders(Of oTr).Update.Set("nou", False))
@@ -217,19 +217,19 @@ Partial Public Class Form1
          If .stare_tip = 12 Then
             .stare_tip = 3
             .stare_text = "Așteaptă transmiterea"
-            db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", .[_id]), myClickTr)
+            pr.db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", .[_id]), myClickTr)
          Else
             .stare_tip = 2
             .stare_text = "Așteaptă verificarea"
             .time_stop = Date.Now.AddDays(1)
-            db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", .[_id]), myClickTr)
+            pr.db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", .[_id]), myClickTr)
          End If
       End With
    End Sub
 
    Private Sub TrMarcheazaCaNou_Click(sender As Object, e As EventArgs) Handles TrMarcheazaCaNou.Click
       ' The toggle is based on the value loaded at the click, not on the current database value.
-      db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), Builders(Of oTr).Update.Set("nou", Not myClickTr.nou))
+      pr.db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), Builders(Of oTr).Update.Set("nou", Not myClickTr.nou))
    End Sub
 
    Private Sub TrCorectie_Click(sender As Object, e As EventArgs) Handles TrCorectie.Click
@@ -255,7 +255,7 @@ Partial Public Class Form1
 
    Private Function tr_filename()
       ' The record _id keeps file names distinct, and "?" is removed.
-      Return (str_firma(myClickTr.firma) & " " & myClickTr.cui & " " & myClickTr.recip_uit & " " & myClickTr._id.ToString()).Replace("?", "")
+      Return (pr.str_firma(myClickTr.firma) & " " & myClickTr.cui & " " & myClickTr.recip_uit & " " & myClickTr._id.ToString()).Replace("?", "")
    End Function
 
    Private Sub trbtninstrumente_Click(sender As Object, e As EventArgs) Handles trbtninstrumente.Click
@@ -263,9 +263,9 @@ Partial Public Class Form1
    End Sub
 
    Private Sub TrSterge_Click(sender As Object, e As EventArgs) Handles TrSterge.Click
-      Dim coll As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+      Dim coll As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
       If MessageBox.Show("Șterge definitiv fișierul Transport?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-         tr_sterge(myClickTr)
+         pr.tr_sterge(myClickTr)
          showtabel(False)
       End If
    End Sub
@@ -275,14 +275,14 @@ Partial Public Class Form1
          .stare_tip = 0
          .stare_text = "Preluată"
          ' Taking over resets the state to 0 and assigns the record to the current user.
-         .usn = myUsername
-         db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), myClickTr)
+         .usn = pr.myUsername
+         pr.db.GetCollection(Of oTr)("tr").ReplaceOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), myClickTr)
       End With
    End Sub
 
    Private Sub TrReanalizeaza_Click(sender As Object, e As EventArgs) Handles TrReanalizeaza.Click
-      Dim coll As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
-      analyse_tr(myClickTr)
+      Dim coll As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
+      pr.analyse_tr(myClickTr)
       coll.ReplaceOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), myClickTr)
    End Sub
 
@@ -294,7 +294,7 @@ Partial Public Class Form1
       If MessageBox.Show("Încearcă din nou efectuarea procedurilor întrerupte pentru fișierele care sunt vizibile în listă?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
          ' Bulk actions reuse the list's filter, sort and limit, so they touch only the records
          ' the list shows, at most myLimit.
-         Dim trlist As List(Of oTr) = db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+         Dim trlist As List(Of oTr) = pr.db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
          For Each tr In trlist
             ' Only states 10, 12, 13, 31 and 32 are retried.
             If Array.IndexOf({10, 12, 13, 31, 32}, tr.stare_tip) >= 0 Then tr_retry(tr)
@@ -305,8 +305,8 @@ Partial Public Class Form1
 
    Private Sub TrContinuaTransmitereaToate_Click(sender As Object, e As EventArgs) Handles TrContinuaTransmitereaToate.Click
       If MessageBox.Show("Ignoră verificarea și continuă transmiterea pentru fișierele care sunt vizibile în listă?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-         Dim coll As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
-         Dim trlist As List(Of oTr) = coll.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+         Dim coll As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
+         Dim trlist As List(Of oTr) = coll.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
          For Each tr In trlist
             If tr.stare_tip = 12 Then
                tr.stare_tip = 3 : tr.stare_text = "Așteaptă transmiterea"
@@ -319,11 +319,11 @@ Partial Public Class Form1
 
    Private Sub TrStergeCuErori_Click(sender As Object, e As EventArgs) Handles TrStergeToateCuErori.Click
       If MessageBox.Show("Șterge definitiv toate transporturile cu erori și care sunt vizibile în listă?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-         Dim trlist As List(Of oTr) = db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+         Dim trlist As List(Of oTr) = pr.db.GetCollection(Of oTr)("tr").Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
          For Each tr In trlist
             ' States 10, 12 and 13 are always deleted; state 22 only after the same 61-day rule
             ' used for the single delete.
-            If tr.stare_tip = 10 Or tr.stare_tip = 12 Or tr.stare_tip = 13 Or (tr.stare_tip = 22 AndAlso tr.recip_data.AddDays(61) < Date.UtcNow) Then tr_sterge(tr)
+            If tr.stare_tip = 10 Or tr.stare_tip = 12 Or tr.stare_tip = 13 Or (tr.stare_tip = 22 AndAlso tr.recip_data.AddDays(61) < Date.UtcNow) Then pr.tr_sterge(tr)
          Next
          showtabel(False)
       End If

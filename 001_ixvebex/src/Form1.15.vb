@@ -38,20 +38,20 @@ Partial Public Class Form1
             ' This restarts the processing window at the current time and ends it one day later.
             ' Only these four fields are written, and stare_tip and stare_text come from the
             ' values just set in memory.
-            db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq(Of ObjectId)("_id", myTr._id), Builders(Of oTr).Update.Set(Of Date)("time_start", Date.Now).Set("time_stop", Date.Now.AddDays(1)).Set("stare_tip", myTr.stare_tip).Set("stare_text", myTr.stare_text))
+            pr.db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq(Of ObjectId)("_id", myTr._id), Builders(Of oTr).Update.Set(Of Date)("time_start", Date.Now).Set("time_stop", Date.Now.AddDays(1)).Set("stare_tip", myTr.stare_tip).Set("stare_text", myTr.stare_text))
         End If
     End Sub
     ''' <summary>
     ''' The action is chosen by control Name, so renaming a menu item makes this a silent refresh.
     ''' </summary>
     Private Sub TrMarcheazaLista_Click(sender As Object, e As EventArgs) Handles TrMarcheazaNouLista.Click, TrMarcheazaVazutLista.Click
-        Dim tblTr As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+        Dim tblTr As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
         Select Case sender.Name
             Case Is = "TrMarcheazaNouLista"
                 Dim id_list As New List(Of ObjectId)
                 ' It reuses the same filter, sort and limit as the list. Sorting matters because
                 ' Limit keeps only the first myLimit rows in that order.
-                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
                 For Each row In rows
                     id_list.Add(row._id)
                 Next
@@ -60,7 +60,7 @@ Partial Public Class Form1
                 tblTr.UpdateMany(Builders(Of oTr).Filter.In(Of ObjectId)("_id", id_list), Builders(Of oTr).Update.Set(Of Boolean)("nou", True))
             Case Is = "TrMarcheazaVazutLista"
                 Dim id_list As New List(Of ObjectId)
-                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
                 For Each row In rows
                     id_list.Add(row._id)
                 Next
@@ -70,11 +70,11 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TrAscundeLista_Click(sender As Object, e As EventArgs) Handles TrAscundeLista.Click, TrAscundeToate.Click, TrArataLista.Click, TrArataToate.Click
-        Dim tblTr As IMongoCollection(Of oTr) = db.GetCollection(Of oTr)("tr")
+        Dim tblTr As IMongoCollection(Of oTr) = pr.db.GetCollection(Of oTr)("tr")
         Select Case sender.Name
             Case Is = "TrAscundeLista"
                 Dim id_list As New List(Of ObjectId)
-                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
                 For Each row In rows
                     id_list.Add(row._id)
                 Next
@@ -87,7 +87,7 @@ Partial Public Class Form1
                 End If
             Case Is = "TrArataLista"
                 Dim id_list As New List(Of ObjectId)
-                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList
+                Dim rows = tblTr.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList
                 For Each row In rows
                     id_list.Add(row._id)
                 Next
@@ -117,9 +117,9 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub TrTiparesteToate_bw(sender As Object, e As DoWorkEventArgs)
         Dim filter = myFiltersTr
-        Dim rows As List(Of oTr) = db.GetCollection(Of oTr)("tr").Find(filter).Sort(mySortTr).Limit(myLimit).ToList
+        Dim rows As List(Of oTr) = pr.db.GetCollection(Of oTr)("tr").Find(filter).Sort(mySortTr).Limit(pr.myLimit).ToList
         For Each row In rows
-            print_transport(row)
+            pr.print_transport(row)
         Next
     End Sub
 
@@ -133,7 +133,7 @@ Partial Public Class Form1
     Private Sub TrVizibilitate_Click(sender As Object, e As EventArgs) Handles TrVizibilitate.Click
         ' The in-memory object is toggled first, and that value is what gets stored.
         myClickTr.hide = Not myClickTr.hide
-        db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq(Of ObjectId)("_id", myClickTr._id), Builders(Of oTr).Update.Set(Of Boolean)("hide", myClickTr.hide))
+        pr.db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq(Of ObjectId)("_id", myClickTr._id), Builders(Of oTr).Update.Set(Of Boolean)("hide", myClickTr.hide))
         showtabel(False)
     End Sub
 
@@ -148,7 +148,7 @@ Partial Public Class Form1
             ' are reported through probleme instead of crashing.
             Clipboard.SetText(myClickTr.recip_uit)
         Catch ex As Exception
-            probleme(ex.Message)
+            pr.probleme(ex.Message)
         End Try
     End Sub
 
@@ -183,7 +183,7 @@ Partial Public Class Form1
         ' A left click on a cell opens the context menu.
         If e.Button = Windows.Forms.MouseButtons.Left AndAlso mousehit.Type = DataGridViewHitTestType.Cell Then
             mycell = New Point(mousehit.RowIndex, mousehit.ColumnIndex)
-            Dim tblSp As IMongoCollection(Of oSp) = db.GetCollection(Of oSp)("sp")
+            Dim tblSp As IMongoCollection(Of oSp) = pr.db.GetCollection(Of oSp)("sp")
             ' Cell 0 must hold the document id as a 24-digit hex string, or the ObjectId
             ' constructor throws.
             myClickSp = tblSp.Find(Builders(Of oSp).Filter.Eq(Of ObjectId)("_id", New ObjectId(DataGridView2.Rows(mousehit.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
@@ -191,7 +191,7 @@ Partial Public Class Form1
             ' is shown.
             If IsNothing(myClickSp) Then Exit Sub
             DeschideDoc.Enabled = (myClickSp.stare_tip = 20)
-            DeschideAtasament.Visible = (myClickSp.file_att <> Object0)
+            DeschideAtasament.Visible = (myClickSp.file_att <> pr.Object0)
             ' For any other extension the icon keeps whatever image it had before.
             Select Case myClickSp.att_ext
                 Case Is = "pdf"
@@ -218,7 +218,7 @@ Partial Public Class Form1
                 spvVizibilitate.Image = My.Resources.eyebar
                 spvVizibilitate.Text = "Ascunde din listă"
             End If
-            StergeSPV.Enabled = (modpasiv = 0 Or (myClickSp.stare_tip <> 20))
+            StergeSPV.Enabled = (pr.modpasiv = 0 Or (myClickSp.stare_tip <> 20))
             SpvCauta.Visible = False
             SpvCautaLu.Visible = False
             SpvCauta.ForeColor = DefaultForeColor
@@ -316,20 +316,20 @@ Partial Public Class Form1
     End Sub
 
     Private Sub spvReseteazaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SpReseteazaColoane.Click
-        tbl_col("spfirma", 120, True)
-        tbl_col("spcui", 56, False)
-        tbl_col("spdata", 63, True)
-        tbl_col("spdescarcat", 93, False)
-        tbl_col("sptip", 70, False)
-        tbl_col("spdetalii", 200, True)
-        tbl_col("spstare_text", 175, True)
-        tbl_col("spanafId", 65, False)
-        tbl_col("spsolicitare", 75, False)
-        tbl_col("spsolicitat", 93, False)
-        tbl_col("spintrebare", 150, False)
-        tbl_col("spemail_sp_stare", 50, False)
-        tbl_col("spplati", 50, False)
-        tbl_col("spusn", 100, False)
+        pr.tbl_col("spfirma", 120, True)
+        pr.tbl_col("spcui", 56, False)
+        pr.tbl_col("spdata", 63, True)
+        pr.tbl_col("spdescarcat", 93, False)
+        pr.tbl_col("sptip", 70, False)
+        pr.tbl_col("spdetalii", 200, True)
+        pr.tbl_col("spstare_text", 175, True)
+        pr.tbl_col("spanafId", 65, False)
+        pr.tbl_col("spsolicitare", 75, False)
+        pr.tbl_col("spsolicitat", 93, False)
+        pr.tbl_col("spintrebare", 150, False)
+        pr.tbl_col("spemail_sp_stare", 50, False)
+        pr.tbl_col("spplati", 50, False)
+        pr.tbl_col("spusn", 100, False)
         spvMenuTbl.Close()
     End Sub
 

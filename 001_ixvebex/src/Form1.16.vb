@@ -17,7 +17,7 @@ Partial Public Class Form1
         pr.openfileObjectId(myClickSp.file_att, sp_filename() & "_doc." & myClickSp.att_ext)
     End Sub
 
-    Private Sub SpvMarcheazaCaNou_Click(sender As Object, e As EventArgs)
+    Private Sub SpvMarcheazaCaNou_Click(sender As Object, e As EventArgs) Handles SpvMarcheazaCaNou.Click
         pr.db.GetCollection(Of proces.oSp)("sp").UpdateOne(Builders(Of proces.oSp).Filter.Eq("_id", myClickSp._id), Builders(Of proces.oSp).Update.Set("nou", True))
     End Sub
 
@@ -67,7 +67,7 @@ Partial Public Class Form1
         d.myCf = Nothing
         d.ShowDialog()
     End Sub
-    Private Sub spvMesajeXLS_Click(sender As Object, e As EventArgs)
+    Private Sub spvMesajeXLS_Click(sender As Object, e As EventArgs) Handles spvMesaje.Click
         Dim d As New Dialog13
         d.tip = "SPV"
         d.ShowDialog()
@@ -84,7 +84,7 @@ Partial Public Class Form1
         d.ShowDialog()
     End Sub
 
-    Private Sub spvExtrazeTrez_Click(sender As Object, e As EventArgs)
+    Private Sub spvExtrazeTrez_Click(sender As Object, e As EventArgs) Handles spvExtraseTrez.Click
         Dim d As New Dialog13
         d.tip = "TREZ"
         d.ShowDialog()
@@ -318,7 +318,7 @@ Partial Public Class Form1
         spvTiparesteToate.Enabled = True
     End Sub
 
-    Private Sub spvTransmiteEmailToate_Click(sender As Object, e As EventArgs)
+    Private Sub spvTransmiteEmailToate_Click(sender As Object, e As EventArgs) Handles spvTransmiteEmailToate.Click
         Dim d As New Dialog12
         d.ShowDialog()
     End Sub

@@ -9,7 +9,7 @@ Partial Public Class Form1
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If hti.Type = DataGridViewHitTestType.Cell Then
                 mycell = New System.Drawing.Point(hti.RowIndex, hti.ColumnIndex)
-                Dim cl_oAc As IMongoCollection(Of oAc) = db.GetCollection(Of oAc)("ac")
+                Dim cl_oAc As IMongoCollection(Of oAc) = pr.db.GetCollection(Of oAc)("ac")
                 ' New ObjectId throws if cell 0 does not hold a valid id. FirstOrDefault returns
                 ' Nothing when the request no longer exists, and then no menu is shown.
                 myClickAc = cl_oAc.Find(Builders(Of oAc).Filter.Eq("_id", New ObjectId(DataGridView6.Rows(hti.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
@@ -33,7 +33,7 @@ Partial Public Class Form1
                     If myClickAc.stare_tip = 2 Then
                         AcPreia.Visible = True
                         ' In state 2 the item is enabled only for the user who took the request.
-                        If myClickAc.res = myUsername Then
+                        If myClickAc.res = pr.myUsername Then
                             AcPreia.Enabled = True
                             AcPreia.Text = "Renunță"
                             AcPreia.Image = My.Resources.er
@@ -48,7 +48,7 @@ Partial Public Class Form1
                     End If
                     ' A request in state 20 can be deleted only when modpasiv is 0. Every other
                     ' state can always be deleted.
-                    AcSterge.Enabled = (modpasiv = 0) Or (Not myClickAc.stare_tip = 20)
+                    AcSterge.Enabled = (pr.modpasiv = 0) Or (Not myClickAc.stare_tip = 20)
                     AcCauta.Visible = False
                     AcCautaLu.Visible = False
                     AcCauta.ForeColor = DefaultForeColor
@@ -151,17 +151,17 @@ Partial Public Class Form1
     ''' cannot toggle.
     ''' </summary>
     Private Sub AcReseteazaColoane_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcReseteazaColoane.Click
-        tbl_col("acfirma", 120, True)
-        tbl_col("accui", 56, False)
-        tbl_col("accontract", 90, False)
-        tbl_col("acactivitate", 140, True)
-        tbl_col("acdata_init", 63, True)
-        tbl_col("acdata_final", 63, False)
-        tbl_col("acres", 70, True)
-        tbl_col("acstare_text", 165, True)
-        tbl_col("acfurnizor", 56, False)
-        tbl_col("acemail_ac_stare", 50, False)
-        tbl_col("acusn", 100, False)
+        pr.tbl_col("acfirma", 120, True)
+        pr.tbl_col("accui", 56, False)
+        pr.tbl_col("accontract", 90, False)
+        pr.tbl_col("acactivitate", 140, True)
+        pr.tbl_col("acdata_init", 63, True)
+        pr.tbl_col("acdata_final", 63, False)
+        pr.tbl_col("acres", 70, True)
+        pr.tbl_col("acstare_text", 165, True)
+        pr.tbl_col("acfurnizor", 56, False)
+        pr.tbl_col("acemail_ac_stare", 50, False)
+        pr.tbl_col("acusn", 100, False)
         AcMenuTbl.Close()
 
     End Sub
@@ -189,7 +189,7 @@ Partial Public Class Form1
         With myClickAc
             Select Case .stare_tip
                 Case 0 'Nouă
-                    .res = myUsername
+                    .res = pr.myUsername
                     .stare_tip = 2
                     .stare_text = "Preluată"
 
@@ -204,7 +204,7 @@ Partial Public Class Form1
                     .prioritate = 3
                     .data_final = Date.Now
                     .time_start = Date.MinValue
-                    .res = myUsername
+                    .res = pr.myUsername
                     ' Billable only when the product is positive. For example, cant 2 and tarif 50
                     ' give 100, so state 21. A zero or negative product gives state 20.
                     If .cant * .tarif > 0 Then
@@ -216,14 +216,14 @@ Partial Public Class Form1
                     End If
                     ' Resets the email link and status so the finished request starts with no
                     ' email sent.
-                    .email_ac_id = Object0
+                    .email_ac_id = pr.Object0
                     .email_ac_stare = 0
 
                 Case 2 'În lucru
                     ' Giving up returns the request to the company's own responsible person,
                     ' looked up by cui. If the company is not found, the responsible person is
                     ' left empty.
-                    Dim tmpcf As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", .cui)).FirstOrDefault
+                    Dim tmpcf As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", .cui)).FirstOrDefault
                     If Not IsNothing(tmpcf) Then
                         .res = tmpcf.res
                     Else
@@ -235,7 +235,7 @@ Partial Public Class Form1
         End With
         ' Replaces the whole document with the copy loaded at click time, so changes made
         ' elsewhere to this request since then are overwritten.
-        db.GetCollection(Of oAc)("ac").ReplaceOne(Builders(Of oAc).Filter.Eq("_id", myClickAc._id), myClickAc)
+        pr.db.GetCollection(Of oAc)("ac").ReplaceOne(Builders(Of oAc).Filter.Eq("_id", myClickAc._id), myClickAc)
     End Sub
 
     Public Sub AcAdaugaSolicitari_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcAdaugaSolicitari.Click
@@ -259,18 +259,18 @@ Partial Public Class Form1
 
     Private Sub AcSterge_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcSterge.Click
         If MessageBox.Show("Șterge definitiv activitatea?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-            ac_sterge(myClickAc)
+            pr.ac_sterge(myClickAc)
             showtabel(False)
         End If
     End Sub
 
     Private Sub AcActualizeazaLista_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcActualizeaza.Click
         ' Only sets stare_tip 2 on the "gf" document in "up". The grid is not reloaded here.
-        db.GetCollection(Of oUp)("up").UpdateOne(Builders(Of oUp).Filter.Eq("_id", "gf"), Builders(Of oUp).Update.Set("stare_tip", 2))
+        pr.db.GetCollection(Of oUp)("up").UpdateOne(Builders(Of oUp).Filter.Eq("_id", "gf"), Builders(Of oUp).Update.Set("stare_tip", 2))
     End Sub
 
     Private Sub AcAscundeLista_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcAscundeLista.Click, AcAscundeToate.Click, AcArataLista.Click, AcArataToate.Click
-        Dim records As IMongoCollection(Of oAc) = db.GetCollection(Of oAc)("ac")
+        Dim records As IMongoCollection(Of oAc) = pr.db.GetCollection(Of oAc)("ac")
         ' Dispatches on the menu item's Name through late binding, so renaming an item silently
         ' disables its case.
         Select Case sender.Name
@@ -279,7 +279,7 @@ Partial Public Class Form1
                 ' Uses the same filter, sort and limit as the list. The sort matters because, with
                 ' a limit, it decides which documents fall inside. An empty result matches nothing
                 ' in the In filter.
-                Dim myList = records.Find(myFiltersAc).Sort(mySortAc).Limit(myLimit).ToList()
+                Dim myList = records.Find(myFiltersAc).Sort(mySortAc).Limit(pr.myLimit).ToList()
                 For Each d In myList
                     ass.Add(d._id)
                 Next
@@ -292,7 +292,7 @@ Partial Public Class Form1
                 End If
             Case "AcArataLista"
                 Dim ars As New List(Of ObjectId)
-                Dim myList = records.Find(myFiltersAc).Sort(mySortAc).Limit(myLimit).ToList()
+                Dim myList = records.Find(myFiltersAc).Sort(mySortAc).Limit(pr.myLimit).ToList()
                 For Each d In myList
                     ars.Add(d._id)
                 Next
@@ -308,14 +308,14 @@ Partial Public Class Form1
     Private Sub AcVizibilitate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcVizibilitate.Click
         ' Toggles in memory, then writes only the hide field, so other fields are not overwritten.
         myClickAc.hide = Not myClickAc.hide
-        db.GetCollection(Of oAc)("ac").UpdateOne(Builders(Of oAc).Filter.Eq("_id", myClickAc._id), Builders(Of oAc).Update.Set("hide", myClickAc.hide))
+        pr.db.GetCollection(Of oAc)("ac").UpdateOne(Builders(Of oAc).Filter.Eq("_id", myClickAc._id), Builders(Of oAc).Update.Set("hide", myClickAc.hide))
         showtabel(False)
     End Sub
 
     Private Sub AcTransmiteEmailSMS_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AcTransmiteEmailSMS.Click
         ' Collects each company cui once, from at most myLimit requests that match the current
         ' filter.
-        Dim myList As List(Of oAc) = db.GetCollection(Of oAc)("ac").Find(myFiltersAc).Limit(myLimit).ToList
+        Dim myList As List(Of oAc) = pr.db.GetCollection(Of oAc)("ac").Find(myFiltersAc).Limit(pr.myLimit).ToList
         Dim cuis As New List(Of Int64)
         For Each d In myList
             If cuis.Contains(d.cui) = False Then cuis.Add(d.cui)
@@ -329,7 +329,7 @@ Partial Public Class Form1
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If hti.Type = DataGridViewHitTestType.Cell Then
                 mycell = New System.Drawing.Point(hti.RowIndex, hti.ColumnIndex)
-                Dim cl_oCf As IMongoCollection(Of oCf) = db.GetCollection(Of oCf)("cf")
+                Dim cl_oCf As IMongoCollection(Of oCf) = pr.db.GetCollection(Of oCf)("cf")
                 ' Company ids are numeric, so cell 0 is parsed as Int64. A non-numeric value
                 ' throws.
                 myClickCf = cl_oCf.Find(Builders(Of oCf).Filter.Eq("_id", Int64.Parse(DataGridView3.Rows(hti.RowIndex).Cells(0).Value))).FirstOrDefault

@@ -9,7 +9,7 @@ Partial Public Class Form1
     ''' One handler serves all the toggles. Every column's visibility is synced from its menu item
     ''' on each click, not just the clicked one. fifirma has no toggle here.
     ''' </summary>
-    Private Sub fiTbl_Click(sender As Object, e As EventArgs) Handles v_firegcom.Click, v_ficaen.Click, v_firep.Click, v_fiusn.Click, v_fiprts.Click, v_fiemls.Click, v_figrupa.Click, v_fiab.Click, v_fiac.Click, v_fiefa.Click, v_fietr.Click, v_fispv.Click, v_fiepl.Click, v_fistp.Click, v_fiali.Click
+    Private Sub fiTbl_Click(sender As Object, e As EventArgs) Handles v_firegcom.Click, v_ficaen.Click, v_firep.Click, v_fiusn.Click, v_fiprts.Click, v_fiemls.Click, v_figrupa.Click, v_fiab.Click, v_fiac.Click, v_fiefa.Click, v_fietr.Click, v_fispv.Click, v_fiepl.Click, v_fistp.Click, v_fiali.Click, v_fi_id.Click, v_fiadresa.Click, v_ficert.Click, v_fiemail.Click, v_fiobs.Click, v_fires.Click, v_fitel.Click, v_fitrez.Click, v_fivector.Click
 
         DataGridView3.Columns("fiali").Visible = v_fiali.Checked
         DataGridView3.Columns("fi_id").Visible = v_fi_id.Checked
@@ -38,7 +38,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub fiReseteazaColoane_Click(sender As Object, e As EventArgs)
+    Private Sub fiReseteazaColoane_Click(sender As Object, e As EventArgs) Handles FiReseteazaColoane.Click
 
         pr.tbl_col("fifirma", 120, True)
         pr.tbl_col("fiali", 100, False)
@@ -94,7 +94,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub RaportVectorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RaportSume.Click, RaportActivitati.Click, RaportDeclaratii.Click, RaportRectificative.Click
+    Private Sub RaportVectorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RaportSume.Click, RaportActivitati.Click, RaportDeclaratii.Click, RaportRectificative.Click, RaportVector.Click, RaportAMEF.Click, RaportStare.Click, ActualizareDateFirme.Click
 
         Dim tip As String = ""
 
@@ -116,7 +116,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub AdaugaFirmaToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub AdaugaFirmaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AdaugaFirma.Click
 
         Dim d7 As New Dialog7
         d7.ShowDialog()
@@ -135,19 +135,19 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Export_Click(sender As Object, e As EventArgs)
+    Private Sub Export_Click(sender As Object, e As EventArgs) Handles FiExport.Click
 
         Dialog7.export()
 
     End Sub
 
-    Private Sub Import_Click(sender As Object, e As EventArgs)
+    Private Sub Import_Click(sender As Object, e As EventArgs) Handles FiImport.Click
 
         Dialog7.import()
 
     End Sub
 
-    Private Sub AdaugaSolicitariSPV_Click(sender As Object, e As EventArgs)
+    Private Sub AdaugaSolicitariSPV_Click(sender As Object, e As EventArgs) Handles AdaugaSolicitariSPV.Click
 
         ' myCf = Nothing opens the dialog without a specific company. The per-company item passes
         ' the clicked company instead.
@@ -156,7 +156,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ExportAMEFToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ExportAMEFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportAMEFToolStripMenuItem.Click
 
         Try
             ' The executable is started by its bare name. If it can't be found, the error is
@@ -204,7 +204,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub GenereazaF4109XML_Click(sender As Object, e As EventArgs)
+    Private Sub GenereazaF4109XML_Click(sender As Object, e As EventArgs) Handles GenereazaF4109XML.Click
 
         Dim selected As Boolean = (MessageBox.Show("Ați transmis toate declarațiile A4200?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes)
 
@@ -221,14 +221,14 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub TransmiteEmailSMS_Click(sender As Object, e As EventArgs)
+    Private Sub TransmiteEmailSMS_Click(sender As Object, e As EventArgs) Handles TransmiteEmailSMS.Click
 
         Dim d14 As New Dialog14
         d14.ShowDialog()
 
     End Sub
 
-    Private Sub ModificaFirma_Click(sender As Object, e As EventArgs)
+    Private Sub ModificaFirma_Click(sender As Object, e As EventArgs) Handles ModificaFirma.Click
 
         Dim myDialog7 As New Dialog7 With {.myCf = myClickCf}
         myDialog7.ShowDialog()
@@ -255,7 +255,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub StergeFirma_Click(sender As Object, e As EventArgs)
+    Private Sub StergeFirma_Click(sender As Object, e As EventArgs) Handles StergeFirma.Click
 
         If MessageBox.Show("Șterge firma?", "IxveBex", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
@@ -266,7 +266,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub fiTransmiteEmail_Click(sender As Object, e As EventArgs)
+    Private Sub fiTransmiteEmail_Click(sender As Object, e As EventArgs) Handles fiTransmiteEmail.Click
 
         ' A one-element list limits the e-mail dialog to the clicked company.
         Dim cuis As New List(Of Long)
@@ -276,7 +276,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub AdaugaSolicitareSPVFirma_Click(sender As Object, e As EventArgs)
+    Private Sub AdaugaSolicitareSPVFirma_Click(sender As Object, e As EventArgs) Handles AdaugaSolicitareSPVFirma.Click
 
         Dim myDialog11 As New Dialog11 With {.filters = True, .myCf = myClickCf}
         myDialog11.ShowDialog()
@@ -290,14 +290,14 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub opfv_Click(sender As Object, e As EventArgs)
+    Private Sub opfv_Click(sender As Object, e As EventArgs) Handles fiOP.Click
 
         Dim myDialog9 As New Dialog9 With {.myCf = myClickCf}
         myDialog9.ShowDialog()
 
     End Sub
 
-    Private Sub opcp_Click(sender As Object, e As EventArgs)
+    Private Sub opcp_Click(sender As Object, e As EventArgs) Handles fiOPCP.Click
 
         Dim tipplata As String = sender.Text
 
@@ -347,7 +347,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub GenereazaF4109_Click(sender As Object, e As EventArgs)
+    Private Sub GenereazaF4109_Click(sender As Object, e As EventArgs) Handles GenereazaF4109.Click
 
         pr.formular_a4109(myClickCf, Date.MinValue, 0)
 
@@ -406,7 +406,7 @@ Partial Public Class Form1
 
         End Class
 
-        Private Sub NotifyIcon1_Click(sender As Object, e As EventArgs)
+        Private Sub NotifyIcon1_Click(sender As Object, e As EventArgs) Handles NotifyIcon1.Click
 
             Activate()
 

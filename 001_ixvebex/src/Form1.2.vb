@@ -19,26 +19,26 @@ Partial Public Class Form1
     'Required by the Windows Form Designer
 
     'gettip liste
-    Public pr As New proces
+    Public Shared pr As New proces
     ''' <summary>
     ''' Ne("hide", True) also matches documents with no hide field, so records never marked hidden
     ''' still show.
     ''' </summary>
-    Public myFiltersDe As FilterDefinition(Of proces.oDe) = Builders(Of proces.oDe).Filter.Ne("hide", True)
-    Public myFiltersFa As FilterDefinition(Of proces.oFa) = Builders(Of proces.oFa).Filter.Ne("hide", True)
-    Public myFiltersTr As FilterDefinition(Of proces.oTr) = Builders(Of proces.oTr).Filter.Ne("hide", True)
-    Public myFiltersSp As FilterDefinition(Of proces.oSp) = Builders(Of proces.oSp).Filter.Ne("hide", True)
-    Public myFiltersAc As FilterDefinition(Of proces.oAc) = Builders(Of proces.oAc).Filter.Ne("hide", True)
+    Public Shared myFiltersDe As FilterDefinition(Of proces.oDe) = Builders(Of proces.oDe).Filter.Ne("hide", True)
+    Public Shared myFiltersFa As FilterDefinition(Of proces.oFa) = Builders(Of proces.oFa).Filter.Ne("hide", True)
+    Public Shared myFiltersTr As FilterDefinition(Of proces.oTr) = Builders(Of proces.oTr).Filter.Ne("hide", True)
+    Public Shared myFiltersSp As FilterDefinition(Of proces.oSp) = Builders(Of proces.oSp).Filter.Ne("hide", True)
+    Public Shared myFiltersAc As FilterDefinition(Of proces.oAc) = Builders(Of proces.oAc).Filter.Ne("hide", True)
     ''' <summary>
     ''' Matches every document except one whose _id is -1.
     ''' </summary>
-    Public myFiltersCf As FilterDefinition(Of proces.oCf) = Builders(Of proces.oCf).Filter.Ne("_id", -1L)
+    Public Shared myFiltersCf As FilterDefinition(Of proces.oCf) = Builders(Of proces.oCf).Filter.Ne("_id", -1L)
     ''' <summary>
     ''' Filter.Empty matches every document, so these three lists start unfiltered.
     ''' </summary>
-    Public myFiltersEt As FilterDefinition(Of proces.oEt) = Builders(Of proces.oEt).Filter.Empty
-    Public myFiltersEm As FilterDefinition(Of proces.oEm) = Builders(Of proces.oEm).Filter.Empty
-    Public myFiltersLg As FilterDefinition(Of proces.oLg) = Builders(Of proces.oLg).Filter.Empty
+    Public Shared myFiltersEt As FilterDefinition(Of proces.oEt) = Builders(Of proces.oEt).Filter.Empty
+    Public Shared myFiltersEm As FilterDefinition(Of proces.oEm) = Builders(Of proces.oEm).Filter.Empty
+    Public Shared myFiltersLg As FilterDefinition(Of proces.oLg) = Builders(Of proces.oLg).Filter.Empty
     Public mySortDe As SortDefinition(Of proces.oDe) = Builders(Of proces.oDe).Sort.Descending("_id")
     Public mySortFa As SortDefinition(Of proces.oFa) = Builders(Of proces.oFa).Sort.Descending("_id")
     Public mySortTr As SortDefinition(Of proces.oTr) = Builders(Of proces.oTr).Sort.Descending("_id")
@@ -57,13 +57,13 @@ Partial Public Class Form1
     Private mycell As New Point(-1, -1)
     Private lastcell As New Point(-1, -1)
     Private mspt As New Point
-    Public mytp As Object = ""
-    Public myress As New SortedDictionary(Of String, List(Of Long))
-    Public myfsearch As New Dictionary(Of String, String)
+    Public Shared mytp As Object = ""
+    Public Shared myress As New SortedDictionary(Of String, List(Of Long))
+    Public Shared myfsearch As New Dictionary(Of String, String)
     Public myfsort As New Dictionary(Of String, oFsort)
-    Private ttm As New System.Windows.Forms.Timer
+    Private Shared ttm As New System.Windows.Forms.Timer
     Private drag_ttm As New System.Windows.Forms.Timer
-    Private ttb As String = ""
+    Private Shared ttb As String = ""
     ''' <summary>
     ''' Index 0 is left empty so a month number 1 to 12 indexes its name directly, e.g. numeluni(3)
     ''' is "martie".

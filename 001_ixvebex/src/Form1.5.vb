@@ -1,3 +1,4 @@
+Imports MongoDB.Driver
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 

@@ -24,15 +24,15 @@ Partial Public Class Form1
             DataGridView6.Rows.Clear() ' comisie
         End If
 
-        Dim uColl = db.GetCollection(Of oUp)("up")
+        Dim uColl = pr.db.GetCollection(Of oUp)("up")
         Dim upde = uColl.Find(Builders(Of oUp).Filter.Eq(Function(x) x._id, "de")).FirstOrDefault
         If Not IsNothing(upde) Then
             ' Only fills myInfobox when it is empty, so an existing message is not replaced.
-            If modpasiv = 1 AndAlso myInfobox = "" Then myInfobox = "Comunicarea cu serverul e-Guvernare necesită prezența token-ului fizic."
+            If pr.modpasiv = 1 AndAlso pr.myInfobox = "" Then pr.myInfobox = "Comunicarea cu serverul e-Guvernare necesită prezența token-ului fizic."
             ' A date on or before 1/1/2011 is treated as never updated. If older than an hour, the
             ' label shows relative time, e.g. 3 hours gives s2hms(10800, True); otherwise it shows
             ' the local timestamp.
-            upd.Text = If(upde.data <= #1/1/2011#, "N/A", If(upde.data <= Date.UtcNow.AddHours(-1), "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), upde.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")))
+            upd.Text = If(upde.data <= #1/1/2011#, "N/A", If(upde.data <= Date.UtcNow.AddHours(-1), "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), upde.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")))
             ' upde.data is treated as UTC and converted before comparing with the local
             ' procesStart. It turns orange-red when older than one minute.
             If upde.data.ToLocalTime < procesStart.AddMinutes(-1) Then
@@ -56,28 +56,28 @@ Partial Public Class Form1
             ' A balloon appears only when the box already showed text and that text changes to a
             ' different non-empty text. The first message after startup and clearing the message
             ' do not notify.
-            If ibox.Text <> "" AndAlso ibox.Text <> myInfobox AndAlso myInfobox <> "" Then
+            If ibox.Text <> "" AndAlso ibox.Text <> pr.myInfobox AndAlso pr.myInfobox <> "" Then
                 NotifyIcon1.Visible = True
                 NotifyIcon1.BalloonTipTitle = "BelriLix Declarații"
-                NotifyIcon1.BalloonTipText = myInfobox
+                NotifyIcon1.BalloonTipText = pr.myInfobox
                 NotifyIcon1.ShowBalloonTip(3000)
             End If
-            If ibox.Text <> myInfobox Then
-                ibox.Text = myInfobox
+            If ibox.Text <> pr.myInfobox Then
+                ibox.Text = pr.myInfobox
                 ibox.Links.Clear()
                 ' Every "http" occurrence becomes a link running to the next space or to the end
                 ' of the text. Example: a 20-character address starting at index 5 gives
                 ' Links.Add(5, 20), and the search resumes at index 25.
-                Dim ss As Integer = myInfobox.IndexOf("http")
+                Dim ss As Integer = pr.myInfobox.IndexOf("http")
                 While ss >= 0
-                    Dim se As Integer = myInfobox.IndexOf(" ", ss)
-                    If se = -1 Then se = myInfobox.Length
+                    Dim se As Integer = pr.myInfobox.IndexOf(" ", ss)
+                    If se = -1 Then se = pr.myInfobox.Length
                     se = se - ss
-                    ibox.Links.Add(ss, se).LinkData = myInfobox.Substring(ss, se)
-                    ss = myInfobox.IndexOf("http", ss + se)
+                    ibox.Links.Add(ss, se).LinkData = pr.myInfobox.Substring(ss, se)
+                    ss = pr.myInfobox.IndexOf("http", ss + se)
                 End While
             End If
-            ibox.Visible = myInfobox <> ""
+            ibox.Visible = pr.myInfobox <> ""
         End If
 
         upde = uColl.Find(Builders(Of oUp).Filter.Eq(Function(x) x._id, "fa")).FirstOrDefault
@@ -92,10 +92,10 @@ Partial Public Class Form1
                 Else
                     faupd.ForeColor = SystemColors.ControlText
                 End If
-                faupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
+                faupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
                 ' mySet.efatest marks both the invoice and transport panels yellow with " TEST"
                 ' appended.
-                If mySet.efatest = True Then
+                If pr.mySet.efatest = True Then
                     faupd.Text &= " TEST"
                     Panel3.BackColor = Color.Yellow
                 Else
@@ -133,8 +133,8 @@ Partial Public Class Form1
                 Else
                     trupd.ForeColor = SystemColors.ControlText
                 End If
-                trupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
-                If mySet.efatest = True Then
+                trupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
+                If pr.mySet.efatest = True Then
                     trupd.Text &= " TEST"
                     Panel2.BackColor = Color.Yellow
                 Else
@@ -165,7 +165,7 @@ Partial Public Class Form1
         upde = uColl.Find(Builders(Of oUp).Filter.Eq(Function(x) x._id, "sp")).FirstOrDefault
         If Not IsNothing(upde) Then
             ' Only the in-memory copy is changed; nothing here writes it back to "up".
-            If modpasiv = 1 Then upde.stare_text = "Comunicarea cu serverul ANAF SPV necesită prezența token-ului fizic."
+            If pr.modpasiv = 1 Then upde.stare_text = "Comunicarea cu serverul ANAF SPV necesită prezența token-ului fizic."
             Dim upsv = uColl.Find(Builders(Of oUp).Filter.Eq(Function(x) x._id, "sv")).FirstOrDefault
             If Not IsNothing(upsv) Then
                 ' SPV uses the "sv" record with a 1-hour limit.
@@ -174,7 +174,7 @@ Partial Public Class Form1
                 Else
                     spvupd.ForeColor = SystemColors.ControlText
                 End If
-                spvupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
+                spvupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
             End If
             If spvibox.Text <> "" AndAlso spvibox.Text <> upde.stare_text AndAlso upde.stare_text <> "" Then
                 NotifyIcon1.Visible = True
@@ -193,13 +193,13 @@ Partial Public Class Form1
             Else
                 acupd.ForeColor = SystemColors.ControlText
             End If
-            acupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
+            acupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
         End If
 
         upde = uColl.Find(Builders(Of oUp).Filter.Eq(Function(x) x._id, "cf")).FirstOrDefault
         If Not IsNothing(upde) Then
             Dim ibc01 As String = upde.stare_text
-            fiupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
+            fiupd.Text = If(upde.data > #1/1/2011#, "Actualizat acum " + pr.s2hms(CLng((Date.UtcNow - upde.data).TotalSeconds), True), "N/A")
             ' Firms use a 25-hour limit measured from Now, not procesStart.
             If upde.data.ToLocalTime < Now.AddHours(-25) Then
                 fiupd.ForeColor = Color.OrangeRed
@@ -211,7 +211,7 @@ Partial Public Class Form1
             If ibc01 = "" Then
                 ' Gt("onrcse", "") matches any non-empty string; documents without the field do
                 ' not match.
-                n = CInt(db.GetCollection(Of oCf)("cf").CountDocuments(Builders(Of oCf).Filter.Gt("onrcse", "")))
+                n = CInt(pr.db.GetCollection(Of oCf)("cf").CountDocuments(Builders(Of oCf).Filter.Gt("onrcse", "")))
                 If n > 0 Then ibc01 = "Există probleme semnalate de către ONRC la " & n & " firme (Instrumente > Rapoarte > Stare)"
             End If
             If fiibox.Text <> "" AndAlso fiibox.Text <> ibc01 AndAlso ibc01 <> "" Then
@@ -225,13 +225,13 @@ Partial Public Class Form1
         End If
 
         'show printer queue items
-        Dim prColl = db.GetCollection(Of oPr)("pr")
+        Dim prColl = pr.db.GetCollection(Of oPr)("pr")
         Dim prnr As Integer = 0
         ' When nn is true, the icon counts every print-queue item; otherwise only items whose usn
         ' equals myUsername.
-        Dim nn As Boolean = NNUsername = myUsername AndAlso modpasiv < 2
+        Dim nn As Boolean = pr.NNUsername = pr.myUsername AndAlso pr.modpasiv < 2
         Dim filter As FilterDefinition(Of oPr) = Builders(Of oPr).Filter.Empty
-        If Not nn Then filter = Builders(Of oPr).Filter.Eq("usn", myUsername)
+        If Not nn Then filter = Builders(Of oPr).Filter.Eq("usn", pr.myUsername)
         prnr = CInt(prColl.CountDocuments(filter))
         If prnr > 0 Then
             ' Any item with a non-empty stare_text switches the icon to the error image.
@@ -255,8 +255,8 @@ Partial Public Class Form1
         If DotNetBarTabcontrol1.SelectedIndex = 0 Or all Then 'Declaratii
             ' While MenuDecl is visible, the grid is left as it is.
             If tabde.Enabled = True AndAlso Not MenuDecl.Visible Then
-                Dim dez1 = db.GetCollection(Of oDe)("de")
-                Dim c01 = dez1.Find(myFiltersDe).Sort(mySortDe).Limit(myLimit).ToList()
+                Dim dez1 = pr.db.GetCollection(Of oDe)("de")
+                Dim c01 = dez1.Find(myFiltersDe).Sort(mySortDe).Limit(pr.myLimit).ToList()
                 n = 0
                 For Each c In c01
                     ' Rows are reused in place rather than rebuilt: a row is appended only when
@@ -284,7 +284,7 @@ Partial Public Class Form1
                     If c.recip_data > #1/1/2011# Then e01 = DateExtensions.toRomanianTime(c.recip_data).ToString("yyyy-MM-dd")
                     DataGridView1.Rows(n).Cells("derecip_data").Value = e01
                     e01 = ""
-                    If c.email_de_id <> Object0 Then e01 = "●"
+                    If c.email_de_id <> pr.Object0 Then e01 = "●"
                     Dim f0 As Object = Nothing
                     Select Case c.email_de_stare
                         Case 1 : f0 = Color.OrangeRed
@@ -308,13 +308,13 @@ Partial Public Class Form1
                         Case 2 : f0 = Color.ForestGreen
                     End Select
                     DataGridView1.Rows(n).Cells("deplati").Style.ForeColor = f0
-                    DataGridView1.Rows(n).Cells("deplati").Value = plsymbol_de(c)
+                    DataGridView1.Rows(n).Cells("deplati").Value = pr.plsymbol_de(c)
 
                     If c.stare_tip = 0 Or c.stare_tip = 2 Or c.stare_tip = 3 Or c.stare_tip = 4 Or c.stare_tip = 5 Then
                         ' The countdown suffix is the seconds from now until time_start, e.g. 90
                         ' seconds ahead gives s2hms(90, False). It is skipped when the text
                         ' already contains "a început".
-                        If Not IsNothing(c.time_start) AndAlso Not rezz.Contains("a început") Then DataGridView1.Rows(n).Cells("destare_text").Value &= " în " & s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
+                        If Not IsNothing(c.time_start) AndAlso Not rezz.Contains("a început") Then DataGridView1.Rows(n).Cells("destare_text").Value &= " în " & pr.s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
                     End If
 
                     DataGridView1.Rows(n).Cells("deusn").Value = c.usn
@@ -352,8 +352,8 @@ Partial Public Class Form1
 
         If DotNetBarTabcontrol1.SelectedIndex = 1 Or all Then 'Facturi
             If tabfa.Enabled = True AndAlso Not MenuFact.Visible Then
-                Dim fa0 = db.GetCollection(Of oFa)("fa")
-                Dim fd0 = fa0.Find(myFiltersFa).Sort(mySortFa).Limit(myLimit).ToList()
+                Dim fa0 = pr.db.GetCollection(Of oFa)("fa")
+                Dim fd0 = fa0.Find(myFiltersFa).Sort(mySortFa).Limit(pr.myLimit).ToList()
                 n = 0
                 For Each c In fd0
                     If n >= DataGridView4.Rows.Count Then DataGridView4.Rows.Add()
@@ -401,7 +401,7 @@ Partial Public Class Form1
                     If c.recip_data > #1/1/2011# Then e01 = DateExtensions.toRomanianTime(c.recip_data).ToString("yyyy-MM-dd")
                     DataGridView4.Rows(n).Cells("farecip_data").Value = e01
                     e01 = ""
-                    If c.email_fa_id <> Object0 Then e01 = "●"
+                    If c.email_fa_id <> pr.Object0 Then e01 = "●"
                     Dim f0 As Object = Nothing
                     Select Case c.email_fa_stare
                         Case 1 : f0 = Color.OrangeRed
@@ -419,7 +419,7 @@ Partial Public Class Form1
                         DataGridView4.Rows(n).Cells("fastare_text").Value = rezz
                         ' The countdown applies to states 0, 2, 3, 4 and 5.
                         If c.stare_tip = 0 Or c.stare_tip = 2 Or c.stare_tip = 3 Or c.stare_tip = 4 Or c.stare_tip = 5 Then
-                            If Not IsNothing(c.time_start) Then DataGridView4.Rows(n).Cells("fastare_text").Value &= " în " & s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
+                            If Not IsNothing(c.time_start) Then DataGridView4.Rows(n).Cells("fastare_text").Value &= " în " & pr.s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
                         End If
                         DataGridView4.Rows(n).DefaultCellStyle.BackColor = tabelrowcolor(c.stare_tip, c.hide, c.nou)
                     End If
@@ -442,8 +442,8 @@ Partial Public Class Form1
 
         If DotNetBarTabcontrol1.SelectedIndex = 2 Or all Then 'Transporturi
             If tabtr.Enabled = True AndAlso Not MenuTran.Visible Then
-                Dim trn = db.GetCollection(Of oTr)("tr")
-                Dim tdoc = trn.Find(myFiltersTr).Sort(mySortTr).Limit(myLimit).ToList()
+                Dim trn = pr.db.GetCollection(Of oTr)("tr")
+                Dim tdoc = trn.Find(myFiltersTr).Sort(mySortTr).Limit(pr.myLimit).ToList()
                 n = 0
                 For Each c In tdoc
                     If n >= DataGridView5.Rows.Count Then DataGridView5.Rows.Add()
@@ -457,7 +457,7 @@ Partial Public Class Form1
                     DataGridView5.Rows(n).Cells("trfirma_t").Value = c.firma_t
                     e01 = CStr(c.tr_tipop)
                     ' Falls back to the numeric code as text when tran_tipop has no entry.
-                    If tran_tipop.ContainsKey(c.tr_tipop) Then e01 = tran_tipop(c.tr_tipop)
+                    If pr.tran_tipop.ContainsKey(c.tr_tipop) Then e01 = pr.tran_tipop(c.tr_tipop)
                     DataGridView5.Rows(n).Cells("trtr_tipop").Value = e01
                     DataGridView5.Rows(n).Cells("trvehicul").Value = c.vehicul
                     DataGridView5.Rows(n).Cells("trtr_data").Value = DateExtensions.toRomanianTime(c.tr_data).ToString("yyyy-MM-dd")
@@ -469,7 +469,7 @@ Partial Public Class Form1
                     DataGridView5.Rows(n).Cells("trrecip_id").Value = If(CStr(c.recip_id), "")
                     DataGridView5.Rows(n).Cells("trrecip_data").Value = DateExtensions.toRomanianTime(c.recip_data).ToString("yyyy-MM-dd")
                     e01 = ""
-                    If c.email_tr_id <> Object0 Then e01 = "●"
+                    If c.email_tr_id <> pr.Object0 Then e01 = "●"
                     Dim f0 As Object = Nothing
                     Select Case c.email_tr_stare
                         Case 1 : f0 = Color.OrangeRed
@@ -486,7 +486,7 @@ Partial Public Class Form1
                         DataGridView5.Rows(n).Cells("trstare_text").Value = rezz
                         ' Unlike declarations and invoices, state 2 gets no countdown here.
                         If c.stare_tip = 0 Or c.stare_tip = 3 Or c.stare_tip = 4 Or c.stare_tip = 5 Then
-                            If Not IsNothing(c.time_start) Then DataGridView5.Rows(n).Cells("trstare_text").Value &= " în " & s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
+                            If Not IsNothing(c.time_start) Then DataGridView5.Rows(n).Cells("trstare_text").Value &= " în " & pr.s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
                         End If
                         DataGridView5.Rows(n).DefaultCellStyle.BackColor = tabelrowcolor(c.stare_tip, c.hide, c.nou)
                     End If
@@ -509,8 +509,8 @@ Partial Public Class Form1
 
         If DotNetBarTabcontrol1.SelectedIndex = 3 Or all Then 'Spv
             If tabsp.Enabled = True AndAlso Not MenuSpv.Visible Then
-                Dim spv = db.GetCollection(Of oSp)("sp")
-                Dim fd1 = spv.Find(myFiltersSp).Sort(mySortSp).Limit(myLimit).ToList()
+                Dim spv = pr.db.GetCollection(Of oSp)("sp")
+                Dim fd1 = spv.Find(myFiltersSp).Sort(mySortSp).Limit(pr.myLimit).ToList()
                 n = 0
                 For Each c In fd1
                     If n >= DataGridView2.Rows.Count Then DataGridView2.Rows.Add()
@@ -536,13 +536,13 @@ Partial Public Class Form1
                     ' paused override.
                     Select Case c.stare_tip
                         Case 0, 3, 5
-                            If Not IsNothing(c.time_start) Then DataGridView2.Rows(n).Cells("spstare_text").Value &= " în " & s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
+                            If Not IsNothing(c.time_start) Then DataGridView2.Rows(n).Cells("spstare_text").Value &= " în " & pr.s2hms(CLng((c.time_start - Date.UtcNow).TotalSeconds), False)
                     End Select
                     DataGridView2.Rows(n).Cells("spanafId").Value = c.anafId 'IdSPV
                     DataGridView2.Rows(n).Cells("spsolicitare").Value = c.solicitare
                     DataGridView2.Rows(n).Cells("spintrebare").Value = c.intrebare
                     e01 = ""
-                    If c.email_sp_id <> Object0 Then e01 = "●"
+                    If c.email_sp_id <> pr.Object0 Then e01 = "●"
                     Dim f0 As Object = Nothing
                     Select Case c.email_sp_stare
                         Case 1 : f0 = Color.OrangeRed
@@ -562,7 +562,7 @@ Partial Public Class Form1
                         Case 2 : f0 = Color.ForestGreen
                     End Select
                     DataGridView2.Rows(n).Cells("spplati").Style.ForeColor = f0
-                    DataGridView2.Rows(n).Cells("spplati").Value = plsymbol_sp(c)
+                    DataGridView2.Rows(n).Cells("spplati").Value = pr.plsymbol_sp(c)
                     DataGridView2.Rows(n).Cells("spusn").Value = c.usn
                     DataGridView2.Rows(n).DefaultCellStyle.BackColor = tabelrowcolor(c.stare_tip, c.hide, c.nou)
                     DataGridView2.Rows(n).DefaultCellStyle.ForeColor = tabelrowfore(c.hide)
@@ -579,8 +579,8 @@ Partial Public Class Form1
 
         If DotNetBarTabcontrol1.SelectedIndex = 4 Or all Then 'comisie
             If tabac.Enabled = True AndAlso Not MenuAc.Visible Then
-                Dim ac3 = db.GetCollection(Of oAc)("ac")
-                Dim fd1 = ac3.Find(myFiltersAc).Sort(mySortAc).Limit(myLimit).ToList()
+                Dim ac3 = pr.db.GetCollection(Of oAc)("ac")
+                Dim fd1 = ac3.Find(myFiltersAc).Sort(mySortAc).Limit(pr.myLimit).ToList()
                 n = 0
                 For Each c In fd1
                     If n >= DataGridView6.Rows.Count Then DataGridView6.Rows.Add()
@@ -600,7 +600,7 @@ Partial Public Class Form1
 
                     DataGridView6.Rows(n).Cells("acfurnizor").Value = c.furnizor
                     e01 = ""
-                    If c.email_ac_id <> Object0 Then e01 = "●"
+                    If c.email_ac_id <> pr.Object0 Then e01 = "●"
                     Dim f0 As Object = Nothing
                     Select Case c.email_ac_stare
                         Case 1 : f0 = Color.OrangeRed
@@ -624,7 +624,7 @@ Partial Public Class Form1
 
         If DotNetBarTabcontrol1.SelectedIndex = 5 Or all Then 'Firme / Cereri Cui
             If tabcf.Enabled = True AndAlso Not (MenuFirme.Visible) Then
-                Dim cf01 = db.GetCollection(Of oCf)("cf")
+                Dim cf01 = pr.db.GetCollection(Of oCf)("cf")
                 ' No Limit here: every firm matching myFiltersCf is loaded.
                 Dim fd0 = cf01.Find(myFiltersCf).Sort(mySortCf).ToList()
                 ' "yyyy.MM" is fixed-width and zero-padded, so the plain string comparisons below

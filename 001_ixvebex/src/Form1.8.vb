@@ -48,12 +48,12 @@ Partial Public Class Form1
                     ' For the company columns, column 0 must hold the numeric company id.
                     ' Long.Parse throws on anything else.
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     ' This exit comes before lastcell is updated, so while the mouse stays on this
                     ' cell the lookup repeats on every move and the previous tooltip stays. The
                     ' same holds for every early Exit Sub below.
                     If IsNothing(fir) Then Exit Sub
-                    Dim ov As New obligsVector(db, fir, Nothing)
+                    Dim ov As New obligsVector(pr.db, fir, Nothing)
                     t = "Termen " & ov.myluan & Environment.NewLine & "Vector "
                     ' The vector is complete only when ov says so. The list below shows which
                     ' obligations are met.
@@ -117,7 +117,7 @@ Partial Public Class Form1
                 ElseIf n = "fiprts" Then
                     t = ""
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     If fir.prts.Count = 0 Then
                         t = "Nu se tipăresc automat fișiere"
@@ -131,7 +131,7 @@ Partial Public Class Form1
                 ElseIf n = "fiemls" Then
                     t = ""
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     If fir.emls.Count = 0 Then
                         t = "Nu se trimit automat fișiere pe email"
@@ -148,7 +148,7 @@ Partial Public Class Form1
                     ' padded, so string order matches calendar order.
                     Dim luna As String = Date.Now.ToString("yyyy.MM")
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     For Each ab In fir.abos
                         t &= ab.Value.nume
@@ -170,7 +170,7 @@ Partial Public Class Form1
                     t = ""
                     Dim luna As String = Date.Now.ToString("yyyy.MM")
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     For Each ab In fir.abos
                         For Each ac In ab.Value.acts
@@ -192,14 +192,14 @@ Partial Public Class Form1
                 ElseIf n = "fispv" Then
                     t = ""
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     ' Stored times are converted to local time before formatting.
                     t = "Lista mesaje SPV actualizată la " & fir.spv_ult.ToLocalTime.ToString("dd.MM.yyyy HH:mm") & Environment.NewLine & "Ultima încercare de actualizare la " & fir.spv_try.ToLocalTime.ToString("dd.MM.yyyy HH:mm")
                 ElseIf n = "fiefa" Then
                     t = ""
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     t = "Lista e-Factura actualizată la " & fir.efa_ult.ToLocalTime.ToString("dd.MM.yyyy HH:mm") & Environment.NewLine &
                         "Ultima încercare de actualizare la " & fir.efa_try.ToLocalTime.ToString("dd.MM.yyyy HH:mm") & Environment.NewLine &
@@ -207,7 +207,7 @@ Partial Public Class Form1
                 ElseIf n = "fietr" Then
                     t = ""
                     Dim cui As Long = Long.Parse(sender.Rows(e.RowIndex).Cells(0).Value.ToString)
-                    Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
+                    Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", cui)).FirstOrDefault
                     If IsNothing(fir) Then Exit Sub
                     t = "Lista e-Transport actualizată la " & fir.etr_ult.ToLocalTime.ToString("dd.MM.yyyy HH:mm") & Environment.NewLine & "Ultima încercare de actualizare la " & fir.etr_try.ToLocalTime.ToString("dd.MM.yyyy HH:mm")
 
@@ -215,12 +215,12 @@ Partial Public Class Form1
                     t = ""
                     ' For the document grids, column 0 must hold a 24-digit hex ObjectId. New
                     ' ObjectId throws otherwise.
-                    Dim de As oDe = db.GetCollection(Of oDe)("de").Find(Builders(Of oDe).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    Dim de As oDe = pr.db.GetCollection(Of oDe)("de").Find(Builders(Of oDe).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
                     ' When an email record is linked, its stored state is shown. Otherwise every
                     ' condition that blocks sending is listed, and all of them are checked rather
                     ' than stopping at the first.
-                    If de.email_de_id <> Object0 Then
-                        Dim em As oEt = db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", de.email_de_id)).FirstOrDefault
+                    If de.email_de_id <> pr.Object0 Then
+                        Dim em As oEt = pr.db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", de.email_de_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                         End If
@@ -229,7 +229,7 @@ Partial Public Class Form1
                         Dim flg As Boolean = False
                         ' Checks whether a message template of this category exists in the
                         ' settings.
-                        For Each msg In mySet.htmsg
+                        For Each msg In pr.mySet.htmsg
                             If msg.Value.cat = "Email declarații" Then flg = True
                         Next
                         If Not flg Then t &= "- Nu este definit un model ""Email declarații"" în Setări > Mesaje" & Environment.NewLine
@@ -245,10 +245,10 @@ Partial Public Class Form1
                         End If
                         ' Either a PDF or a receipt file is enough. The reason is added only when
                         ' both are missing.
-                        If de.file_PDF = Object0 AndAlso de.file_recip = Object0 Then
+                        If de.file_PDF = pr.Object0 AndAlso de.file_recip = pr.Object0 Then
                             t &= "- Nu există fișierul PDF" & Environment.NewLine
                         End If
-                        Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", de.cui)).FirstOrDefault
+                        Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", de.cui)).FirstOrDefault
                         If Not IsNothing(fir) Then
                             ' Either file option being selected is enough.
                             If Not (fir.emls.Contains("DECLARATIE") Or fir.emls.Contains("RECIPISA")) Then
@@ -270,7 +270,7 @@ Partial Public Class Form1
                             t = "Ar trebui să fie trimis prin email în scurt timp." & Environment.NewLine
                             ' The "up" document with id "em" holds the time of the last update
                             ' run.
-                            Dim up As oUp = db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
+                            Dim up As oUp = pr.db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
                             If Not IsNothing(up) Then
                                 t &= "Ultima actualizare a fost la " & up.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                             End If
@@ -279,16 +279,16 @@ Partial Public Class Form1
 
                 ElseIf n = "faemail_fa_stare" Then
                     t = ""
-                    Dim fa As oFa = db.GetCollection(Of oFa)("fa").Find(Builders(Of oFa).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
-                    If fa.email_fa_id <> Object0 Then
-                        Dim em As oEt = db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", fa.email_fa_id)).FirstOrDefault
+                    Dim fa As oFa = pr.db.GetCollection(Of oFa)("fa").Find(Builders(Of oFa).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    If fa.email_fa_id <> pr.Object0 Then
+                        Dim em As oEt = pr.db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", fa.email_fa_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                         End If
                     Else
                         t = ""
                         Dim flg As Boolean = False
-                        For Each msg In mySet.htmsg
+                        For Each msg In pr.mySet.htmsg
                             If msg.Value.cat = "Email facturi" Then flg = True
                         Next
                         If Not flg Then t &= "- Nu este definit un model ""Email facturi"" în Setări > Mesaje" & Environment.NewLine
@@ -298,10 +298,10 @@ Partial Public Class Form1
                         If Not (fa.stare_tip = 20 Or fa.stare_tip = 21 Or fa.stare_tip = 22) Then
                             t &= "- Nu s-a primit răspuns" & Environment.NewLine
                         End If
-                        If fa.file_XML = Object0 Then
+                        If fa.file_XML = pr.Object0 Then
                             t &= "- Nu există fișierul XML" & Environment.NewLine
                         End If
-                        Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", fa.cui)).FirstOrDefault
+                        Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", fa.cui)).FirstOrDefault
                         If Not IsNothing(fir) Then
                             Dim email As String = ""
                             ' When the company has contracts, the recipient comes from the first
@@ -352,7 +352,7 @@ Partial Public Class Form1
                             t = "Nu a fost trimis prin email deoarece:" & Environment.NewLine & t
                         Else
                             t = "Ar trebui să fie trimis prin email în scurt timp." & Environment.NewLine
-                            Dim up As oUp = db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
+                            Dim up As oUp = pr.db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
                             If Not IsNothing(up) Then
                                 t &= "Ultima actualizare a fost la " & up.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                             End If
@@ -361,16 +361,16 @@ Partial Public Class Form1
 
                 ElseIf n = "tremail_tr_stare" Then
                     t = ""
-                    Dim tr As oTr = db.GetCollection(Of oTr)("tr").Find(Builders(Of oTr).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
-                    If tr.email_tr_id <> Object0 Then
-                        Dim em As oEt = db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", tr.email_tr_id)).FirstOrDefault
+                    Dim tr As oTr = pr.db.GetCollection(Of oTr)("tr").Find(Builders(Of oTr).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    If tr.email_tr_id <> pr.Object0 Then
+                        Dim em As oEt = pr.db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", tr.email_tr_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                         End If
                     Else
                         t = ""
                         Dim flg As Boolean = False
-                        For Each msg In mySet.htmsg
+                        For Each msg In pr.mySet.htmsg
                             If msg.Value.cat = "Email transporturi" Then flg = True
                         Next
                         If Not flg Then t &= "- Nu este definit un model ""Email transporturi"" în Setări > Mesaje" & Environment.NewLine
@@ -380,10 +380,10 @@ Partial Public Class Form1
                         If Not (tr.stare_tip = 20 Or tr.stare_tip = 21 Or tr.stare_tip = 22) Then
                             t &= "- Nu s-a primit răspuns" & Environment.NewLine
                         End If
-                        If tr.file_XML = Object0 Then
+                        If tr.file_XML = pr.Object0 Then
                             t &= "- Nu există fișierul XML" & Environment.NewLine
                         End If
-                        Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", tr.cui)).FirstOrDefault
+                        Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", tr.cui)).FirstOrDefault
                         If Not IsNothing(fir) Then
                             If Not fir.emls.Contains("TRANSPORTURI") Then
                                 t &= "- Nu este selectată opțiunea TRANSPORTURI în Modifică firma > Fișiere" & Environment.NewLine
@@ -398,7 +398,7 @@ Partial Public Class Form1
                             t = "Nu a fost trimis prin email deoarece:" & Environment.NewLine & t
                         Else
                             t = "Ar trebui să fie trimis prin email în scurt timp." & Environment.NewLine
-                            Dim up As oUp = db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
+                            Dim up As oUp = pr.db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
                             If Not IsNothing(up) Then
                                 t &= "Ultima actualizare a fost la " & up.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                             End If
@@ -407,16 +407,16 @@ Partial Public Class Form1
 
                 ElseIf n = "spemail_sp_stare" Then
                     t = ""
-                    Dim sp As oSp = db.GetCollection(Of oSp)("sp").Find(Builders(Of oSp).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
-                    If sp.email_sp_id <> Object0 Then
-                        Dim em As oEt = db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", sp.email_sp_id)).FirstOrDefault
+                    Dim sp As oSp = pr.db.GetCollection(Of oSp)("sp").Find(Builders(Of oSp).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    If sp.email_sp_id <> pr.Object0 Then
+                        Dim em As oEt = pr.db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", sp.email_sp_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                         End If
                     Else
                         t = ""
                         Dim flg As Boolean = False
-                        For Each msg In mySet.htmsg
+                        For Each msg In pr.mySet.htmsg
                             If msg.Value.cat = "Email spv" Then flg = True
                         Next
                         If Not flg Then t &= "- Nu este definit un model Email spv în Setări > Mesaje" & Environment.NewLine
@@ -426,10 +426,10 @@ Partial Public Class Form1
                         If Not (sp.stare_tip = 20) Then
                             t &= "- Nu s-a primit răspuns ok" & Environment.NewLine
                         End If
-                        If sp.file_PDF = Object0 Then
+                        If sp.file_PDF = pr.Object0 Then
                             t &= "- Nu există fișierul PDF" & Environment.NewLine
                         End If
-                        Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", sp.cui)).FirstOrDefault
+                        Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", sp.cui)).FirstOrDefault
                         If Not IsNothing(fir) Then
                             ' The message type itself is the key for both the file option and the
                             ' per-file address.
@@ -446,7 +446,7 @@ Partial Public Class Form1
                             t = "Nu a fost trimis prin email deoarece:" & Environment.NewLine & t
                         Else
                             t = "Ar trebui să fie trimis prin email în scurt timp." & Environment.NewLine
-                            Dim up As oUp = db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
+                            Dim up As oUp = pr.db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
                             If Not IsNothing(up) Then
                                 t &= "Ultima actualizare a fost la " & up.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                             End If
@@ -455,9 +455,9 @@ Partial Public Class Form1
 
                 ElseIf n = "acemail_ac_stare" Then
                     t = ""
-                    Dim ac As oAc = db.GetCollection(Of oAc)("ac").Find(Builders(Of oAc).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
-                    If ac.email_ac_id <> Object0 Then
-                        Dim em As oEt = db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", ac.email_ac_id)).FirstOrDefault
+                    Dim ac As oAc = pr.db.GetCollection(Of oAc)("ac").Find(Builders(Of oAc).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    If ac.email_ac_id <> pr.Object0 Then
+                        Dim em As oEt = pr.db.GetCollection(Of oEt)("et").Find(Builders(Of oEt).Filter.Eq("_id", ac.email_ac_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                         End If
@@ -466,7 +466,7 @@ Partial Public Class Form1
                         ' When notif is off, this is the only reason listed.
                         If ac.notif Then
                             Dim email As String = ""
-                            Dim fir As oCf = db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", ac.cui)).FirstOrDefault
+                            Dim fir As oCf = pr.db.GetCollection(Of oCf)("cf").Find(Builders(Of oCf).Filter.Eq("_id", ac.cui)).FirstOrDefault
                             If Not IsNothing(fir) Then
                                 email = fir.email
                             End If
@@ -475,7 +475,7 @@ Partial Public Class Form1
                             Select Case ac.stare_tip
                                 Case 0, 1, 2
                                     Dim flg As Boolean = False
-                                    For Each msg In mySet.htmsg
+                                    For Each msg In pr.mySet.htmsg
                                         If msg.Value.cat = "Email reamintiri" Then flg = True
                                     Next
                                     If Not flg Then t &= "- Nu este definit un model Email reamintiri în Setări > Mesaje" & Environment.NewLine
@@ -493,7 +493,7 @@ Partial Public Class Form1
                                     End If
                                 Case 20, 21, 22
                                     Dim flg As Boolean = False
-                                    For Each msg In mySet.htmsg
+                                    For Each msg In pr.mySet.htmsg
                                         If msg.Value.cat = "Email solicitări" Then flg = True
                                     Next
                                     If Not flg Then t &= "- Nu este definit un model Email solicitări în Setări > Mesaje" & Environment.NewLine
@@ -516,7 +516,7 @@ Partial Public Class Form1
                             t = "Nu a fost trimis prin email deoarece:" & Environment.NewLine & t
                         Else
                             t = "Ar trebui să fie trimis prin email în scurt timp." & Environment.NewLine
-                            Dim up As oUp = db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
+                            Dim up As oUp = pr.db.GetCollection(Of oUp)("up").Find(Builders(Of oUp).Filter.Eq("_id", "em")).FirstOrDefault
                             If Not IsNothing(up) Then
                                 t &= "Ultima actualizare a fost la " & up.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss")
                             End If
@@ -532,10 +532,10 @@ Partial Public Class Form1
                         t = "Solicitat rambursarea soldului sumei negative de TVA"
                     Else
                         t = ""
-                        Dim de As oDe = db.GetCollection(Of oDe)("de").Find(Builders(Of oDe).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                        Dim de As oDe = pr.db.GetCollection(Of oDe)("de").Find(Builders(Of oDe).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
                         If IsNothing(de) Then Exit Sub
-                        Dim et As IMongoCollection(Of oEt) = db.GetCollection(Of oEt)("et")
-                        If de.email_pl_id <> Object0 Then
+                        Dim et As IMongoCollection(Of oEt) = pr.db.GetCollection(Of oEt)("et")
+                        If de.email_pl_id <> pr.Object0 Then
                             Dim em As oEt = et.Find(Builders(Of oEt).Filter.Eq("_id", de.email_pl_id)).FirstOrDefault
                             If Not IsNothing(em) Then
                                 ' The trailing space keeps the email and SMS parts apart when both
@@ -543,7 +543,7 @@ Partial Public Class Form1
                                 t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss") & " "
                             End If
                         End If
-                        If de.sms_pl_id <> Object0 Then
+                        If de.sms_pl_id <> pr.Object0 Then
                             Dim em As oEt = et.Find(Builders(Of oEt).Filter.Eq("_id", de.sms_pl_id)).FirstOrDefault
                             If Not IsNothing(em) Then
                                 t &= "SMS " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss") & " "
@@ -564,16 +564,16 @@ Partial Public Class Form1
                     ' Unlike "deplati", an empty "spplati" cell does not enter this branch and is
                     ' left empty.
                     t = ""
-                    Dim sp As oSp = db.GetCollection(Of oSp)("sp").Find(Builders(Of oSp).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
+                    Dim sp As oSp = pr.db.GetCollection(Of oSp)("sp").Find(Builders(Of oSp).Filter.Eq("_id", New ObjectId(sender.Rows(e.RowIndex).Cells(0).Value.ToString))).FirstOrDefault
                     If IsNothing(sp) Then Exit Sub
-                    Dim et As IMongoCollection(Of oEt) = db.GetCollection(Of oEt)("et")
-                    If sp.email_pl_id <> Object0 Then
+                    Dim et As IMongoCollection(Of oEt) = pr.db.GetCollection(Of oEt)("et")
+                    If sp.email_pl_id <> pr.Object0 Then
                         Dim em As oEt = et.Find(Builders(Of oEt).Filter.Eq("_id", sp.email_pl_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "Email " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss") & " "
                         End If
                     End If
-                    If sp.sms_pl_id <> Object0 Then
+                    If sp.sms_pl_id <> pr.Object0 Then
                         Dim em As oEt = et.Find(Builders(Of oEt).Filter.Eq("_id", sp.sms_pl_id)).FirstOrDefault
                         If Not IsNothing(em) Then
                             t &= "SMS " & em.stare_text & " la " & em.data.ToLocalTime.ToString("dd.MM.yyyy HH:mm:ss") & " "

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Bson
 Imports MongoDB.Driver
 Imports System.Math
@@ -208,11 +209,11 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub fsearch_GotFocus(sender As Object, e As System.EventArgs) Handles defsearch.GotFocus, fafsearch.GotFocus, trfsearch.GotFocus, spfsearch.GotFocus, acfsearch.GotFocus
+    Private Sub fsearch_GotFocus(sender As Object, e As System.EventArgs) Handles defsearch.GotFocus, fafsearch.GotFocus, trfsearch.GotFocus, spfsearch.GotFocus, acfsearch.GotFocus, fifsearch.GotFocus
         If sender.Text = "Caută..." Then sender.Text = ""
     End Sub
 
-    Private Sub fsearch_LostFocus(sender As Object, e As System.EventArgs) Handles defsearch.LostFocus, fafsearch.LostFocus, trfsearch.LostFocus, spfsearch.LostFocus, acfsearch.LostFocus
+    Private Sub fsearch_LostFocus(sender As Object, e As System.EventArgs) Handles defsearch.LostFocus, fafsearch.LostFocus, trfsearch.LostFocus, spfsearch.LostFocus, acfsearch.LostFocus, fifsearch.LostFocus
         If sender.Text = "" Then
             sender.Text = "Caută..."
             sender.SelectAll()
@@ -223,7 +224,7 @@ Partial Public Class Form1
         fsearch_TextChanged(sender, EventArgs.Empty)
     End Sub
 
-    Private Sub fsearch_TextChanged(sender As Object, e As System.EventArgs) Handles defsearch.TextChanged, fafsearch.TextChanged, trfsearch.TextChanged, spfsearch.TextChanged, acfsearch.TextChanged
+    Private Sub fsearch_TextChanged(sender As Object, e As System.EventArgs) Handles defsearch.TextChanged, fafsearch.TextChanged, trfsearch.TextChanged, spfsearch.TextChanged, acfsearch.TextChanged, fifsearch.TextChanged
         ' defss is the fallback for defsearch and any name not listed.
         Dim fss As PictureBox = defss
         Select Case sender.Name
@@ -312,7 +313,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Cauta_Click(sender As Object, e As EventArgs) Handles FaCauta.Click, TrCauta.Click, AcCauta.Click
+    Private Sub Cauta_Click(sender As Object, e As EventArgs) Handles FaCauta.Click, TrCauta.Click, AcCauta.Click, SpvCauta.Click, FirmeCauta.Click, DeclCauta.Click
         Dim tbs = defsearch
         Dim gv = DataGridView1
         Select Case sender.Name

@@ -1,3 +1,5 @@
+Imports Drawing = System.Drawing
+Imports Xml = System.Xml
 Imports ixvebex.proces
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Bson
 Imports MongoDB.Driver
 Imports BetterFolderBrowserNS
@@ -172,7 +173,7 @@ Partial Public Class proces
                             sap.SetVisibleSignature(New Rectangle(500, 775, 600, 675), 1, "Signature1")
                             sap.Reason = "Depunere declaratie"
                             sap.Acro6Layers = False
-                            sap.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.DESCRIPTION
+                            sap.Render = PdfSignatureAppearance.SignatureRender.Description
                             ' Detached CMS signature with no CRL, OCSP or timestamp. An estimated
                             ' size of 0 lets iText reserve its default space.
                             MakeSignature.SignDetached(sap, mytk.externalSignature, mytk.chain, Nothing, Nothing, Nothing, 0, CryptoStandard.CMS)

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports MongoDB.Bson
 Partial Public Class proces
     Public ROtime As TimeZoneInfo

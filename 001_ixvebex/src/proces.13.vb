@@ -1,3 +1,5 @@
+Imports AlgorithmIdentifier = Org.BouncyCastle.Asn1.X509.AlgorithmIdentifier
+Imports IO = System.IO
 Imports System.IO
 Imports System.Net
 Imports MongoDB.Bson

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports ixvebex.Extensions
 Imports MongoDB.Driver
 Imports ixvebex.belrilix

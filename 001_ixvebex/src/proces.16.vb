@@ -1,3 +1,5 @@
+Imports IO = System.IO
+Imports Xml = System.Xml
 Imports MongoDB.Driver
 Imports MongoDB.Bson
 Imports iTextSharp.text

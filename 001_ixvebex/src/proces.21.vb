@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports ixvebex.proces
 Imports System.IO.Compression
 Imports MimeKit

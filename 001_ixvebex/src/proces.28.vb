@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports ixvebex.Form1
 Imports BetterFolderBrowserNS
 Imports System.IO

@@ -81,7 +81,7 @@ Partial Public Class proces
                                                 End If
                                             End If
                                             signatureAppearance.Acro6Layers = False
-                                            signatureAppearance.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.DESCRIPTION
+                                            signatureAppearance.Render = PdfSignatureAppearance.SignatureRender.Description
                                             ' No CRL, OCSP or timestamp client is passed. A size
                                             ' estimate of 0 lets iTextSharp choose the reserved
                                             ' space. CMS is used rather than CAdES.
@@ -411,7 +411,7 @@ Partial Public Class proces
                                         client.Timeout = 60000
                                         ' Auto lets MailKit choose SSL or STARTTLS from the port
                                         ' and the server's capabilities.
-                                        client.Connect(mySet.users(oexpe).smtp, mySet.users(oexpe).smtpport, MailKit.Security.SecureSocketOptions.Auto)
+                                        client.Connect(mySet.users(oexpe).smtp, CInt(mySet.users(oexpe).smtpport), MailKit.Security.SecureSocketOptions.Auto)
                                         ' Without auth, the message is sent unauthenticated; uname
                                         ' falls back to the sender address when no separate login
                                         ' is set.

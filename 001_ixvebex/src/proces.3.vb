@@ -400,15 +400,15 @@ Partial Public Class proces
         ' loop, rather than during enumeration.
         Dim lr As New List(Of String)
         Dim update_mySet As Boolean = False
-        For Each tk In mySet.tokens
-            If tk.Value.expira < DateTime.UtcNow.AddDays(-3) Then
-                lr.Add(tk.Key)
+        For Each tok In mySet.tokens
+            If tok.Value.expira < DateTime.UtcNow.AddDays(-3) Then
+                lr.Add(tok.Key)
             End If
         Next
         If lr.Count > 0 Then
             update_mySet = True
-            For Each tk In lr
-                mySet.tokens.Remove(tk)
+            For Each tok In lr
+                mySet.tokens.Remove(tok)
             Next
         End If
         ' Every loaded certificate gets a titulari entry, so later lookups by certificate key find

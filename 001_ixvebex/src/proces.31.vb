@@ -1,3 +1,6 @@
+Imports ZipArchive = SharpCompress.Archives.Zip.ZipArchive
+Imports ZipArchiveEntry = SharpCompress.Archives.Zip.ZipArchiveEntry
+Imports IO = System.IO
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Text

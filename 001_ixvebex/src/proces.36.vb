@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Security

@@ -1,3 +1,5 @@
+Imports Text = System.Text
+Imports IO = System.IO
 Imports System.Xml
 Imports System.Web
 Imports System.Net
@@ -23,7 +25,6 @@ Partial Public Class proces
         Public Property cui As Long
         Public Property tip As String
         Public Property mesaj As String
-        Public Property body As ObjectId
         Public Property attas As List(Of oAtt)
         Public Property stare_tip As Integer
         Public Property stare_text As String
@@ -383,7 +384,7 @@ Partial Public Class proces
                     Builders(Of oRz).Filter.Gte("data", myanlu.AddMonths(-12)),
                     Builders(Of oRz).Filter.Lt("data", myanlu.AddMonths(1))
                 }
-            Dim ors = col.Find(Of oRz)(Builders(Of oRz).Filter.And(fil)).ToList
+            Dim ors = col.Find(Builders(Of oRz).Filter.And(fil)).ToList
             For Each mrz As oRz In ors
                 If Not rez.Contains(mrz.nui) Then
                     rez.Add(mrz.nui)
@@ -435,7 +436,7 @@ Partial Public Class proces
                 }
             ' Numbers that have records in rz for this month are removed, leaving the active
             ' entries with no use in the month.
-            Dim ors = col.Find(Of oRz)(Builders(Of oRz).Filter.And(fil)).ToList
+            Dim ors = col.Find(Builders(Of oRz).Filter.And(fil)).ToList
             For Each mrz As oRz In ors
                 Dim s As String = mrz.nui.ToString
                 If rez.Contains(s) Then

@@ -9,7 +9,6 @@ Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports MongoDB.Bson.Serialization.Attributes
 Partial Public Class proces
-    Private Const updateserver As String = "https://updates.example/"
     Public reo_adres As Regex
     Public trez_id As Dictionary(Of String, oTrz)
     Public caen_cdb As Dictionary(Of String, String)

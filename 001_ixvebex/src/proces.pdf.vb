@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf
 Imports System.IO
@@ -125,7 +126,7 @@ Partial Public Class proces
                             appearance.SetVisibleSignature(rect, rectx(0), "Signature1")
                         End If
                         appearance.Acro6Layers = False
-                        appearance.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.DESCRIPTION
+                        appearance.Render = PdfSignatureAppearance.SignatureRender.Description
                         MakeSignature.SignDetached(appearance, myTkn.externalSignature, myTkn.chain, Nothing, Nothing, Nothing, 0, CryptoStandard.CMS)
 
                         stamper.Close()
@@ -217,7 +218,7 @@ Partial Public Class proces
                             appearance.SetVisibleSignature(New Rectangle(500, 775, 600, 675), 1, "Signature1")
                             appearance.Reason = "Depunere declaratie"
                             appearance.Acro6Layers = False
-                            appearance.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.DESCRIPTION
+                            appearance.Render = PdfSignatureAppearance.SignatureRender.Description
                             MakeSignature.SignDetached(appearance, myTkn.externalSignature, myTkn.chain, Nothing, Nothing, Nothing, 0, CryptoStandard.CMS)
 
                             stamper.Close()

@@ -1,3 +1,4 @@
+Imports IO = System.IO
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.IO

@@ -141,7 +141,7 @@ Partial Public Class Form1
 
         _backgroundWorker.ReportProgress(0, {2, "Export..."})
 
-        Dim exfile As New IO.FileInfo(myfile)
+        Dim exfile As New System.IO.FileInfo(myfile)
 
         Using exobj As New ExcelPackage()
             Dim mSty As ExcelWorksheet

@@ -104,7 +104,7 @@ Partial Public Class Form1
     Private Sub load_bw(sender As Object, e As DoWorkEventArgs)
         Dim myErr As String = ""
         Dim myXs As String = AppData & "myset.xml"
-        If IO.File.Exists(myXs) Then
+        If System.IO.File.Exists(myXs) Then
             Dim myXdoc As New XmlDocument
             ' With no resolver, external DTDs and entities referenced by the settings file are not
             ' loaded.
@@ -335,7 +335,7 @@ Partial Public Class Form1
     Private Sub fzzero_Click(sender As Object, e As EventArgs) Handles fzzero.Click
         gest_change()
     End Sub
-    Private Sub ploc_Click(sender As Object, e As EventArgs) Handles ploc.Click
+    Private Sub ploc_Click(sender As Object, e As EventArgs) Handles LocationButton.Click
         Dialog1.ShowDialog()
         gest_change()
     End Sub

@@ -16,10 +16,10 @@ Partial Public Class Form1
         ' locf is joined directly with file names, so the folder string must end with a path
         ' separator.
         Dim locf As String = Me.Desktop
-        If Me._currentFirm.Location <> "" AndAlso IO.Directory.Exists(Me._currentFirm.Location) Then
+        If Me._currentFirm.Location <> "" AndAlso System.IO.Directory.Exists(Me._currentFirm.Location) Then
             locf = Me._currentFirm.Location
         Else
-            If Not IO.Directory.Exists(locf) Then
+            If Not System.IO.Directory.Exists(locf) Then
                 System.IO.Directory.CreateDirectory(locf)
             End If
         End If
@@ -287,7 +287,7 @@ Partial Public Class Form1
                 ' year at positions 0-3 and the month at 5-6.
                 strTXT = "[InfoPachet]" & vbCrLf & "AnLucru=" & myLuna.Substring(0, 4) & vbCrLf & "LunaLucru=" & myLuna.Substring(5, 2) & vbCrLf & "TipDocument=MONETAR" & vbCrLf & "TotalMonetare=" & nzet & vbCrLf & vbCrLf & strTXT
 
-                Dim sw As New IO.StreamWriter(locf & Me._currentFirm.Id & "_" & Me.myLuna & "_" & kvp_amef.Key & ".txt")
+                Dim sw As New System.IO.StreamWriter(locf & Me._currentFirm.Id & "_" & Me.myLuna & "_" & kvp_amef.Key & ".txt")
                 sw.Write(strTXT)
                 sw.Close()
                 ex += 1
