@@ -10,7 +10,7 @@ Partial Public Class Dialog5
     ''' Colours a template box and returns True only when it holds at least one known placeholder
     ''' and passes every path rule; otherwise one character is marked red.
     ''' </summary>
-    Private Function formatexp_TextChanged(sender As Object, e As EventArgs)
+    Private Function formatexp_TextChanged(sender As Object, e As EventArgs) Handles formdecl.TextChanged, formrecp.TextChanged, formspvf.TextChanged, formfa.TextChanged, formtr.TextChanged
         ' The caret position is kept so it can be restored after the SelectAll and Select calls
         ' below move it.
         Dim i As Integer = 0, istart As Integer = sender.SelectionStart
@@ -78,7 +78,7 @@ Partial Public Class Dialog5
         autoexpf.Checked = autoexpf.Checked And formtsabs()
         Return i = -1
     End Function
-    Private Sub autoexpf_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub autoexpf_CheckedChanged(sender As Object, e As EventArgs) Handles autoexpf.CheckedChanged
         If autoexpf.Checked Then
             If Not (fld_TextChanged(vcifs, EventArgs.Empty) AndAlso
                     formatexp_TextChanged(formdecl, EventArgs.Empty) AndAlso
@@ -117,26 +117,26 @@ Partial Public Class Dialog5
             End If
         End If
     End Sub
-    Private Sub formatdecldefault_Click(sender As Object, e As EventArgs)
+    Private Sub formatdecldefault_Click(sender As Object, e As EventArgs) Handles formatdecldefault.Click
         formdecl.Text = "{NUM}\{LUA}\{TIP}\{CIF} {TIP} {LUA} {UID}_Declaratie"
     End Sub
-    Private Sub formatrecpdefault_Click(sender As Object, e As EventArgs)
+    Private Sub formatrecpdefault_Click(sender As Object, e As EventArgs) Handles formatrecpdefault.Click
         formrecp.Text = "{NUM}\{LUA}\{TIP}\{CIF} {TIP} {LUA} {UID}_Recipisa"
     End Sub
-    Private Sub formatfadefault_Click(sender As Object, e As EventArgs)
+    Private Sub formatfadefault_Click(sender As Object, e As EventArgs) Handles formatfadefault.Click
         formfa.Text = "{NUM}\{LUA}\FACTURI\{TIP}_{NR}_{DAT}_{UID}_Factura"
     End Sub
-    Private Sub formattrdefault_Click(sender As Object, e As EventArgs)
+    Private Sub formattrdefault_Click(sender As Object, e As EventArgs) Handles formattrdefault.Click
         formtr.Text = "{NUM}\{LUA}\TRANSPORT\{NR}_{DAT}_{UID}_Transport"
     End Sub
-    Private Sub formatspvfdefault_Click(sender As Object, e As EventArgs)
+    Private Sub formatspvfdefault_Click(sender As Object, e As EventArgs) Handles formatspvfdefault.Click
         formspvf.Text = "{NUM}\{LUA}\{TIP}\{CIF} {DAT} {DES} {UID}_SPV"
     End Sub
-    Private Sub conndefault_Click(sender As Object, e As EventArgs)
+    Private Sub conndefault_Click(sender As Object, e As EventArgs) Handles conndefault.Click
         connstring.Text = defconn
         dbconn()
     End Sub
-    Private Sub conncopy_Click(sender As Object, e As EventArgs)
+    Private Sub conncopy_Click(sender As Object, e As EventArgs) Handles conncopy.Click
         Try
             ' Clipboard.SetText throws on empty text or when another process holds the clipboard,
             ' so the message is shown instead.

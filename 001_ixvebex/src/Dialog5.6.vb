@@ -305,7 +305,7 @@ Partial Public Class Dialog5
             End If
         End If
     End Sub
-    Private Sub folddump_Click(sender As Object, e As EventArgs)
+    Private Sub folddump_Click(sender As Object, e As EventArgs) Handles folddump.Click
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
             Exit Sub
@@ -403,7 +403,7 @@ Partial Public Class Dialog5
             End If
         End If
     End Sub
-    Private Sub folddump_TextChanged(sender As Object, e As EventArgs)
+    Private Sub folddump_TextChanged(sender As Object, e As EventArgs) Handles folddump.TextChanged
         folddump_free()
     End Sub
 

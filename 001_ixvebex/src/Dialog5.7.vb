@@ -9,7 +9,7 @@ Imports MongoDB.Driver.GridFS
 Partial Public Class Dialog5
     Inherits Form
 
-    Private Sub lastdump_Click(sender As Object, e As EventArgs)
+    Private Sub lastdump_Click(sender As Object, e As EventArgs) Handles lastdump.Click
         If mySy.dumperr <> "" Then
             Form1.pr.probleme("Ultimul backup automat a eșuat cu eroarea: " & Environment.NewLine & mySy.dumperr)
         End If
@@ -23,12 +23,12 @@ Partial Public Class Dialog5
         Form1.pr.db.GetCollection(Of proces.oSy)("sy").UpdateOne(Builders(Of proces.oSy).Filter.Eq(Of Integer)("_id", 0), Builders(Of proces.oSy).Update.[Set](Of Date)("lastdump", Date.MinValue).[Set](Of String)("dumperr", ""))
         folddump_free()
     End Sub
-    Private Sub perddump_Click(sender As Object, e As EventArgs)
+    Private Sub perddump_Click(sender As Object, e As EventArgs) Handles perddump.Click
         If folddump.Text = "" Then
             folddump_Click(sender, e)
         End If
     End Sub
-    Private Sub btndbrestaurare_Click(sender As Object, e As EventArgs)
+    Private Sub btndbrestaurare_Click(sender As Object, e As EventArgs) Handles btndbrestaurare.Click
         If MessageBox.Show("Șterge baza de date existentă și o înlocuiește cu alta?",
             "IxveBex",
             MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = vbNo Then
@@ -121,7 +121,7 @@ Partial Public Class Dialog5
             AndAlso formfa.Text.Length > 2 AndAlso (formfa.Text.Substring(1, 2) = ":\" Or formfa.Text.Substring(0, 2) = "\\") _
             AndAlso formtr.Text.Length > 2 AndAlso (formtr.Text.Substring(1, 2) = ":\" Or formtr.Text.Substring(0, 2) = "\\")
     End Function
-    Private Sub btncleanup_Click(sender As Object, e As EventArgs)
+    Private Sub btncleanup_Click(sender As Object, e As EventArgs) Handles btncleanup.Click
 
         loading.Visible = True
         bgw = New BackgroundWorker
@@ -228,7 +228,7 @@ Partial Public Class Dialog5
     Private Sub cleanup_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         loading.Visible = False
     End Sub
-    Private Sub vtip_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub vtip_SelectedIndexChanged(sender As Object, e As EventArgs) Handles vtip.SelectedIndexChanged
         ' Import is offered only for the first three export types.
         btnimportPDF.Enabled = vtip.SelectedIndex < 3
     End Sub
@@ -250,7 +250,7 @@ Partial Public Class Dialog5
         If vdtch.Checked = False Then mySy.ie_data = Date.MinValue
     End Sub
 
-    Private Sub btnexportPDF_Click(sender As Object, e As EventArgs)
+    Private Sub btnexportPDF_Click(sender As Object, e As EventArgs) Handles btnexportPDF.Click
         ' The month names are compared as strings. An empty end month is accepted.
         If Not (fld_TextChanged(vcifs, EventArgs.Empty) AndAlso formatexp_TextChanged(formdecl, EventArgs.Empty) AndAlso formatexp_TextChanged(formrecp, EventArgs.Empty) AndAlso formatexp_TextChanged(formspvf, EventArgs.Empty) AndAlso formatexp_TextChanged(formfa, EventArgs.Empty) AndAlso (vstart.Text <= vstop.Text Or vstop.Text = "")) Then
             Form1.pr.probleme("Completați corect și complet formularul!")

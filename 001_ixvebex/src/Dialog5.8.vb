@@ -292,7 +292,7 @@ Partial Public Class Dialog5
         bgw.ReportProgress(0, {"Gata", n1, n2, n3, n4, n5, n6})
     End Sub
 
-    Private Sub btnimportPDF_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnimportPDF_Click(sender As System.Object, e As System.EventArgs) Handles btnimportPDF.Click
         ' The folder dialog opens only when the CIF field passes its check and the start month
         ' does not come after the stop month. An empty stop month is accepted.
         If Not (fld_TextChanged(vcifs, EventArgs.Empty) AndAlso (vstart.Text <= vstop.Text Or vstop.Text = "")) Then Form1.pr.probleme("Completați corect și complet formularul!") : Exit Sub

@@ -14,7 +14,7 @@ Imports System.Collections.Generic
 Partial Public Class Dialog5
 
 
-    Private Sub iofolder_Click(sender As Object, e As EventArgs)
+    Private Sub iofolder_Click(sender As Object, e As EventArgs) Handles iofolder.Click
         ' Values above 1 block folder changes.
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
@@ -51,7 +51,7 @@ Partial Public Class Dialog5
         End If
     End Sub
 
-    Private Sub sfolderreset_Click(sender As Object, e As EventArgs)
+    Private Sub sfolderreset_Click(sender As Object, e As EventArgs) Handles sfolderreset.Click
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
             Exit Sub
@@ -60,7 +60,7 @@ Partial Public Class Dialog5
         sfolder.Text = ""
     End Sub
 
-    Private Sub tfolderreset_Click(sender As Object, e As EventArgs)
+    Private Sub tfolderreset_Click(sender As Object, e As EventArgs) Handles tfolderreset.Click
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
             Exit Sub
@@ -69,7 +69,7 @@ Partial Public Class Dialog5
         tfolder.Text = ""
     End Sub
 
-    Private Sub iofolderreset_Click(sender As Object, e As EventArgs)
+    Private Sub iofolderreset_Click(sender As Object, e As EventArgs) Handles iofolderreset.Click
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
             Exit Sub
@@ -132,7 +132,7 @@ Partial Public Class Dialog5
         System.Diagnostics.Process.Start(sender.Tag)
     End Sub
 
-    Private Sub formdshelp_Click(sender As Object, e As EventArgs)
+    Private Sub formdshelp_Click(sender As Object, e As EventArgs) Handles formdshelp.Click
         System.Diagnostics.Process.Start("https://www.docs.example/ghid#2_6_1_6")
     End Sub
 
@@ -308,11 +308,11 @@ Partial Public Class Dialog5
 
     End Sub
 
-    Private Sub LinkDetalii_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub LinkDetalii_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkDetalii.LinkClicked
         MessageBox.Show(ccverr, "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Sub
 
-    Private Sub vdtch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub vdtch_CheckedChanged(sender As Object, e As EventArgs) Handles vdtch.CheckedChanged
         vdata.Visible = vdtch.Checked
     End Sub
 
@@ -342,7 +342,7 @@ Partial Public Class Dialog5
         End If
     End Sub
 
-    Private Sub fsmsgw_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub fsmsgw_SelectedIndexChanged(sender As Object, e As EventArgs) Handles fsmsgw.SelectedIndexChanged
         ' seeme.ro and smso.ro need only a key, so their user field is disabled. No gateway
         ' disables all three fields.
         fsmsuser.Enabled = Array.IndexOf({"", "seeme.ro", "smso.ro"}, fsmsgw.Text) = -1
@@ -544,7 +544,7 @@ Partial Public Class Dialog5
         End If
     End Sub
 
-    Private Sub pweye_Click(sender As Object, e As EventArgs)
+    Private Sub pweye_Click(sender As Object, e As EventArgs) Handles pweye.Click
         femailpass.UseSystemPasswordChar = Not femailpass.UseSystemPasswordChar
         If femailpass.UseSystemPasswordChar = True Then
             pweye.ForeColor = Color.DarkGray
@@ -553,7 +553,7 @@ Partial Public Class Dialog5
         End If
     End Sub
 
-    Private Sub onrcpweye_Click(sender As Object, e As EventArgs)
+    Private Sub onrcpweye_Click(sender As Object, e As EventArgs) Handles onrcpweye.Click
         fonrcpass.UseSystemPasswordChar = Not fonrcpass.UseSystemPasswordChar
         If fonrcpass.UseSystemPasswordChar = True Then
             onrcpweye.ForeColor = Color.DarkGray
@@ -563,7 +563,7 @@ Partial Public Class Dialog5
     End Sub
 
 
-    Private Sub smspweye_Click(sender As Object, e As EventArgs)
+    Private Sub smspweye_Click(sender As Object, e As EventArgs) Handles smspweye.Click
         fsmspass.UseSystemPasswordChar = Not fsmspass.UseSystemPasswordChar
         If fsmspass.UseSystemPasswordChar = True Then
             smspweye.ForeColor = Color.DarkGray

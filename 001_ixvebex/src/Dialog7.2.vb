@@ -55,7 +55,7 @@ Partial Public Class Dialog7
                     "SOMATII",
                     "TRANSPORTURI"})
     End Sub
-    Private Sub Dialog7_Load(sender As Object, e As EventArgs)
+    Private Sub Dialog7_Load(sender As Object, e As EventArgs) Handles Me.Load
         'select cf
         Dim cfcol = Form1.pr.db.GetCollection(Of proces.oCf)("cf")
         ' Without a given record, the document with _id -1 is used as a template, or a blank one
@@ -118,7 +118,7 @@ Partial Public Class Dialog7
         loadfirma()
     End Sub
 
-    Private Sub Dialog7_FormClosing(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub Dialog7_FormClosing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.FormClosing
         ' Without permission the dialog closes with no prompt and no save.
         If Form1.pr.mySet.pasvcui AndAlso Form1.pr.modpasiv > 0 AndAlso Not Form1.ActualizareDateFirme.Enabled Then
             MessageBox.Show("Nu aveți permisiunea de a modifica firme", "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Warning)

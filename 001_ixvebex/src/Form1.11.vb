@@ -206,7 +206,7 @@ Partial Public Class Form1
     Private Sub ExportFisiere_Click(sender As Object, e As EventArgs) Handles SpExport.Click, DeExport.Click, FaExport.Click, TrExport.Click
         Dim fb As New BetterFolderBrowser
         fb.Title = "Alege folderul unde se face export fișiere"
-        If fb.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso isfolderpermission(fb.SelectedFolder) Then
+        If fb.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso pr.isfolderpermission(fb.SelectedFolder) Then
             Dim a0() As String = {""}
             Dim tag0 As String = fb.SelectedFolder
             ' The first two letters of the button name pick the table, e.g. "FaExport" gives "Fa".
@@ -231,7 +231,7 @@ Partial Public Class Form1
     Private Sub ExportToate_Click(sender As Object, e As EventArgs) Handles SpExportToate.Click, FaExportToate.Click, TrExportToate.Click, DeExportToate.Click
         Dim fb As New BetterFolderBrowser
         fb.Title = "Alege folderul unde se face export fișiere"
-        If fb.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso isfolderpermission(fb.SelectedFolder) Then
+        If fb.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso pr.isfolderpermission(fb.SelectedFolder) Then
             ' All four export-all buttons stay disabled until exporttoate_ready runs, so only one
             ' export-all runs at a time.
             DeExportToate.Enabled = False

@@ -45,7 +45,5 @@ Partial Public Class proces
         End Class
     End Class
 End Class
-Public Class exml
-End Class
 Namespace Global.MongoDB.Driver.Builders
 End Namespace

@@ -8,6 +8,11 @@ Namespace WK.Libraries.BetterFolderBrowserNS
         Public Property Title As String = ""
         Public Property RootFolder As String = ""
         Public Property SelectedFolder As String = ""
+        Public ReadOnly Property SelectedPath As String
+            Get
+                Return SelectedFolder
+            End Get
+        End Property
 
         Public Function ShowDialog(owner As IWin32Window) As DialogResult
             Using fbd As New FolderBrowserDialog With {.Description = Title, .SelectedPath = RootFolder}
