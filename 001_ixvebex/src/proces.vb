@@ -152,7 +152,7 @@ Partial Public Class proces
                         End If
                     End If
             End Select
-            If stare < 5 Or Not mySkip AndAlso Not Dialog3.Visible Then
+            If (stare < 5 Or Not mySkip) AndAlso Not Dialog3.Visible Then
                 If Not IsNothing(My.Application.SplashScreen) Then My.Application.SplashScreen.Invoke(New MethodInvoker(AddressOf SplashScreen1.Hide))
                 If Dialog3.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
                     End

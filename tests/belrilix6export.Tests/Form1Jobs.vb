@@ -28,7 +28,7 @@ Public Class Form1Jobs
         ' What Form1_Load registers for the process before reading the database.
         ConventionRegistry.Register("IgnoreExtraElements", New ConventionPack From {New IgnoreExtraElementsConvention(True)}, Function(t) True)
         BsonSerializer.RegisterSerializer(GetType(Decimal), New DecimalSerializer(BsonType.Double, New RepresentationConverter(True, True)))
-        ' Explorer stand-in on PATH; "GTB Standard Time" found as Europe/Bucharest (see linux/run.sh).
+        ' Explorer stand-in on PATH; "GTB Standard Time" found as Europe/Bucharest (see ../../run).
         Dim linux As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "002_belrilix6export", "linux"))
         Environment.SetEnvironmentVariable("PATH", linux & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
         If Environment.GetEnvironmentVariable("TZDIR") Is Nothing Then
