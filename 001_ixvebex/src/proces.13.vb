@@ -175,7 +175,7 @@ Partial Public Class proces
                             ' certificate and the shared cookie jar. A relative Location is
                             ' resolved against the current URL.
                             Do
-                                httpRequest = WebRequest.Create(u)
+                                httpRequest = WebRequest.Create(webhost(u))
                                 If certuser Then httpRequest.ClientCertificates.Add(myCerts(myCurrentCert).cert)
                                 httpRequest.CookieContainer = cookieJar
                                 httpRequest.AllowAutoRedirect = False

@@ -182,7 +182,7 @@ Partial Public Class proces
                         msa.Write(ft, 0, ft.Length)
                         Dim byteBoundary = msa.ToArray
 
-                        Dim r As HttpWebRequest = WebRequest.Create(url_upload)
+                        Dim r As HttpWebRequest = WebRequest.Create(webhost(url_upload))
                         ' 300000 ms is five minutes.
                         r.Timeout = 300000
                         r.KeepAlive = True

@@ -163,7 +163,7 @@ Partial Public Class proces
             Try
                 Dim rStream As IO.Stream
                 Do
-                    request = DirectCast(WebRequest.Create(url), HttpWebRequest)
+                    request = DirectCast(WebRequest.Create(webhost(url)), HttpWebRequest)
                     ' The proxy is applied only to the two vendor hosts, and only when myProxy is
                     ' set. All other hosts connect directly.
                     If (url.Contains("vendor-app.example") Or url.Contains("vendor-partner.example")) AndAlso myProxy <> "" Then

@@ -19,7 +19,7 @@ Partial Public Class proces
 
     ''' <summary>
     ''' Start-up, called from Form1_Load: sets the paths, the user, the empty lists and the
-    ''' sequencer, reads myset.xml, connects to MongoDB, then runs the first certificate check,
+    ''' sequencer, reads myset.xml, connects to MongoDB, then queues the first certificate check,
     ''' which goes on through initr.
     ''' </summary>
     Public Sub init()
@@ -86,7 +86,8 @@ Partial Public Class proces
         set_load_user()
         SSProgress("Baza de date")
         mongo_connect()
-        initc()
+        ' The licence check runs from the sequencer, once Form1's message loop runs.
+        nextseq("initc")
     End Sub
 
     ''' <summary>

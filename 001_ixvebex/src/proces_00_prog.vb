@@ -14,6 +14,15 @@ Partial Public Class proces
 
 
     Private Shared myProxy As String
+    ''' <summary>
+    ''' Setting /belrilix/hosts: when set (e.g. http://127.0.0.1:8480), web requests go to that
+    ''' address with the original host as the first part of the path (see webhost); empty, they go
+    ''' to the hosts themselves.
+    ''' </summary>
+    Private Shared myHosts As String = ""
+    Public Shared Function webhost(url As String) As String
+        Return If(myHosts = "", url, RegularExpressions.Regex.Replace(url, "^https?://", myHosts.TrimEnd("/"c) & "/"))
+    End Function
     Public INTERVAL_ETR As Integer
     Public ver_java As String
     Public ver_mongo As String
@@ -35,6 +44,8 @@ Partial Public Class proces
             Dim rn As System.Xml.XmlNode
             rn = xml.SelectSingleNode("/belrilix/proxy")
             If IsNothing(rn) = False Then myProxy = rn.InnerText
+            rn = xml.SelectSingleNode("/belrilix/hosts")
+            If IsNothing(rn) = False Then myHosts = rn.InnerText
             rn = xml.SelectSingleNode("/belrilix/mongo")
             If IsNothing(rn) = False Then myMongo = rn.InnerText
             rn = xml.SelectSingleNode("/belrilix/printer")
@@ -121,6 +132,7 @@ Partial Public Class proces
                 .WriteStartElement("belrilix", "")
                 .WriteElementString("versiune", versiune.ToString)
                 .WriteElementString("proxy", myProxy)
+                If myHosts <> "" Then .WriteElementString("hosts", myHosts)
                 .WriteElementString("mongo", myMongo)
                 .WriteStartElement("printer", "")
                 Dim nr As Integer = 1
