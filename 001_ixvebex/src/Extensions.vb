@@ -5,6 +5,11 @@ Imports MongoDB.Bson.IO
 Imports MongoDB.Bson.Serialization
 Imports MongoDB.Driver
 
+' Some files import MongoDB.Driver.Builders, a namespace of the 1.x driver; this empty declaration
+' lets those lines stand beside driver 3, where Builders(Of T) is a class.
+Namespace Global.MongoDB.Driver.Builders
+End Namespace
+
 ''' <summary>
 ''' The project's extension members. Visual Basic can't infer the field type of
 ''' Builders(Of T).Filter.Eq("field", value) and the like from a field named by a string, so these

@@ -45,5 +45,3 @@ Partial Public Class proces
         End Class
     End Class
 End Class
-Namespace Global.MongoDB.Driver.Builders
-End Namespace
