@@ -1,0 +1,134 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Text
+Imports iTextSharp.text
+Imports iTextSharp.text.pdf
+Imports MongoDB.Bson
+Imports MongoDB.Driver
+Imports MongoDB.Driver.GridFS
+Imports Xunit
+
+Public Class DeclaratiiJobs
+    ''' <summary>A PDF with one line of text and, when given, an attached file.</summary>
+    Private Function Pdf(text As String, Optional fn As String = "", Optional xml As String = "") As Byte()
+        Dim ms As New MemoryStream
+        Dim d As New Document
+        Dim w = PdfWriter.GetInstance(d, ms)
+        d.Open()
+        d.Add(New Paragraph(text))
+        If fn <> "" Then w.AddFileAttachment(PdfFileSpecification.FileEmbedded(w, fn, fn, Encoding.UTF8.GetBytes(xml)))
+        d.Close()
+        Return ms.ToArray
+    End Function
+
+    ''' <summary>A signed and checked D100 as bgt_verificare leaves it: due for bgt_transmite.</summary>
+    Private Function Depune(pr As proces, pdf As Byte()) As ObjectId
+        Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .firma = "TEST BELRILIX SRL", .cui = 1590082, .luna = "2025.02", .tip = "D100",
+            .stare_tip = 3, .stare_text = "Așteaptă transmiterea", .time_start = Date.Now, .usn = pr.myUsername}
+        de.file_PDF = New GridFSBucket(pr.db).UploadFromBytes(de._id.ToString & ".pdf", pdf)
+        pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
+        Return de._id
+    End Function
+
+    Private Function D100() As Byte()
+        Return Pdf("D100 TEST BELRILIX SRL", "D100_1590082.xml", "<?xml version=""1.0""?><declaratie100 xmlns=""mfp:anaf:dgti:d100:declaratie:v2"" luna=""2"" an=""2025"" cui=""1590082"" den=""TEST BELRILIX SRL""/>")
+    End Function
+
+    Private Function De(pr As proces) As proces.oDe
+        Return pr.db.GetCollection(Of proces.oDe)("de").Find(Builders(Of proces.oDe).Filter.Empty).First
+    End Function
+
+    ''' <summary>The next poll, once its time_start has come.</summary>
+    Private Sub Scadent(pr As proces)
+        pr.db.GetCollection(Of proces.oDe)("de").UpdateMany(Builders(Of proces.oDe).Filter.Empty, Builders(Of proces.oDe).Update.Set("time_start", Date.Now.AddMinutes(-1)))
+    End Sub
+
+    <Fact>
+    Public Sub UploadStateAndReceipt()
+        Using s As New Setup
+            AnafJobs.Firma(s.pr, AnafJobs.Start(s.pr))
+            Depune(s.pr, D100())
+            AnafJobs.Run(s.pr, "bgt_transmite")
+            Dim d = De(s.pr)
+            Assert.Equal(4, d.stare_tip)
+            Assert.True(d.recip_id > 0)
+
+            Scadent(s.pr)
+            AnafJobs.Run(s.pr, "bgt_stare")
+            Assert.Equal("Așteaptă recipisa", De(s.pr).stare_text)
+
+            AnafJobs.Run(s.pr, "bgt_recipisa")
+            d = De(s.pr)
+            Assert.Equal("Recipisa OK", d.stare_text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptFromSpvIsLinked()
+        Using s As New Setup
+            AnafJobs.Firma(s.pr, AnafJobs.Start(s.pr))
+            Depune(s.pr, D100())
+            AnafJobs.Run(s.pr, "bgt_transmite")
+            AnafJobs.Asteapta(s.pr)
+            AnafJobs.Run(s.pr, "bgt_spvupdate")
+            AnafJobs.Run(s.pr, "bgt_spvdescarca")
+            Dim d = De(s.pr)
+            Assert.Equal("Recipisă descărcată din SPV", d.stare_text)
+            ' The receipt message is removed once linked; bgt_recipisa only analyses it.
+            Assert.Equal(0L, s.pr.db.GetCollection(Of proces.oSp)("sp").CountDocuments(Builders(Of proces.oSp).Filter.Eq("tip", "RECIPISA")))
+            AnafJobs.Run(s.pr, "bgt_recipisa")
+            Assert.Equal(20, De(s.pr).stare_tip)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UploadWithoutDeclarationIsRefused()
+        Using s As New Setup
+            AnafJobs.Firma(s.pr, AnafJobs.Start(s.pr))
+            Depune(s.pr, Pdf("fara declaratie"))
+            AnafJobs.Run(s.pr, "bgt_transmite")
+            Assert.Equal(14, De(s.pr).stare_tip)
+            Assert.Equal("Server ANAF: Fisierul nu contine o declaratie", De(s.pr).stare_text)
+        End Using
+    End Sub
+
+    ''' <summary>The representative's confirmation as Dialog4 keeps it (XFA data with the five tags).</summary>
+    Private Function Confirmare() As Byte()
+        Dim xdp = "<xdp:xdp xmlns:xdp=""http://ns.adobe.com/xdp/""><xfa:datasets xmlns:xfa=""http://www.xfa.org/schema/xfa-data/1.0/""><xfa:data><form1>" &
+            "<PRENUME2>Ion</PRENUME2><NUME2>Popescu</NUME2><CNP2>1800101221144</CNP2><DATA_CONFIRMARE>10/01/2025</DATA_CONFIRMARE><NR_CERTIF>AB 123</NR_CERTIF>" &
+            "</form1></xfa:data></xfa:datasets></xdp:xdp>"
+        Dim ms As New MemoryStream
+        Dim d As New Document
+        Dim w = PdfWriter.GetInstance(d, ms)
+        d.Open()
+        d.Add(New Paragraph("Confirmare"))
+        Dim af As New PdfDictionary
+        af.Put(PdfName.FIELDS, New PdfArray)
+        af.Put(PdfName.XFA, w.AddToBody(New PdfStream(Encoding.UTF8.GetBytes(xdp))).IndirectReference)
+        w.ExtraCatalog.Put(PdfName.ACROFORM, af)
+        d.Close()
+        Return ms.ToArray
+    End Function
+
+    <Fact>
+    Public Sub F150RegistrationAndCompaniesPerCertificate()
+        Using s As New Setup
+            Dim su = AnafJobs.Start(s.pr)
+            ' The F150 template that updatedocs brings from the update server.
+            File.WriteAllBytes(s.pr.AppData & "f150.pdf", Pdf("F150"))
+            Dim f As New proces.oF150 With {.confirmare = New GridFSBucket(s.pr.db).UploadFromBytes("Ion Popescu_conf.pdf", Confirmare()),
+                .cif = "1590082", .nume = "TEST BELRILIX SRL", .adresa = "Cluj, Cluj-Napoca, Str. Memorandumului 28", .reprezentant = "Ion Popescu", .functie = "Administrator"}
+            Dim e As New DoWorkEventArgs(f)
+            AnafJobs.Run(s.pr, "f150_bw", Nothing, e)
+            ' The answer carried the request number and the eight cells: the form is being filled.
+            Assert.DoesNotContain("ANAF", f.msg)
+            Assert.True(File.Exists(s.pr.AppData & "temp\F150-1590082.pdf"), f.msg)
+
+            AnafJobs.Run(s.pr, "bgt_certs")
+            Dim cf = s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 1590082L)).FirstOrDefault
+            Assert.NotNull(cf)
+            Assert.True(cf.spv)
+            Assert.Equal(su, cf.cert)
+        End Using
+    End Sub
+End Class
