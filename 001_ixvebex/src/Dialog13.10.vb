@@ -173,7 +173,7 @@ Partial Public Class Dialog13
                     ' for that batch.
                     If tboQ.StartsWith("{") AndAlso tboQ.EndsWith("}") Then
                         Dim stareS = New JavaScriptSerializer().Deserialize(Of Object)(tboQ)
-                        If stareS.containskey("found") AndAlso stareS("found").length > 0 Then
+                        If stareS.containskey("found") AndAlso DirectCast(stareS("found"), Collections.ICollection).Count > 0 Then
                             For Each v In stareS("found")
                                 Dim firma As oCf = pr.j2cf(v)
                                 If drept.Contains("Nume") Then

@@ -69,7 +69,7 @@ Partial Public Class Dialog13
             z = p.get_tva(lll, True, False)
             If z.StartsWith("{") AndAlso z.EndsWith("}") Then
                 Dim alf = New Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of Object)(z)
-                If alf.containskey("found") AndAlso alf("found").length > 0 Then
+                If alf.containskey("found") AndAlso DirectCast(alf("found"), Collections.ICollection).Count > 0 Then
                     For Each afr In alf("found")
                         ' The service returns the identifier as text, and the Long-keyed
                         ' dictionary lookup converts it to a number.
@@ -115,7 +115,7 @@ Partial Public Class Dialog13
                             End If
                         Else
                             xf(cf)(5) = "NU"
-                            If afr("inregistrare_scop_Tva")("perioade_TVA").Length > 0 Then
+                            If DirectCast(afr("inregistrare_scop_Tva")("perioade_TVA"), Collections.ICollection).Count > 0 Then
                                 verint = afr("inregistrare_scop_Tva")("perioade_TVA")(0)("data_sfarsit_ScpTVA").ToString
                                 If verint.Length > 1 Then
                                     xf(cf)(5) += ", din " + verint
@@ -146,7 +146,7 @@ Partial Public Class Dialog13
                     ' A response without "dataOnrc" keeps the value from the previous batch.
                     c_onrc = alf("dataOnrc").ToString
                 End If
-                If alf.containskey("found") AndAlso alf("found").length > 0 Then
+                If alf.containskey("found") AndAlso DirectCast(alf("found"), Collections.ICollection).Count > 0 Then
                     For Each afr In alf("found")
                         Dim cf As String = afr("date_generale")("cui").ToString
                         ' Only identifiers that were sent in the request are updated.

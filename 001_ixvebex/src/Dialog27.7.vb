@@ -90,7 +90,7 @@ Partial Public Class Dialog27
             Dim obj As Object = JSSerializer.Deserialize(Of Object)(rez)
             ' Only the first entry of "found" is used. An empty or missing "found" leaves every
             ' field empty for the local fallback.
-            If obj.containskey("found") AndAlso obj("found").length > 0 Then
+            If obj.containskey("found") AndAlso DirectCast(obj("found"), Collections.ICollection).Count > 0 Then
                 fi.radiere = obj("found")(0)("date_generale")("stare_inregistrare").ToString.Contains("RADIERE")
                 Dim db As Object = obj("found")(0)("date_generale")
                 ' A record whose date differs from the requested day still fills the fields, but

@@ -248,7 +248,7 @@ Partial Public Class proces
                 ' firma "?".
                 If res.StartsWith("{") AndAlso res.EndsWith("}") Then
                     Dim rezultat = (New System.Web.Script.Serialization.JavaScriptSerializer()).Deserialize(Of Object)(res)
-                    If rezultat.containskey("found") AndAlso (rezultat("found").length > 0) Then
+                    If rezultat.containskey("found") AndAlso (DirectCast(rezultat("found"), Collections.ICollection).Count > 0) Then
                         For Each fou In rezultat("found")
                             Dim rfirma = j2cf(fou)
                             ' Results for IDs that were not requested are ignored.

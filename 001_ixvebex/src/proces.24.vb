@@ -164,7 +164,7 @@ Partial Public Class proces
                             ' message from it is processed.
                             If js.containskey("Errors") Or js.containskey("error") Then
                                 t = "Server ANAF: (" & i.Key & " / " & j._id & ") "
-                                If (js.Containskey("Errors")) AndAlso (js("Errors").Length > 0) AndAlso (js("Errors")(0).containskey("errorMessage")) Then
+                                If (js.Containskey("Errors")) AndAlso (DirectCast(js("Errors"), Collections.ICollection).Count > 0) AndAlso (js("Errors")(0).containskey("errorMessage")) Then
                                     t = t & js("Errors")(0)("errorMessage").ToString & " "
                                 End If
                                 If js.Containskey("error") Then

@@ -309,7 +309,7 @@ Partial Public Class proces
             Dim rsp = get_tva("{""cui"":" & cui & ",""data"":""" & Date.Today.ToString("yyyy-MM-dd") & """}", True, True)
             If rsp.StartsWith("{") And rsp.EndsWith("}") Then
                 Dim jr = New Web.Script.Serialization.JavaScriptSerializer().Deserialize(Of Object)(rsp)
-                If jr.containskey("found") AndAlso jr.Item("found").length > 0 Then
+                If jr.containskey("found") AndAlso DirectCast(jr.Item("found"), Collections.ICollection).Count > 0 Then
                     cf = j2cf(jr.Item("found")(0))
                 End If
             End If
