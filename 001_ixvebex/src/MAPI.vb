@@ -21,8 +21,12 @@ Public Class MAPI
         adauga(rbcc, email)
     End Sub
 
+    ''' <summary>
+    ''' The program joins paths with "\" (MONO_IOMAP finds such files), but xdg-email looks the file
+    ''' up itself, so the path is handed over with the system's separator.
+    ''' </summary>
     Public Sub AddAttachment(path As String)
-        atts.Add(path)
+        atts.Add(path.Replace("\"c, IO.Path.DirectorySeparatorChar))
     End Sub
 
     ''' <summary>
