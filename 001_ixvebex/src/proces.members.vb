@@ -588,7 +588,7 @@ Partial Public Class proces
                 .cui_c = Customer._id,
                 .firma_c = Customer.firma,
                 .fact_id = nr,
-                .fact_data = TimeZoneInfo.ConvertTime(iss, pr.ROtime, TimeZoneInfo.Utc),
+                .fact_data = TimeZoneInfo.ConvertTime(Date.SpecifyKind(iss, DateTimeKind.Unspecified), pr.ROtime, TimeZoneInfo.Utc),
                 .fact_sum = total + tva,
                 .fact_ctr = ContractID,
                 .stare_tip = 0,

@@ -32,6 +32,9 @@ Public Class Setup
             File.Copy("/usr/share/zoneinfo/Europe/Bucharest", Path.Combine(tz, "E. Europe Standard Time"), True)
         End If
         Environment.SetEnvironmentVariable("TZDIR", tz)
+        ' Mono fixes the user's certificate store and key folders at their first use in the
+        ' process, from XDG_CONFIG_HOME, which each test changes: use them first here.
+        TestCert.InStore()
     End Sub
 
     Public Sub New()
