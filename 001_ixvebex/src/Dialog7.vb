@@ -60,5 +60,5 @@ Partial Public Class Dialog7
     ''' The list stays Nothing until it is assigned. A Contains or For Each on it before then throws
     ''' NullReferenceException.
     ''' </summary>
-    Dim spvtips As List(Of String)
+    Dim spvtips As New List(Of String)
 End Class

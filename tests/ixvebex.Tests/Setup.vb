@@ -49,6 +49,8 @@ Public Class Setup
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The licence check that init queued stays queued no longer.
+        pr.nextseq("")
         Dim u As New MongoUrl(url)
         Call New MongoClient(u).DropDatabase(u.DatabaseName)
         Directory.Delete(dir, True)
