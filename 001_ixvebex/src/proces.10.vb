@@ -116,7 +116,7 @@ Partial Public Class proces
                     ' Arguments are the -p flag with the declaration type, the input file, the
                     ' result text path, two zero flags and the validated PDF path. Paths are
                     ' quoted for spaces.
-                    pi.Arguments = "-jar """ & AppData & "dist\DUKIntegrator.jar"" -p " & myDe.tip & " """ & fn & """ """ & dest & "r.txt"" 0 0 """ & fn_semnat & """"
+                    pi.Arguments = "-jar """ & (AppData & "dist\DUKIntegrator.jar").Replace("\", "/") & """ -p " & myDe.tip & " """ & fn & """ """ & dest & "r.txt"" 0 0 """ & fn_semnat & """"
                     pi.WindowStyle = ProcessWindowStyle.Hidden
                     Process.Start(pi)
                     Dim t_end As DateTime = DateTime.Now.AddMinutes(1)

@@ -15,7 +15,6 @@ Partial Public Class proces
     Private Const USAG As String = "Mozilla/5.0 (Windows NT 5.1; rv:5.0) Gecko/20100101 Firefox/4.0.1"
     Public myPrintOnSrv As Boolean
     Public myPrint As Object
-    Public Declare Function ShowWindow Lib "user32.dll" (ByVal hwnd As Integer, ByVal nCmdShow As Integer) As Integer
     ''' <summary>
     ''' Each pass of the print worker handles at most one queued job. After a pass that printed
     ''' nothing, it waits about 5 seconds, checking for cancellation every second.

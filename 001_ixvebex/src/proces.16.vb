@@ -107,7 +107,7 @@ Partial Public Class proces
                         Dim pInfo As ProcessStartInfo = New ProcessStartInfo("java")
                         ' Paths are passed with forward slashes and quoted so folders with spaces
                         ' survive. The verdict is written to r.txt in the same folder.
-                        pInfo.Arguments = "-jar " & """" & AppData & "dist\DUKIntegrator.jar" & """ -v " & oD.tip & " " & """" & ldir & f & ".xml" & """ " & """" & ldir & "r.txt" & """"
+                        pInfo.Arguments = "-jar " & """" & (AppData & "dist\DUKIntegrator.jar").Replace("\", "/") & """ -v " & oD.tip & " " & """" & ldir & f & ".xml" & """ " & """" & ldir & "r.txt" & """"
                         pInfo.WindowStyle = ProcessWindowStyle.Hidden
 
                         ' The process is not awaited. Its end is detected only by r.txt appearing,

@@ -160,7 +160,7 @@ Partial Public Class proces
                         Dim pro As New ProcessStartInfo("java")
                         ' The arguments are the type, the input file, r.txt for a message, 0 0,
                         ' and p.pdf for the output. The validator writes either r.txt or p.pdf.
-                        pro.Arguments = "-jar " & Chr(34) & AppData & "dist\DUKIntegrator.jar" & Chr(34) &
+                        pro.Arguments = "-jar " & Chr(34) & (AppData & "dist\DUKIntegrator.jar").Replace("\", "/") & Chr(34) &
                             " -p " & item.tip & " " & Chr(34) & folderj & filen & exten & Chr(34) & " " &
                             Chr(34) & folderj & "r.txt" & Chr(34) & " 0 0 " & Chr(34) & folderj & "p.pdf" & Chr(34)
                         pro.WindowStyle = ProcessWindowStyle.Hidden
