@@ -13,16 +13,6 @@ Imports Xunit
 ''' (Dialog7). Message boxes and file dialogs are answered by a timer (Answers).
 ''' </summary>
 Public Class DialogJobs
-    Implements IDisposable
-
-    Public Sub New()
-        Isolate()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Quiet(Form1.pr)
-    End Sub
-
     Private Shared Function Cf(s As Setup, id As Long, firma As String) As proces.oCf
         Dim c As New proces.oCf With {._id = id, .firma = firma, .activa = True, .spv = True, .cert = "Token lipsă", .adresa = "Jud. Brasov, Brasov, Str. Lunga nr. 5", .tiptva = 1}
         s.pr.db.GetCollection(Of proces.oCf)("cf").InsertOne(c)
@@ -236,7 +226,6 @@ Friend Class Answers
 
     Public Sub New(ParamArray keep As Form())
         kept = keep
-        Quiet(Form1.pr)
         AddHandler t.Tick, AddressOf Tick
         t.Start()
     End Sub

@@ -14,16 +14,6 @@ Imports Xunit
 ''' analyse_de. PDF text is read with pdftotext (poppler-utils).
 ''' </summary>
 Public Class DocumentJobs
-    Implements IDisposable
-
-    Public Sub New()
-        Isolate()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Quiet(Form1.pr)
-    End Sub
-
     Friend Const Invoice As String =
         "<?xml version=""1.0"" encoding=""UTF-8""?>" &
         "<Invoice xmlns=""urn:oasis:names:specification:ubl:schema:xsd:Invoice-2"" xmlns:cac=""urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2"" xmlns:cbc=""urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2"">" &
@@ -287,7 +277,7 @@ Friend Module JobKit
     End Function
 
     '''<summary>
-    ''' Stops pr's job sequencer: the licence check that init queued would otherwise run in the
+    ''' Stops pr's job sequencer (Setup does, after init): the licence check that init queued would otherwise run in the
     ''' message loop of a later modal window (and end the process); the tests stay behind it.
     '''</summary>
     Sub Quiet(pr As proces)
@@ -316,8 +306,17 @@ Friend Module JobKit
 
     ''' <summary>The program's main window (its default instance, My.Forms.Form1).</summary>
     Function MainForm() As Form1
-        Dim forms = GetType(Form1).Assembly.GetType("ixvebex.My.MyProject").GetProperty("Forms", All).GetValue(Nothing)
-        Return Fld(forms, "Form1")
+        Return DefaultForm("Form1")
+    End Function
+
+    ''' <summary>A form's default instance (My.Forms), as the program reaches its dialogs.</summary>
+    Function DefaultForm(name As String) As Form
+        Return Fld(DefaultForms(), name)
+    End Function
+
+    ''' <summary>My.Forms, the program's default instances (one set per thread).</summary>
+    Function DefaultForms() As Object
+        Return GetType(Form1).Assembly.GetType("ixvebex.My.MyProject").GetProperty("Forms", All).GetValue(Nothing)
     End Function
 
     ''' <summary>A worker of the main loop, as the job sequencer starts it.</summary>

@@ -12,13 +12,6 @@ Imports Xunit
 ''' behind the licence check with the test certificate, the stand-ins' folder and the validator.
 ''' </summary>
 Friend Module Behind
-    Private Const all As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    ''' <summary>A form's default instance (My.Forms), as the program reaches its dialogs.</summary>
-    Public Function DefaultForm(name As String) As Form
-        Return Fld(GetType(Form1).Assembly.GetType("ixvebex.My.MyProject").GetProperty("Forms", all).GetValue(Nothing), name)
-    End Function
-
     ''' <summary>
     ''' Behind the licence check: the test certificate in the user's store, taken from there as
     ''' initc lists it (initc itself ends in the licence dialog, whose server's stand-in refuses),

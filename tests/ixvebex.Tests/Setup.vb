@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Reflection
+Imports System.Threading
 Imports MongoDB.Driver
 Imports Xunit
 
@@ -9,7 +11,10 @@ Imports Xunit
 ''' What each test of part 001 starts from: an AppData folder of its own (XDG_CONFIG_HOME) with a
 ''' myset.xml naming a database of its own on the MongoDB stand-in (or BELRILIX_TEST_MONGO) and,
 ''' when BELRILIX_TEST_HOSTS is set, the web stand-in; then proces.init as Form1_Load runs it. The
-''' licence check that init queues never runs here (no message loop): the tests begin behind it.
+''' licence check that init queues is stopped at once: the tests begin behind it. Each test starts
+''' with no form of an earlier test open, no WinForms timer of one pending, and its workers'
+''' completions posted to its own thread (see OneThread); a modal window left open for a minute
+''' is closed and fails the test (Watch) instead of hanging the run.
 ''' </summary>
 Public Class Setup
     Implements IDisposable
@@ -43,16 +48,57 @@ Public Class Setup
         Dim hosts = Environment.GetEnvironmentVariable("BELRILIX_TEST_HOSTS")
         File.WriteAllText(Path.Combine(dir, "IxveBex", "myset.xml"),
             "<belrilix><mongo>" & url & "</mongo>" & If(hosts Is Nothing, "", "<hosts>" & hosts & "</hosts>") & "</belrilix>")
+        Clean()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         pr = New proces
         Form1.pr = pr
         pr.init()
+        Quiet(pr)
+        dog = New System.Threading.Timer(AddressOf Watch, Nothing, 1000, 1000)
+    End Sub
+
+    ''' <summary>Closes every open form and the My.Forms default instances; disarms every timer.</summary>
+    Private Shared Sub Clean()
+        For Each f In Application.OpenForms.Cast(Of Form).ToList
+            f.Dispose()
+        Next
+        Dim forms = DefaultForms()
+        For Each p In forms.GetType.GetProperties.Where(Function(x) GetType(Form).IsAssignableFrom(x.PropertyType))
+            If forms.GetType.GetField("m_" & p.Name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)?.GetValue(forms) IsNot Nothing Then p.SetValue(forms, Nothing)
+        Next
+        Isolate()
+    End Sub
+
+    Private dog As System.Threading.Timer
+    Private ReadOnly seen As New Dictionary(Of Form, Date), closed As New List(Of String)
+
+    Private Sub Watch(state As Object)
+        Try
+            For Each f In Application.OpenForms.Cast(Of Form).ToList.Where(Function(x) x.Visible AndAlso x.Modal)
+                If Not seen.ContainsKey(f) Then seen(f) = Date.Now
+                If Date.Now - seen(f) > TimeSpan.FromSeconds(60) Then
+                    Dim msg As Object = ""
+                    Try
+                        msg = Fld(f, "msgbox_text") ' Mono's MessageBoxForm draws its text itself
+                    Catch ex As MissingMemberException
+                    End Try
+                    SyncLock closed
+                        closed.Add(f.GetType.Name & " «" & f.Text & "» " & msg)
+                    End SyncLock
+                    seen(f) = Date.MaxValue
+                    f.BeginInvoke(New Action(AddressOf f.Close))
+                End If
+            Next
+        Catch ex As Exception ' the forms changed meanwhile (an error here would end the run)
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' The licence check that init queued stays queued no longer.
-        pr.nextseq("")
+        dog.Dispose()
+        Clean()
         Dim u As New MongoUrl(url)
         Call New MongoClient(u).DropDatabase(u.DatabaseName)
         Directory.Delete(dir, True)
+        If closed.Count > 0 Then Throw New Xunit.Sdk.XunitException("Left open, closed by the watchdog: " & String.Join("; ", closed))
     End Sub
 End Class

@@ -12,7 +12,6 @@ Public Class StartJobs
         Using s As New Setup
             ' Form1 loads as the program starts (its Load runs init); the licence check that init
             ' queues is stopped.
-            Isolate()
             Dim f1 = MainForm()
             f1.Show()
             Quiet(s.pr)
@@ -41,10 +40,13 @@ Public Class StartJobs
                 Assert.Equal("D100", de.Find(Function(x) x.cui = 1590082).First.tip)
                 Assert.False(File.Exists(Path.Combine(import, "d100.xml")))
             Finally
-                s.pr.bgt?.CancelAsync()
-                s.pr.bgt_pr?.CancelAsync()
+                ' The workers end here: their completions (posted to this thread) run in this test.
+                Dim ws = {s.pr.bgt, s.pr.bgt_pr}.Where(Function(w) w IsNot Nothing).ToArray
+                For Each w In ws
+                    w.CancelAsync()
+                Next
+                Assert.True(Pump(Function() ws.All(Function(w) Not w.IsBusy), 60), "the workers did not stop")
                 f1.Hide()
-                Threading.Thread.Sleep(6000)
             End Try
         End Using
     End Sub
