@@ -75,8 +75,6 @@ Public Class MailJobs
             Dim user = contabil(s.pr)
             Dim firma = "Firma " & Guid.NewGuid().ToString("N").Substring(0, 8)
             s.pr.mySet.htmsg("m1") = New proces.oHtm With {.imp = True, .nume = "Declarații", .cat = "Email declarații", .subject = "Declarații {FIRMA} {LUNA}", .message = "<p>Atașat {TIP}</p>"}
-            ' Kept in the settings document too, as Dialog5 saves templates.
-            s.pr.db.GetCollection(Of proces.oSy)("sy").ReplaceOne(Builders(Of proces.oSy).Filter.Eq(Of Integer)("_id", 0), s.pr.mySet, New ReplaceOptions With {.IsUpsert = True})
             Dim cf As New proces.oCf With {._id = 1590082, .firma = firma, .email = "client@belrilix.test", .res = user}
             s.pr.db.GetCollection(Of proces.oCf)("cf").InsertOne(cf)
             Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = cf._id, .firma = firma, .tip = "D300", .luna = "2026-11", .stare_tip = 20,

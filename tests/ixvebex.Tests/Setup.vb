@@ -40,7 +40,16 @@ Public Class Setup
         ' Mono fixes the user's certificate store and key folders at their first use in the
         ' process, from XDG_CONFIG_HOME, which each test changes: use them first here.
         TestCert.InStore()
+        For Each f In GetType(Form1).GetFields(BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+            If Not f.IsInitOnly Then form1Shared(f) = f.GetValue(Nothing)
+        Next
     End Sub
+
+    ''' <summary>
+    ''' Form1's shared fields (the lists' filters and sort orders, the search texts) as the program
+    ''' starts with them: one test's search must not filter another's lists.
+    ''' </summary>
+    Private Shared ReadOnly form1Shared As New Dictionary(Of FieldInfo, Object)
 
     Public Sub New()
         Directory.CreateDirectory(Path.Combine(dir, "IxveBex"))
@@ -49,6 +58,10 @@ Public Class Setup
         File.WriteAllText(Path.Combine(dir, "IxveBex", "myset.xml"),
             "<belrilix><mongo>" & url & "</mongo>" & If(hosts Is Nothing, "", "<hosts>" & hosts & "</hosts>") & "</belrilix>")
         Clean()
+        For Each f In form1Shared
+            f.Key.SetValue(Nothing, f.Value)
+            If TypeOf f.Value Is IDictionary Then CType(f.Value, IDictionary).Clear()
+        Next
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         pr = New proces
         Form1.pr = pr
