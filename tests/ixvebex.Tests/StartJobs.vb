@@ -29,6 +29,8 @@ Public Class StartJobs
             s.pr.db.GetCollection(Of oSy)("sy").UpdateOne(Builders(Of oSy).Filter.Empty, Builders(Of oSy).Update.Set(Function(x) x.sfolder, import))
             Try
                 s.pr.start2()
+                ' The steps start2 queues on the sequencer (the interface's checks) are not this test's.
+                Quiet(s.pr)
                 Assert.True(f1.Visible)
                 Assert.True(s.pr.bgt.IsBusy)
                 Assert.True(s.pr.bgt_pr.IsBusy)
