@@ -92,6 +92,10 @@ Public Module Efactura
         Return Nothing
     End Function
 
+    Private Function Json(o As Object, Optional status As Integer = 200) As Resp
+        Return Resp.Text(New JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json", status)
+    End Function
+
     Private Function XmlAnswer(ns As String, attrs As Dictionary(Of String, String), Optional errors As IEnumerable(Of String) = Nothing, Optional errTag As String = "Errors") As Resp
         Dim x As New XmlDocument
         x.AppendChild(x.CreateXmlDeclaration("1.0", "UTF-8", "yes"))

@@ -24,6 +24,10 @@ Public Module Etransport
         Return d
     End Function
 
+    Private Function Json(o As Object, Optional status As Integer = 200) As Resp
+        Return Resp.Text(New JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json", status)
+    End Function
+
     Private Function Errors(ParamArray msgs As String()) As Resp
         Return Json(New Dictionary(Of String, Object) From {
             {"dateResponse", Efactura.RoNow().ToString("yyyyMMddHHmm")}, {"ExecutionStatus", 1},

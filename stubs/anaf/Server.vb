@@ -74,11 +74,6 @@ Public Module Server
         Loop
     End Sub
 
-    ''' <summary>An answer in JSON, as the services' clients read it.</summary>
-    Public Function Json(o As Object, Optional status As Integer = 200) As Resp
-        Return Resp.Text(New Web.Script.Serialization.JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json; charset=utf-8", status)
-    End Function
-
     Private Sub Serve(c As HttpListenerContext)
         Dim res As Resp
         Try
