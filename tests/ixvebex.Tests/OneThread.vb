@@ -32,16 +32,24 @@ Public Class OneThread
 
         Protected Overrides Sub RunTestCases(cases As IEnumerable(Of IXunitTestCase), sink As IMessageSink, opts As ITestFrameworkExecutionOptions)
             Dim t As New Thread(Sub()
-                                    ' WinForms posts its completions to this thread from now on.
-                                    Dim x = WindowsFormsSynchronizationContext.AutoInstall
-                                    Dim ctx As New Queue
-                                    SynchronizationContext.SetSynchronizationContext(ctx)
-                                    Dim r As New Runner(TestAssembly, cases, DiagnosticMessageSink, sink, opts)
-                                    r.RunAsync().ContinueWith(Sub() ctx.work.CompleteAdding())
-                                    For Each w In ctx.work.GetConsumingEnumerable
-                                        w()
-                                    Next
-                                    r.Dispose()
+                                    Try
+                                        ' WinForms posts its completions to this thread from now on.
+                                        Dim x = WindowsFormsSynchronizationContext.AutoInstall
+                                        Dim ctx As New Queue
+                                        SynchronizationContext.SetSynchronizationContext(ctx)
+                                        Dim r As New Runner(TestAssembly, cases, DiagnosticMessageSink, sink, opts)
+                                        r.RunAsync().ContinueWith(Sub() ctx.work.CompleteAdding())
+                                        For Each w In ctx.work.GetConsumingEnumerable
+                                            w()
+                                        Next
+                                        r.Dispose()
+                                    Catch ex As Exception
+                                        ' The test host ends a thread's uncaught exception silently and would wait
+                                        ' for this thread's results forever: end the run with the cause instead
+                                        ' (e.g. no X display).
+                                        Console.Error.WriteLine(ex)
+                                        Environment.Exit(1)
+                                    End Try
                                 End Sub)
             t.SetApartmentState(ApartmentState.STA)
             t.Start()
