@@ -59,7 +59,7 @@ Public Module Declaratii
         If cui = "" Or an = "" Then Return Eroare("Declaratia nu are cod fiscal sau perioada")
         Dim idx = Spv.NextId("index", 538562001)
         Dim tip = rad.Groups(1).Value.ToUpper
-        Dim dt = Spv.AcumRo()
+        Dim dt = Efactura.RoNow()
         Dim d = Spv.Dosar("declaratii")
         File.WriteAllBytes(Path.Combine(d, idx & ".pdf"), pdf)
         File.WriteAllText(Path.Combine(d, idx & ".txt"), String.Join(vbLf, {cui, tip, an, luna, dt.ToString("dd.MM.yyyy HH:mm:ss")}))

@@ -9,9 +9,9 @@
 Imports System.IO.Compression
 Imports System.Security.Cryptography
 Imports System.Text.RegularExpressions
-Imports System.Web.Script.Serialization
 
 Public Module Efactura
+    Private Const Envs As String = "prod|test"
     Private Const Hosts As String = "webserviceapl.anaf.ro|webservicesp.anaf.ro|api.anaf.ro"
     Private Const NsCbc As String = "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2"
     Private Const NsCac As String = "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2"
@@ -72,29 +72,14 @@ Public Module Efactura
         Next
         Return d
     End Function
+    ''' <summary>The records of a store's uploads (&lt;index&gt;.txt), by index.</summary>
+    Friend Function Metas(d As String) As List(Of Dictionary(Of String, String))
+        Return Directory.GetFiles(d, "*.txt").Where(Function(f) Regex.IsMatch(Path.GetFileName(f), "^\d+\.txt$")).
+            Select(Function(f) ReadMeta(f)).OrderBy(Function(m) Long.Parse(m("index"))).ToList
+    End Function
     Friend Sub WriteMeta(file As String, d As Dictionary(Of String, String))
         IO.File.WriteAllLines(file, d.Select(Function(x) x.Key & "=" & Uri.EscapeDataString(If(x.Value, ""))).ToArray)
     End Sub
-
-    Private Function Store(r As Req) As String
-        ' /prod/FCTEL/rest/... or /test/FCTEL/rest/...: each environment keeps its own files.
-        Dim env = If(r.Path.TrimStart("/"c).StartsWith("test/", StringComparison.OrdinalIgnoreCase), "test", "prod")
-        Dim d = Path.Combine(Server.Data, "efactura", env)
-        Directory.CreateDirectory(d)
-        Return d
-    End Function
-
-    ''' <summary>api.anaf.ro takes only calls with an OAuth token; the answer then carries error_description.</summary>
-    Private Function Unauthorized(r As Req) As Resp
-        If r.Host = "api.anaf.ro" AndAlso Not If(r.Headers("Authorization"), "").StartsWith("Bearer ") Then
-            Return Resp.Text("{""error"":""invalid_token"",""error_description"":""Lipseste token-ul OAuth""}", "application/json", 401)
-        End If
-        Return Nothing
-    End Function
-
-    Private Function Json(o As Object, Optional status As Integer = 200) As Resp
-        Return Resp.Text(New JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json", status)
-    End Function
 
     Private Function XmlAnswer(ns As String, attrs As Dictionary(Of String, String), Optional errors As IEnumerable(Of String) = Nothing, Optional errTag As String = "Errors") As Resp
         Dim x As New XmlDocument
@@ -112,6 +97,14 @@ Public Module Efactura
             Next
         End If
         Return Resp.Text(x.OuterXml, "application/xml; charset=utf-8")
+    End Function
+
+    ''' <summary>The file as XML, or Nothing with the error added to errs.</summary>
+    Private Function Parse(xb As Byte(), errs As List(Of String)) As XmlDocument
+        Dim bad As String = Nothing
+        Dim x = LoadXml(xb, bad)
+        If x Is Nothing Then errs.Add("E: " & bad)
+        Return x
     End Function
 
     Private Function Node(x As XmlNode, path As String, ns As XmlNamespaceManager) As String
@@ -134,15 +127,8 @@ Public Module Efactura
     ''' </summary>
     Private Function CheckUbl(xb As Byte(), code As String, ByRef seller As String, ByRef buyer As String, ByRef typeCode As String) As List(Of String)
         Dim errs As New List(Of String)
-        Dim x As New XmlDocument
-        Try
-            Using ms As New MemoryStream(xb)
-                x.Load(ms)
-            End Using
-        Catch ex As Exception
-            errs.Add("E: Fisierul transmis nu este un XML valid: " & ex.Message)
-            Return errs
-        End Try
+        Dim x = Parse(xb, errs)
+        If x Is Nothing Then Return errs
         Dim root = x.DocumentElement
         Dim doc = If(code = "FCN", "CreditNote", "Invoice")
         If root.LocalName <> doc OrElse root.NamespaceURI <> "urn:oasis:names:specification:ubl:schema:xsd:" & doc & "-2" Then
@@ -213,15 +199,8 @@ Public Module Efactura
     ''' <summary>The CII invoice (standard CII): well formed, the right root, number, date and parties.</summary>
     Private Function CheckCii(xb As Byte(), ByRef seller As String, ByRef buyer As String, ByRef typeCode As String) As List(Of String)
         Dim errs As New List(Of String)
-        Dim x As New XmlDocument
-        Try
-            Using ms As New MemoryStream(xb)
-                x.Load(ms)
-            End Using
-        Catch ex As Exception
-            errs.Add("E: Fisierul transmis nu este un XML valid: " & ex.Message)
-            Return errs
-        End Try
+        Dim x = Parse(xb, errs)
+        If x Is Nothing Then Return errs
         Dim ns As New XmlNamespaceManager(x.NameTable)
         ns.AddNamespace("rsm", "urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100")
         ns.AddNamespace("ram", "urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100")
@@ -243,11 +222,8 @@ Public Module Efactura
     End Function
 
     ''' <summary>validare/FACT1 or validare/FCN: the checks of an upload, answered in JSON.</summary>
-    <Route(Hosts, "/prod/FCTEL/rest/validare/")>
-    <Route(Hosts, "/test/FCTEL/rest/validare/")>
+    <Route(Hosts, "/FCTEL/rest/validare/", Envs)>
     Public Function Validare(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Dim code = r.Path.Substring(r.Path.LastIndexOf("/"c) + 1).ToUpper
         Dim trace = Guid.NewGuid.ToString
         If code <> "FACT1" AndAlso code <> "FCN" Then
@@ -266,11 +242,8 @@ Public Module Efactura
     ''' gives it an upload index and checks it at once; the answer carries the index, or Errors when
     ''' the request itself is wrong.
     ''' </summary>
-    <Route(Hosts, "/prod/FCTEL/rest/upload")>
-    <Route(Hosts, "/test/FCTEL/rest/upload")>
+    <Route(Hosts, "/FCTEL/rest/upload", Envs)>
     Public Function Upload(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Const ns = "mfp:anaf:dgti:spv:respUploadFisier:v1"
         Dim dr = RoNow().ToString("yyyyMMddHHmm")
         Dim std = If(r.Query("standard"), "").ToUpper
@@ -289,7 +262,7 @@ Public Module Efactura
             Return XmlAnswer(ns, New Dictionary(Of String, String) From {{"dateResponse", dr}, {"ExecutionStatus", "1"}}, {bad})
         End If
         SyncLock Server.Gate
-            Dim d = Store(r)
+            Dim d = EnvFolder(r, "efactura")
             Dim idx = NextNumber(Path.Combine(d, "index.txt"), 4000000001)
             IO.File.WriteAllBytes(Path.Combine(d, idx & ".xml"), r.Body)
             Dim m As New Dictionary(Of String, String) From {
@@ -328,15 +301,8 @@ Public Module Efactura
     ''' </summary>
     Private Function CheckRasp(d As String, xb As Byte(), cif As String, m As Dictionary(Of String, String)) As List(Of String)
         Dim errs As New List(Of String)
-        Dim x As New XmlDocument
-        Try
-            Using ms As New MemoryStream(xb)
-                x.Load(ms)
-            End Using
-        Catch ex As Exception
-            errs.Add("E: Fisierul transmis nu este un XML valid: " & ex.Message)
-            Return errs
-        End Try
+        Dim x = Parse(xb, errs)
+        If x Is Nothing Then Return errs
         Dim h = x.DocumentElement
         If h.LocalName <> "header" OrElse h.NamespaceURI <> "mfp:anaf:dgti:spv:reqMesaj:v1" Then
             errs.Add("E: Elementul radacina trebuie sa fie header (mfp:anaf:dgti:spv:reqMesaj:v1)")
@@ -362,17 +328,14 @@ Public Module Efactura
     End Function
 
     ''' <summary>stareMesaj?id_incarcare=N: ok or nok with the download id, or Errors.</summary>
-    <Route(Hosts, "/prod/FCTEL/rest/stareMesaj")>
-    <Route(Hosts, "/test/FCTEL/rest/stareMesaj")>
+    <Route(Hosts, "/FCTEL/rest/stareMesaj", Envs)>
     Public Function StareMesaj(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Const ns = "mfp:anaf:dgti:efactura:stareMesajFactura:v1"
         Dim id = If(r.Query("id_incarcare"), "")
         If Not Regex.IsMatch(id, "^\d+$") Then
             Return XmlAnswer(ns, New Dictionary(Of String, String), {"Id_incarcare introdus= " & id & " nu este un numar intreg"})
         End If
-        Dim f = Path.Combine(Store(r), id & ".txt")
+        Dim f = Path.Combine(EnvFolder(r, "efactura"), id & ".txt")
         If Not IO.File.Exists(f) Then
             Return XmlAnswer(ns, New Dictionary(Of String, String), {"Nu exista factura cu id_incarcare= " & id})
         End If
@@ -384,22 +347,14 @@ Public Module Efactura
     ''' descarcare?id=N: a ZIP with the file the message is about (the invoice, the buyer's message,
     ''' or the list of errors for a rejected upload) and the service's signature over it.
     ''' </summary>
-    <Route(Hosts, "/prod/FCTEL/rest/descarcare")>
-    <Route(Hosts, "/test/FCTEL/rest/descarcare")>
+    <Route(Hosts, "/FCTEL/rest/descarcare", Envs)>
     Public Function Descarcare(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Dim id = If(r.Query("id"), "")
         If Not Regex.IsMatch(id, "^\d+$") Then
             Return Json(New Dictionary(Of String, Object) From {{"eroare", "Id descarcare introdus= " & id & " nu este un numar intreg"}, {"titlu", "Descarcare mesaj"}})
         End If
-        Dim d = Store(r)
-        Dim m As Dictionary(Of String, String) = Nothing
-        For Each f In Directory.GetFiles(d, "*.txt")
-            If Not Regex.IsMatch(Path.GetFileName(f), "^\d+\.txt$") Then Continue For
-            Dim x = ReadMeta(f)
-            If x("descarcare") = id Then m = x : Exit For
-        Next
+        Dim d = EnvFolder(r, "efactura")
+        Dim m = Metas(d).FirstOrDefault(Function(x) x("descarcare") = id)
         If m Is Nothing Then
             Return Json(New Dictionary(Of String, Object) From {{"eroare", "Pentru id=" & id & " nu exista inregistrat niciun mesaj"}, {"titlu", "Descarcare mesaj"}})
         End If
@@ -450,11 +405,8 @@ Public Module Efactura
     ''' the messages of one tax code made in the interval, 500 a page: its uploads (sent invoices,
     ''' or errors), the invoices others uploaded for it (received) and the buyers' messages.
     ''' </summary>
-    <Route(Hosts, "/prod/FCTEL/rest/listaMesajePaginatieFactura")>
-    <Route(Hosts, "/test/FCTEL/rest/listaMesajePaginatieFactura")>
+    <Route(Hosts, "/FCTEL/rest/listaMesajePaginatieFactura", Envs)>
     Public Function Lista(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Dim cif = If(r.Query("cif"), ""), st = If(r.Query("startTime"), ""), en = If(r.Query("endTime"), ""), pg = If(r.Query("pagina"), "1"), fl = If(r.Query("filtru"), "").ToUpper
         Dim err As String = Nothing
         Dim t0, t1 As Date
@@ -477,11 +429,9 @@ Public Module Efactura
             End If
         End If
         If err IsNot Nothing Then Return Json(New Dictionary(Of String, Object) From {{"eroare", err}, {"titlu", "Lista Mesaje"}})
-        Dim d = Store(r)
+        Dim d = EnvFolder(r, "efactura")
         Dim all As New List(Of Dictionary(Of String, Object))
-        For Each f In Directory.GetFiles(d, "*.txt").OrderBy(Function(x) x)
-            If Not Regex.IsMatch(Path.GetFileName(f), "^\d+\.txt$") Then Continue For
-            Dim m = ReadMeta(f)
+        For Each m In Metas(d)
             Dim c = Date.Parse(m("creat"), Nothing, Globalization.DateTimeStyles.RoundtripKind).ToUniversalTime
             If c < t0 OrElse c > t1 Then Continue For
             Dim tip As String = Nothing, det As String = Nothing

@@ -10,35 +10,22 @@
 ' since.
 Imports System.Globalization
 Imports System.Text.RegularExpressions
-Imports System.Web.Script.Serialization
 
 Public Module Etransport
+    Private Const Envs As String = "prod|test"
     Private Const Hosts As String = "webserviceapl.anaf.ro|api.anaf.ro"
     Private Const NsEt As String = "mfp:anaf:dgti:eTransport:declaratie:v2"
     Private ReadOnly inv As CultureInfo = CultureInfo.InvariantCulture
 
-    Private Function Store(r As Req) As String
-        Dim env = If(r.Path.TrimStart("/"c).StartsWith("test/", StringComparison.OrdinalIgnoreCase), "test", "prod")
-        Dim d = Path.Combine(Server.Data, "etransport", env)
-        Directory.CreateDirectory(d)
-        Return d
-    End Function
-
-    Private Function Json(o As Object, Optional status As Integer = 200) As Resp
-        Return Resp.Text(New JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json", status)
-    End Function
-
     Private Function Errors(ParamArray msgs As String()) As Resp
         Return Json(New Dictionary(Of String, Object) From {
             {"dateResponse", Efactura.RoNow().ToString("yyyyMMddHHmm")}, {"ExecutionStatus", 1},
-            {"Errors", msgs.Select(Function(m) New Dictionary(Of String, Object) From {{"errorMessage", m}}).ToArray}, {"trace_id", Guid.NewGuid.ToString}})
+            {"Errors", Messages(msgs, "errorMessage")}, {"trace_id", Guid.NewGuid.ToString}})
     End Function
 
-    Private Function Unauthorized(r As Req) As Resp
-        If r.Host = "api.anaf.ro" AndAlso Not If(r.Headers("Authorization"), "").StartsWith("Bearer ") Then
-            Return Resp.Text("{""error"":""invalid_token"",""error_description"":""Lipseste token-ul OAuth""}", "application/json", 401)
-        End If
-        Return Nothing
+    ''' <summary>Messages as the answers list them: each an object with its text under key.</summary>
+    Private Function Messages(msgs As IEnumerable(Of String), key As String) As Dictionary(Of String, Object)()
+        Return msgs.Select(Function(m) New Dictionary(Of String, Object) From {{key, m}}).ToArray
     End Function
 
     ''' <summary>
@@ -47,7 +34,7 @@ Public Module Etransport
     ''' </summary>
     Private Function NewUit(d As String) As String
         Const abc = "0123456789ABCDEFGHIJKLMNPQRSTUVWXYZ"
-        Dim used As New HashSet(Of String)(Metas(d).Select(Function(m) m("uit")))
+        Dim used As New HashSet(Of String)(Efactura.Metas(d).Select(Function(m) m("uit")))
         Dim rnd As New Random
         Do
             Dim s As New StringBuilder
@@ -62,9 +49,9 @@ Public Module Etransport
         Loop
     End Function
 
-    Private Function Metas(d As String) As List(Of Dictionary(Of String, String))
-        Return Directory.GetFiles(d, "*.txt").Where(Function(f) Regex.IsMatch(Path.GetFileName(f), "^\d+\.txt$")).
-            Select(Function(f) Efactura.ReadMeta(f)).OrderBy(Function(m) Long.Parse(m("index"))).ToList
+    ''' <summary>The parts of the request's path after marker (upload/ETRANSP/cui/ver gives ETRANSP, cui, ver).</summary>
+    Private Function PathParts(r As Req, marker As String) As String()
+        Return r.Path.Substring(r.Path.IndexOf(marker, StringComparison.OrdinalIgnoreCase) + marker.Length).Trim("/"c).Split("/"c)
     End Function
 
     Private Function Attr(e As XmlElement, name As String) As String
@@ -128,37 +115,28 @@ Public Module Etransport
     ''' upload/ETRANSP/&lt;cui&gt;[/&lt;ver&gt;]: keeps the declaration, gives it an upload index
     ''' (and a UIT for a notification) and checks it; Errors when the request itself is wrong.
     ''' </summary>
-    <Route(Hosts, "/prod/ETRANSPORT/ws/v1/upload/")>
-    <Route(Hosts, "/test/ETRANSPORT/ws/v1/upload/")>
+    <Route(Hosts, "/ETRANSPORT/ws/v1/upload/", Envs)>
     Public Function Upload(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
-        Dim parts = r.Path.Substring(r.Path.IndexOf("/upload/", StringComparison.OrdinalIgnoreCase) + 8).Trim("/"c).Split("/"c)
+        Dim parts = PathParts(r, "/upload/")
         If parts(0) <> "ETRANSP" Then Return Errors("Standardul " & parts(0) & " nu este acceptat (ETRANSP)")
         Dim cui = If(parts.Length > 1, parts(1), "")
         Dim ver = If(parts.Length > 2, parts(2), "1")
         If Not Regex.IsMatch(cui, "^\d{2,13}$") OrElse Not Efactura.CifValid(cui) Then Return Errors("CIF introdus= " & cui & " nu este valid")
         If ver <> "1" AndAlso ver <> "2" Then Return Errors("Versiunea " & ver & " nu este acceptata")
-        Dim x As New XmlDocument
-        Try
-            Using ms As New MemoryStream(r.Body)
-                x.Load(ms)
-            End Using
-        Catch ex As Exception
-            Return Errors("Fisierul transmis nu este un XML valid: " & ex.Message)
-        End Try
+        Dim bad As String = Nothing
+        Dim x = LoadXml(r.Body, bad)
+        If x Is Nothing Then Return Errors(bad)
         Dim root = x.DocumentElement
         If root.LocalName <> "eTransport" OrElse root.NamespaceURI <> NsEt Then Return Errors("Elementul radacina trebuie sa fie eTransport (" & NsEt & ")")
         If Attr(root, "codDeclarant") <> cui Then Return Errors("codDeclarant=" & Attr(root, "codDeclarant") & " nu corespunde cu CIF introdus= " & cui)
-        Dim ns As New XmlNamespaceManager(x.NameTable)
-        ns.AddNamespace("e", NsEt)
+        Dim ns = NsOf(x)
         Dim kinds = {"notificare", "confirmare", "modifVehicul", "stergere"}
         Dim el = root.ChildNodes.OfType(Of XmlElement).Where(Function(c) kinds.Contains(c.LocalName)).ToList
         If el.Count <> 1 Then Return Errors("Declaratia trebuie sa contina exact unul din elementele notificare, confirmare, modifVehicul, stergere")
         Dim e = el(0)
         SyncLock Server.Gate
-            Dim d = Store(r)
-            Dim all = Metas(d)
+            Dim d = EnvFolder(r, "etransport")
+            Dim all = Efactura.Metas(d)
             Dim errs As New List(Of String)
             Dim m As New Dictionary(Of String, String) From {{"cui", cui}, {"ver", ver}, {"creat", Date.UtcNow.ToString("o")}}
             ' The UIT a declaration acts on: the one it confirms, changes, deletes or corrects.
@@ -197,19 +175,16 @@ Public Module Etransport
     End Function
 
     ''' <summary>stareMesaj/&lt;index&gt;: ok, or nok with the errors found.</summary>
-    <Route(Hosts, "/prod/ETRANSPORT/ws/v1/stareMesaj/")>
-    <Route(Hosts, "/test/ETRANSPORT/ws/v1/stareMesaj/")>
+    <Route(Hosts, "/ETRANSPORT/ws/v1/stareMesaj/", Envs)>
     Public Function StareMesaj(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
         Dim id = r.Path.Substring(r.Path.LastIndexOf("/"c) + 1)
         If Not Regex.IsMatch(id, "^\d+$") Then Return Errors("Index incarcare introdus= " & id & " nu este un numar intreg")
-        Dim f = Path.Combine(Store(r), id & ".txt")
+        Dim f = Path.Combine(EnvFolder(r, "etransport"), id & ".txt")
         If Not IO.File.Exists(f) Then Return Errors("Nu exista niciun mesaj pentru index_incarcare=" & id)
         Dim m = Efactura.ReadMeta(f)
         Dim ans As New Dictionary(Of String, Object) From {{"stare", m("stare")}, {"dateResponse", Efactura.RoNow().ToString("yyyyMMddHHmm")}, {"ExecutionStatus", 0}}
         If m("stare") <> "ok" Then
-            ans("Errors") = m("erori").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(x) New Dictionary(Of String, Object) From {{"errorMessage", x}}).ToArray
+            ans("Errors") = Messages(m("erori").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries), "errorMessage")
         End If
         ans("trace_id") = Guid.NewGuid.ToString
         Return Json(ans)
@@ -226,18 +201,15 @@ Public Module Etransport
     ''' declared or that name it, one entry per UIT (the latest correction), with its confirmation
     ''' and vehicle changes; deleted UITs are left out, rejected uploads carry their errors.
     ''' </summary>
-    <Route(Hosts, "/prod/ETRANSPORT/ws/v1/lista/")>
-    <Route(Hosts, "/test/ETRANSPORT/ws/v1/lista/")>
+    <Route(Hosts, "/ETRANSPORT/ws/v1/lista/", Envs)>
     Public Function Lista(r As Req) As Resp
-        Dim u = Unauthorized(r)
-        If u IsNot Nothing Then Return u
-        Dim parts = r.Path.Substring(r.Path.IndexOf("/lista/", StringComparison.OrdinalIgnoreCase) + 7).Trim("/"c).Split("/"c)
+        Dim parts = PathParts(r, "/lista/")
         Dim days As Integer
         If parts.Length < 2 OrElse Not Integer.TryParse(parts(0), days) OrElse days < 1 OrElse days > 60 Then Return Errors("Numarul de zile trebuie sa fie intre 1 si 60")
         Dim cui = parts(1)
         If Not Regex.IsMatch(cui, "^\d{2,13}$") Then Return Errors("CIF introdus= " & cui & " nu este un numar")
-        Dim d = Store(r)
-        Dim all = Metas(d)
+        Dim d = EnvFolder(r, "etransport")
+        Dim all = Efactura.Metas(d)
         Dim since = Date.UtcNow.AddDays(-days)
         Dim items As New List(Of Dictionary(Of String, Object))
         ' The latest notification of each UIT (a correction replaces what it corrects).
@@ -246,12 +218,9 @@ Public Module Etransport
             If Date.Parse(m("creat"), Nothing, DateTimeStyles.RoundtripKind).ToUniversalTime < since Then Continue For
             Dim uit = m("uit")
             If m("stare") = "ok" AndAlso all.Any(Function(a) a("tip") = "STERG" AndAlso a("stare") = "ok" AndAlso a("uit") = uit) Then Continue For
-            Dim x As New XmlDocument
-            x.Load(Path.Combine(d, m("index") & ".xml"))
-            Dim ns As New XmlNamespaceManager(x.NameTable)
-            ns.AddNamespace("e", NsEt)
-            Dim root = x.DocumentElement
-            Dim n = DirectCast(root.SelectSingleNode("e:notificare", ns), XmlElement)
+            Dim ns As XmlNamespaceManager = Nothing
+            Dim n = Stored(d, m, "notificare", ns)
+            Dim root = DirectCast(n.ParentNode, XmlElement)
             Dim p = DirectCast(n.SelectSingleNode("e:partenerComercial", ns), XmlElement)
             Dim t = DirectCast(n.SelectSingleNode("e:dateTransport", ns), XmlElement)
             If m("cui") <> cui AndAlso Attr(p, "cod") <> cui AndAlso Attr(t, "codOrgTransport") <> cui Then Continue For
@@ -287,23 +256,19 @@ Public Module Etransport
                 If Date.TryParseExact(Attr(t, "dataTransport"), "yyyy-MM-dd", inv, DateTimeStyles.None, dt) Then it("data_transp") = dt.ToString("yyyyMMddHHmmss")
             End If
             If m("stare") <> "ok" Then
-                it("mesaje") = m("erori").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(e) New Dictionary(Of String, Object) From {{"mesaj", e}}).ToArray
+                it("mesaje") = Messages(m("erori").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries), "mesaj")
             Else
                 ' The latest confirmation and every change of vehicle made for this UIT.
                 Dim conf = all.LastOrDefault(Function(a) a("tip") = "CONF" AndAlso a("stare") = "ok" AndAlso a("uit") = uit)
                 If conf IsNot Nothing Then
-                    Dim cx As New XmlDocument
-                    cx.Load(Path.Combine(d, conf("index") & ".xml"))
-                    Dim c = DirectCast(cx.DocumentElement.SelectSingleNode("e:confirmare", ns2(cx)), XmlElement)
+                    Dim c = Stored(d, conf, "confirmare")
                     Dim cd As New Dictionary(Of String, Object) From {{"tip_conf", Attr(c, "tipConfirmare")}}
                     If Attr(c, "observatii") <> "" Then cd("obs") = Attr(c, "observatii")
                     it("confirmare") = cd
                 End If
                 Dim mods As New List(Of Dictionary(Of String, Object))
                 For Each a In all.Where(Function(z) z("tip") = "MODIF" AndAlso z("stare") = "ok" AndAlso z("uit") = uit)
-                    Dim mx As New XmlDocument
-                    mx.Load(Path.Combine(d, a("index") & ".xml"))
-                    Dim v = DirectCast(mx.DocumentElement.SelectSingleNode("e:modifVehicul", ns2(mx)), XmlElement)
+                    Dim v = Stored(d, a, "modifVehicul")
                     Dim md As New Dictionary(Of String, Object) From {{"nr_veh", Attr(v, "nrVehicul")}}
                     If Attr(v, "nrRemorca1") <> "" Then md("nr_rem1") = Attr(v, "nrRemorca1")
                     If Attr(v, "nrRemorca2") <> "" Then md("nr_rem2") = Attr(v, "nrRemorca2")
@@ -321,9 +286,17 @@ Public Module Etransport
             {"titlu", "Lista Mesaje disponibile din ultimele " & days & " zile"}, {"numar_total", items.Count}})
     End Function
 
-    Private Function ns2(x As XmlDocument) As XmlNamespaceManager
+    Private Function NsOf(x As XmlDocument) As XmlNamespaceManager
         Dim n As New XmlNamespaceManager(x.NameTable)
         n.AddNamespace("e", NsEt)
         Return n
+    End Function
+
+    ''' <summary>The element kind (notificare, confirmare, ...) of a kept upload, with its namespaces in ns.</summary>
+    Private Function Stored(d As String, m As Dictionary(Of String, String), kind As String, Optional ByRef ns As XmlNamespaceManager = Nothing) As XmlElement
+        Dim x As New XmlDocument
+        x.Load(Path.Combine(d, m("index") & ".xml"))
+        ns = NsOf(x)
+        Return DirectCast(x.DocumentElement.SelectSingleNode("e:" & kind, ns), XmlElement)
     End Function
 End Module

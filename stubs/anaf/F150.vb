@@ -24,7 +24,7 @@ Public Module F150
         Dim cui = Spv.Camp(p, "cnpcui"), nume = Spv.Camp(p, "contribuabil"), adresa = Spv.Camp(p, "adresac")
         If Not Regex.IsMatch(cui, "^\d{2,13}$") Or nume.Trim = "" Or adresa.Trim = "" Then Return Spv.Html("<p>Completati corect datele contribuabilului.</p>")
         Dim xml = If(p.ContainsKey("documentconf"), Spv.TextDinPdf(p("documentconf"), "NR_CERTIF"), "")
-        Dim v = {nume, cui, Xfa(xml, "PRENUME2") & " " & Xfa(xml, "NUME2"), Xfa(xml, "CNP2"), Xfa(xml, "NR_CERTIF"), Xfa(xml, "DATA_CONFIRMARE"), Spv.AcumRo().ToString("dd.MM.yyyy"), adresa}
+        Dim v = {nume, cui, Xfa(xml, "PRENUME2") & " " & Xfa(xml, "NUME2"), Xfa(xml, "CNP2"), Xfa(xml, "NR_CERTIF"), Xfa(xml, "DATA_CONFIRMARE"), Efactura.RoNow().ToString("dd.MM.yyyy"), adresa}
         If v.Any(Function(x) x.Trim = "") Then Return Spv.Html("<p>Documentul de confirmare nu este valid.</p>")
         Dim nr = Spv.NextId("f150", 150000001)
         File.WriteAllText(Path.Combine(Spv.Dosar("f150"), cui & ".txt"), nr & vbLf & String.Join(vbLf, v))

@@ -4,7 +4,8 @@
 ' (e.g. http://127.0.0.1:8480) sends https://HOST/PATH?Q to http://127.0.0.1:8480/HOST/PATH?Q.
 ' Each service is a function marked <Route(hosts, path)> in this folder's files, found by
 ' reflection; the longest matching path wins. What the services receive is kept under the data
-' folder, so they answer from what the program sent before.
+' folder, so they answer from what the program sent before. Calls to api.anaf.ro without an
+' OAuth Bearer token are refused (401) before they reach a service.
 Imports System.Net
 Imports System.Reflection
 Imports System.Threading
@@ -12,10 +13,14 @@ Imports System.Threading
 <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
 Public Class RouteAttribute
     Inherits Attribute
-    ''' <summary>Hosts separated by "|"; Path is a prefix of the request's path.</summary>
-    Public ReadOnly Hosts As String(), Path As String
-    Public Sub New(hosts As String, path As String)
-        Me.Hosts = hosts.Split("|"c) : Me.Path = path
+    ''' <summary>
+    ''' Hosts separated by "|"; each of Paths is a prefix of the request's path: path itself, or,
+    ''' when envs names environments ("prod|test"), path after each of them (/prod/..., /test/...).
+    ''' </summary>
+    Public ReadOnly Hosts As String(), Paths As String()
+    Public Sub New(hosts As String, path As String, Optional envs As String = Nothing)
+        Me.Hosts = hosts.Split("|"c)
+        Me.Paths = If(envs Is Nothing, {path}, envs.Split("|"c).Select(Function(e) "/" & e & path).ToArray)
     End Sub
 End Class
 
@@ -47,7 +52,7 @@ Public Module Server
     Public Data As String = "data"
     ''' <summary>One lock for the services' files.</summary>
     Public ReadOnly Gate As New Object
-    Private routes As New List(Of Tuple(Of RouteAttribute, MethodInfo))
+    Private routes As New List(Of Tuple(Of String(), String, MethodInfo))
 
     Sub Main(args As String())
         Dim port = 8480
@@ -59,11 +64,13 @@ Public Module Server
         For Each t In Assembly.GetExecutingAssembly().GetTypes()
             For Each m In t.GetMethods(BindingFlags.Public Or BindingFlags.Static)
                 For Each r As RouteAttribute In m.GetCustomAttributes(GetType(RouteAttribute), False)
-                    routes.Add(Tuple.Create(r, m))
+                    For Each p In r.Paths
+                        routes.Add(Tuple.Create(r.Hosts, p, m))
+                    Next
                 Next
             Next
         Next
-        routes = routes.OrderByDescending(Function(r) r.Item1.Path.Length).ToList
+        routes = routes.OrderByDescending(Function(r) r.Item2.Length).ToList
         Dim l As New HttpListener
         l.Prefixes.Add("http://127.0.0.1:" & port & "/")
         l.Start()
@@ -73,6 +80,41 @@ Public Module Server
             ThreadPool.QueueUserWorkItem(Sub() Serve(c))
         Loop
     End Sub
+
+    ''' <summary>
+    ''' The folder of a service's environment under the data folder: a path that begins with
+    ''' /test/ keeps its files apart from /prod/.
+    ''' </summary>
+    Public Function EnvFolder(r As Req, service As String) As String
+        Dim env = If(r.Path.TrimStart("/"c).StartsWith("test/", StringComparison.OrdinalIgnoreCase), "test", "prod")
+        Dim d = Path.Combine(Data, service, env)
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    ''' <summary>A received file as XML, or Nothing with what is wrong with it in err.</summary>
+    Public Function LoadXml(b As Byte(), ByRef err As String) As XmlDocument
+        Dim x As New XmlDocument
+        Try
+            Using ms As New MemoryStream(b)
+                x.Load(ms)
+            End Using
+            Return x
+        Catch ex As Exception
+            err = "Fisierul transmis nu este un XML valid: " & ex.Message
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>api.anaf.ro takes only calls with an OAuth token (e-Factura, e-Transport).</summary>
+    Private Function Unauthorized(r As Req) As Boolean
+        Return r.Host = "api.anaf.ro" AndAlso Not If(r.Headers("Authorization"), "").StartsWith("Bearer ")
+    End Function
+
+    ''' <summary>An answer in JSON, as the services' clients read it.</summary>
+    Public Function Json(o As Object, Optional status As Integer = 200) As Resp
+        Return Resp.Text(New Web.Script.Serialization.JavaScriptSerializer With {.MaxJsonLength = Int32.MaxValue}.Serialize(o), "application/json; charset=utf-8", status)
+    End Function
 
     Private Sub Serve(c As HttpListenerContext)
         Dim res As Resp
@@ -86,8 +128,15 @@ Public Module Server
                 c.Request.InputStream.CopyTo(ms)
                 rq.Body = ms.ToArray()
             End Using
-            Dim r = routes.FirstOrDefault(Function(x) x.Item1.Hosts.Contains(rq.Host) AndAlso rq.Path.StartsWith(x.Item1.Path, StringComparison.OrdinalIgnoreCase))
-            res = If(r Is Nothing, Resp.Text("Not found", status:=404), DirectCast(r.Item2.Invoke(Nothing, {rq}), Resp))
+            Dim r = routes.FirstOrDefault(Function(x) x.Item1.Contains(rq.Host) AndAlso rq.Path.StartsWith(x.Item2, StringComparison.OrdinalIgnoreCase))
+            If r Is Nothing Then
+                res = Resp.Text("Not found", status:=404)
+            ElseIf Unauthorized(rq) Then
+                ' The answer then carries error_description, as the program reads it.
+                res = Resp.Text("{""error"":""invalid_token"",""error_description"":""Lipseste token-ul OAuth""}", "application/json", 401)
+            Else
+                res = DirectCast(r.Item3.Invoke(Nothing, {rq}), Resp)
+            End If
         Catch ex As Exception
             res = Resp.Text(ex.ToString(), status:=500)
         End Try

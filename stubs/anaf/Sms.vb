@@ -12,10 +12,6 @@ Public Module Sms
         New Dictionary(Of String, Object) From {{"id", 1}, {"name", "1897"}, {"pricePerMessage", 0.055}},
         New Dictionary(Of String, Object) From {{"id", 2}, {"name", "BelriLix"}, {"pricePerMessage", 0.045}}}
 
-    Private Function Json(o As Object, Optional status As Integer = 200) As Resp
-        Return Resp.Text(New JavaScriptSerializer().Serialize(o), "application/json; charset=utf-8", status)
-    End Function
-
     ''' <summary>Keeps the message and gives its id (its line in the gateway's file).</summary>
     Private Function Pastreaza(gw As String, numar As String, exp As String, text As String) As Integer
         SyncLock Gate

@@ -17,7 +17,6 @@ Public Module Spv
         {"Istoric bilant", {True, False}}}
     ''' <summary>Sessions opened by a login; the value tells whether it is authenticated.</summary>
     Private ReadOnly sesiuni As New Dictionary(Of String, Boolean)
-    Private ReadOnly ro As TimeZoneInfo = TimeZoneInfo.FindSystemTimeZoneById("Europe/Bucharest")
 
     Public Function Dosar(nume As String) As String
         Dim d = Path.Combine(Server.Data, nume)
@@ -35,16 +34,8 @@ Public Module Spv
         End SyncLock
     End Function
 
-    Public Function AcumRo() As Date
-        Return TimeZoneInfo.ConvertTime(Date.UtcNow, TimeZoneInfo.Utc, ro)
-    End Function
-
     Public Function Html(corp As String, Optional status As Integer = 200) As Resp
         Return Resp.Text("<html><body>" & corp & "</body></html>", "text/html; charset=utf-8", status)
-    End Function
-
-    Public Function Json(o As Object) As Resp
-        Return Resp.Text(New JavaScriptSerializer().Serialize(o), "application/json; charset=utf-8")
     End Function
 
 #Region "sesiuni"
@@ -195,7 +186,7 @@ Public Module Spv
         Dim d = Dosar("spv")
         File.WriteAllBytes(Path.Combine(d, id & ".pdf"), pdf)
         File.WriteAllText(Path.Combine(d, id & ".json"), New JavaScriptSerializer().Serialize(New Dictionary(Of String, Object) From {
-            {"data_creare", AcumRo().ToString("dd.MM.yyyy HH:mm:ss")}, {"cif", cif}, {"id_solicitare", If(idSolicitare = "", Nothing, idSolicitare)},
+            {"data_creare", Efactura.RoNow().ToString("dd.MM.yyyy HH:mm:ss")}, {"cif", cif}, {"id_solicitare", If(idSolicitare = "", Nothing, idSolicitare)},
             {"detalii", detalii}, {"tip", tip}, {"id", id.ToString}}))
         Return id
     End Function
@@ -205,7 +196,7 @@ Public Module Spv
         Dim zile = CInt(rq.Query("zile")), cif = rq.Query("cif")
         If zile < 1 Or zile > 60 Then Return Json(New With {.eroare = "Numarul de zile trebuie sa fie intre 1 si 60", .titlu = "Lista Mesaje"})
         Dim js As New JavaScriptSerializer, l As New List(Of Object)
-        Dim de = AcumRo().Date.AddDays(-zile + 1)
+        Dim de = Efactura.RoNow().Date.AddDays(-zile + 1)
         For Each f In Directory.GetFiles(Dosar("spv"), "*.json")
             Dim m = js.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(f))
             If m("cif") = cif AndAlso Date.ParseExact(m("data_creare"), "dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) >= de Then l.Add(m)
@@ -224,7 +215,7 @@ Public Module Spv
     ''' <summary>The answer to a request: its message, with the request's data in the PDF.</summary>
     Private Sub Raspuns(cif As String, detalii As String, idSol As String)
         Mesaj(cif, "RASPUNS SOLICITARE", detalii, idSol, PdfText({"Agentia Nationala de Administrare Fiscala", detalii,
-            "Raspuns la solicitarea cu id " & idSol & " din " & AcumRo().ToString("dd.MM.yyyy HH:mm")}))
+            "Raspuns la solicitarea cu id " & idSol & " din " & Efactura.RoNow().ToString("dd.MM.yyyy HH:mm")}))
     End Sub
 #End Region
 

@@ -64,7 +64,7 @@ Public Module Tva
             found.Add(Answer(reg(n.ToString), day))
         Next
         Dim ans As New Dictionary(Of String, Object) From {{"cod", 200}, {"message", "SUCCESS"}, {"found", found}, {"notFound", notFound}}
-        Return Resp.Text(New JavaScriptSerializer().Serialize(ans), "application/json; charset=utf-8")
+        Return Json(ans)
     End Function
 
     ''' <summary>One company as the registry shows it on a day.</summary>
