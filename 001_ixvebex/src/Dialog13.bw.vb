@@ -22,12 +22,6 @@ Partial Public Class Dialog13
         Dim an As String = CType(input(1), String)
         ' rf ends with a dot, and the pdf and xlsx extensions are appended to it later.
         rf = p.outfolder(False) & "raport_declaratii_" & p.timest(DateTime.Now) & "."
-        iTextSharp.text.FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
-        Dim times As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-        Dim timesbig As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
-        Dim timessmall As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 8)
-        Dim timextra As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
-        Dim package As New ExcelPackage()
         Dim luni As String() = {"Ian", "Feb", "Mar", "Apr", "Mai", "Iun", "Iul", "Aug", "Sep", "Oct", "Noi", "Dec"}
         Dim iTextRowCounter As Integer = 0
 
@@ -44,12 +38,11 @@ Partial Public Class Dialog13
         Next
         Dim cds As New List(Of oRdr)
         For Each cf As KeyValuePair(Of Long, proces.oCf) In cfs
-            bgw.ReportProgress(iTextRowCounter / cfs.Count * 95, New Object() {0, cf.Value.firma})
-            iTextRowCounter += 1
-            If bgw.CancellationPending Then
+            If pas(iTextRowCounter, cfs.Count, cf.Value.firma) Then
                 e.Cancel = True
                 Exit Sub
             End If
+            iTextRowCounter += 1
             If Not sels.Contains(cf.Key) Then Continue For
             Dim cd As New oRdr With {.nume = cf.Value.firma, .cui = cf.Value._id, .res = cf.Value.res}
             If des0.ContainsKey(cf.Key) Then
@@ -76,128 +69,46 @@ Partial Public Class Dialog13
         colh.AddRange({"Nume", "CIF", "Declarație"})
         colh.AddRange(luni)
         colh.Add("Total")
-        Dim wi As Integer() = {22, 8, 8, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 4}
-        Dim writer As PdfWriter = Nothing
-        Dim doc As New Document(PageSize.A4.Rotate, 30, 30, 20, 30)
-        Try
-            writer = PdfWriter.GetInstance(doc, New FileStream(rf & "pdf", FileMode.Create))
-        Catch ex As Exception
-            e.Result = ex.Message
-            Exit Sub
-        End Try
-        writer.PdfVersion = PdfWriter.VERSION_1_7
-        doc.AddTitle("Raport Declaratii")
-        doc.AddCreator("IxveBex")
-        Dim evento As New proces.pdfevents
-        writer.PageEvent = evento
-        doc.Open()
-        Dim header As New Paragraph("Declarații depuse în anul " & an & " (număr pe luna de raportare)", times)
-        header.Alignment = Element.ALIGN_CENTER
-        Dim table As New PdfPTable(wi.Length)
-        table.HeaderRows = 1
-        table.SetWidths(wi)
-        table.WidthPercentage = 100
-        table.DefaultCell.BorderColor = New BaseColor(Color.Black)
-        table.DefaultCell.Padding = 5
-        Dim pdfCell As PdfPCell
-        For Each cl As String In colh
-            pdfCell = New PdfPCell(New Phrase(cl, timesbig))
-            pdfCell.MinimumHeight = 30
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            table.AddCell(pdfCell)
-        Next
-        For Each cd1 In cds
-            ' Name and CIF span one row per declaration type, or the single empty row.
-            Dim oct As Integer = Math.Max(1, cd1.tips.Count)
-            pdfCell = New PdfPCell(New Phrase(cd1.nume, timessmall))
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            pdfCell.Rowspan = oct
-            table.AddCell(pdfCell)
-            pdfCell = New PdfPCell(New Phrase(cd1.cui, timessmall))
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            pdfCell.HorizontalAlignment = Element.ALIGN_RIGHT
-            pdfCell.Rowspan = oct
-            table.AddCell(pdfCell)
-            If cd1.tips.Count = 0 Then
-                pdfCell = New PdfPCell(New Phrase("-", timessmall))
-                pdfCell.Colspan = 14
-                pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-                table.AddCell(pdfCell)
-            End If
-            For Each rs As KeyValuePair(Of String, Integer()) In cd1.tips
-                pdfCell = New PdfPCell(New Phrase(rs.Key, timessmall))
-                pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-                table.AddCell(pdfCell)
-                For lu As Integer = 0 To 11
-                    pdfCell = New PdfPCell(New Phrase(If(rs.Value(lu) > 0, CStr(rs.Value(lu)), ""), timessmall))
-                    pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-                    pdfCell.HorizontalAlignment = Element.ALIGN_CENTER
-                    table.AddCell(pdfCell)
-                Next
-                pdfCell = New PdfPCell(New Phrase(CStr(rs.Value.Sum), timesbig))
-                pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-                pdfCell.HorizontalAlignment = Element.ALIGN_CENTER
-                table.AddCell(pdfCell)
-            Next
-        Next
-        Dim footer As New Paragraph("BelriLix . " & Date.Now.ToString("dd.MM.yyyy HH:mm"), timextra)
-        footer.Alignment = Element.ALIGN_CENTER
-        table.SpacingBefore = 10.0F
-        doc.Add(header)
-        doc.Add(footer)
-        doc.Add(table)
-        doc.Close()
-
-        Dim xws As ExcelWorksheet = package.Workbook.Worksheets.Add("Declaratii" & an)
-        xws.Row(1).Height = 30
-        colh.Add("Responsabil")
-        Dim cc As Integer = 1
-        For Each cl As String In colh
-            xws.Cells(1, cc).Value = cl
-            cc += 1
-        Next
-        Dim x As Integer = 2
-        Dim row As New List(Of Object)
+        Dim xrows As New List(Of Object())
         For Each cd In cds
             For Each rs As KeyValuePair(Of String, Integer()) In cd.tips
-                row.Clear()
-                row.AddRange(New Object() {cd.nume, cd.cui, rs.Key})
+                Dim row As New List(Of Object) From {cd.nume, cd.cui, rs.Key}
                 For lu As Integer = 0 To 11
                     row.Add(rs.Value(lu))
                 Next
                 row.Add(rs.Value.Sum)
                 row.Add(cd.res)
-                cc = 1
-                For Each c In row
-                    xws.Cells(x, cc).Value = c
-                    cc += 1
-                Next
-                x += 1
+                xrows.Add(row.ToArray)
             Next
         Next
-        Using rgs As ExcelRange = xws.Cells(xws.Dimension.Start.Row, xws.Dimension.Start.Column, Math.Max(2, xws.Dimension.End.Row), xws.Dimension.End.Column)
-            rgs.Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center
-            Dim t2 As OfficeOpenXml.Table.ExcelTable = xws.Tables.Add(rgs, "tbla")
-            t2.TableStyle = OfficeOpenXml.Table.TableStyles.Light14
-            t2.ShowFilter = True
-            t2.ShowTotal = True
-            t2.Columns(0).TotalsRowLabel = "Total"
-            ' Columns 3 to 15 are the twelve months and the yearly total.
-            For ci As Integer = 3 To 15
-                t2.Columns(ci).TotalsRowFunction = OfficeOpenXml.Table.RowFunctions.Sum
-            Next
-            rgs.AutoFitColumns()
-        End Using
-        p.xlsxfit(package, "Raport Declaratii")
-        Try
-            package.SaveAs(New FileInfo(rf & "xlsx"))
-        Catch ex As Exception
-            e.Result = ex.Message
-            Exit Sub
-        End Try
-        Diagnostics.Process.Start(rf & format)
-        bgw.ReportProgress(100, New Object() {0, "Gata"})
-        e.Result = ""
+        ' Columns 3 to 15 of the sheet are the twelve months and the yearly total.
+        e.Result = raport(p, "Raport Declaratii", "Declarații depuse în anul " & an & " (număr pe luna de raportare)",
+            colh, {22, 8, 8, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 3, 4},
+            Sub(table, timessmall, timesbig)
+                For Each cd1 In cds
+                    ' Name and CIF span one row per declaration type, or the single empty row.
+                    Dim oct As Integer = Math.Max(1, cd1.tips.Count)
+                    Dim pdfCell As PdfPCell = celula(cd1.nume, timessmall)
+                    pdfCell.Rowspan = oct
+                    table.AddCell(pdfCell)
+                    pdfCell = celula(cd1.cui, timessmall, Element.ALIGN_RIGHT)
+                    pdfCell.Rowspan = oct
+                    table.AddCell(pdfCell)
+                    If cd1.tips.Count = 0 Then
+                        pdfCell = celula("-", timessmall)
+                        pdfCell.Colspan = 14
+                        table.AddCell(pdfCell)
+                    End If
+                    For Each rs As KeyValuePair(Of String, Integer()) In cd1.tips
+                        table.AddCell(celula(rs.Key, timessmall))
+                        For lu As Integer = 0 To 11
+                            table.AddCell(celula(If(rs.Value(lu) > 0, CStr(rs.Value(lu)), ""), timessmall, Element.ALIGN_CENTER))
+                        Next
+                        table.AddCell(celula(CStr(rs.Value.Sum), timesbig, Element.ALIGN_CENTER))
+                    Next
+                Next
+            End Sub,
+            "Declaratii" & an, xrows, Enumerable.Range(3, 13))
     End Sub
 
     ''' <summary>
@@ -212,12 +123,6 @@ Partial Public Class Dialog13
         Dim p As proces = CType(input(0), proces)
         Dim an As Integer = Integer.Parse(CType(input(1), String))
         rf = p.outfolder(False) & "raport_bilanturi_" & p.timest(DateTime.Now) & "."
-        iTextSharp.text.FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
-        Dim times As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 12)
-        Dim timesbig As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
-        Dim timessmall As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 8)
-        Dim timextra As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
-        Dim package As New ExcelPackage()
         Dim ani As New List(Of Integer)
         For a As Integer = an - 4 To an
             ani.Add(a)
@@ -231,12 +136,11 @@ Partial Public Class Dialog13
         Dim cds As New Dictionary(Of Long, oRbil)
         Dim j As Integer = 0
         For Each mySp In sps
-            bgw.ReportProgress(CInt(j / Math.Max(1, sps.Count) * 95), New Object() {0, mySp.firma})
-            j += 1
-            If bgw.CancellationPending Then
+            If pas(j, sps.Count, mySp.firma) Then
                 e.Cancel = True
                 Exit Sub
             End If
+            j += 1
             If Not (sels.Contains(mySp.cui) AndAlso mySp.detalii.Contains("duplicat Istoric bilant") AndAlso cfs.ContainsKey(mySp.cui)) Then Continue For
             If Not cds.ContainsKey(mySp.cui) Then
                 Dim cf As proces.oCf = cfs(mySp.cui)
@@ -292,100 +196,30 @@ Partial Public Class Dialog13
         For Each a In ani
             colh.Add(a.ToString)
         Next
-        Dim wi As Integer() = {30, 10, 10, 10, 10, 10, 10}
-        Dim writer As PdfWriter = Nothing
-        Dim doc As New Document(PageSize.A4.Rotate, 30, 30, 20, 30)
-        Try
-            writer = PdfWriter.GetInstance(doc, New FileStream(rf & "pdf", FileMode.Create))
-        Catch ex As Exception
-            e.Result = ex.Message
-            Exit Sub
-        End Try
-        writer.PdfVersion = PdfWriter.VERSION_1_7
-        doc.AddTitle("Raport Bilanturi")
-        doc.AddCreator("IxveBex")
-        Dim evento As New proces.pdfevents
-        writer.PageEvent = evento
-        doc.Open()
-        Dim header As New Paragraph("Bilanțuri anuale depuse " & ani(0) & " - " & an & " (index înregistrare)", times)
-        header.Alignment = Element.ALIGN_CENTER
-        Dim table As New PdfPTable(wi.Length)
-        table.HeaderRows = 1
-        table.SetWidths(wi)
-        table.WidthPercentage = 100
-        table.DefaultCell.BorderColor = New BaseColor(Color.Black)
-        table.DefaultCell.Padding = 5
-        Dim pdfCell As PdfPCell
-        For Each cl As String In colh
-            pdfCell = New PdfPCell(New Phrase(cl, timesbig))
-            pdfCell.MinimumHeight = 30
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            table.AddCell(pdfCell)
-        Next
-        For Each cd In l
-            pdfCell = New PdfPCell(New Phrase(cd.firma, timessmall))
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            table.AddCell(pdfCell)
-            pdfCell = New PdfPCell(New Phrase(cd.cui, timessmall))
-            pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-            pdfCell.HorizontalAlignment = Element.ALIGN_RIGHT
-            table.AddCell(pdfCell)
-            For Each a In ani
-                pdfCell = New PdfPCell(New Phrase(bilval(cd, a), timessmall))
-                pdfCell.VerticalAlignment = Element.ALIGN_MIDDLE
-                pdfCell.HorizontalAlignment = Element.ALIGN_RIGHT
-                ' A missing balance sheet is shaded.
-                If bilval(cd, a) = "lipsă" Then pdfCell.BackgroundColor = New BaseColor(Color.MistyRose)
-                table.AddCell(pdfCell)
-            Next
-        Next
-        Dim footer As New Paragraph("BelriLix . " & Date.Now.ToString("dd.MM.yyyy HH:mm"), timextra)
-        footer.Alignment = Element.ALIGN_CENTER
-        table.SpacingBefore = 10.0F
-        doc.Add(header)
-        doc.Add(footer)
-        doc.Add(table)
-        doc.Close()
-
-        Dim xws As ExcelWorksheet = package.Workbook.Worksheets.Add("Bilanturi" & an)
-        xws.Row(1).Height = 30
-        colh.Add("Responsabil")
-        Dim cc As Integer = 1
-        For Each cl As String In colh
-            xws.Cells(1, cc).Value = cl
-            cc += 1
-        Next
-        Dim x As Integer = 2
+        Dim xrows As New List(Of Object())
         For Each cd In l
             Dim row As New List(Of Object) From {cd.firma, cd.cui}
             For Each a In ani
                 row.Add(If(cd.ans.ContainsKey(a) AndAlso cd.ans(a) > 0, CObj(cd.ans(a)), CObj(bilval(cd, a))))
             Next
             row.Add(cd.res)
-            cc = 1
-            For Each c In row
-                xws.Cells(x, cc).Value = c
-                cc += 1
-            Next
-            x += 1
+            xrows.Add(row.ToArray)
         Next
-        Using rgs As ExcelRange = xws.Cells(xws.Dimension.Start.Row, xws.Dimension.Start.Column, Math.Max(2, xws.Dimension.End.Row), xws.Dimension.End.Column)
-            rgs.Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center
-            Dim t2 As OfficeOpenXml.Table.ExcelTable = xws.Tables.Add(rgs, "tbla")
-            t2.TableStyle = OfficeOpenXml.Table.TableStyles.Light14
-            t2.ShowFilter = True
-            rgs.AutoFitColumns()
-        End Using
-        p.xlsxfit(package, "Raport Bilanturi")
-        Try
-            package.SaveAs(New FileInfo(rf & "xlsx"))
-        Catch ex As Exception
-            e.Result = ex.Message
-            Exit Sub
-        End Try
-        Diagnostics.Process.Start(rf & format)
-        bgw.ReportProgress(100, New Object() {0, "Gata"})
-        e.Result = ""
+        e.Result = raport(p, "Raport Bilanturi", "Bilanțuri anuale depuse " & ani(0) & " - " & an & " (index înregistrare)",
+            colh, {30, 10, 10, 10, 10, 10, 10},
+            Sub(table, timessmall, timesbig)
+                For Each cd In l
+                    table.AddCell(celula(cd.firma, timessmall))
+                    table.AddCell(celula(cd.cui, timessmall, Element.ALIGN_RIGHT))
+                    For Each a In ani
+                        Dim pdfCell As PdfPCell = celula(bilval(cd, a), timessmall, Element.ALIGN_RIGHT)
+                        ' A missing balance sheet is shaded.
+                        If bilval(cd, a) = "lipsă" Then pdfCell.BackgroundColor = New BaseColor(Color.MistyRose)
+                        table.AddCell(pdfCell)
+                    Next
+                Next
+            End Sub,
+            "Bilanturi" & an, xrows, Nothing)
     End Sub
 
     ''' <summary>
@@ -395,6 +229,111 @@ Partial Public Class Dialog13
     Private Function bilval(cd As oRbil, a As Integer) As String
         If cd.ans.ContainsKey(a) Then Return If(cd.ans(a) > 0, cd.ans(a).ToString, "depus")
         If a >= cd.startan AndAlso a < Date.Today.Year Then Return "lipsă"
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Progress of item i of n (up to 95%, the rest is the writing) with its name; True when the
+    ''' user has cancelled.
+    ''' </summary>
+    Private Function pas(i As Integer, n As Integer, nume As String) As Boolean
+        bgw.ReportProgress(CInt(i / Math.Max(1, n) * 95), New Object() {0, nume})
+        Return bgw.CancellationPending
+    End Function
+
+    ''' <summary>
+    ''' A vertically centred table cell; al is the horizontal alignment, -1 keeps the default.
+    ''' </summary>
+    Private Function celula(s As String, f As iTextSharp.text.Font, Optional al As Integer = -1) As PdfPCell
+        Dim c As New PdfPCell(New Phrase(s, f))
+        c.VerticalAlignment = Element.ALIGN_MIDDLE
+        If al >= 0 Then c.HorizontalAlignment = al
+        Return c
+    End Function
+
+    ''' <summary>
+    ''' Writes a report as the other report workers write theirs: rf & "pdf" (landscape A4, the
+    ''' title antet, a table of the column heads colh with the relative widths wi and the rows that
+    ''' pdfrows adds with the row and bold fonts, then the footer), and rf & "xlsx" (sheet foaie, the
+    ''' heads colh and "Responsabil" over xrows; with sume, a totals row summing those columns).
+    ''' Opens the file of the chosen format and returns "", or the error text.
+    ''' </summary>
+    Private Function raport(p As proces, titlu As String, antet As String, colh As List(Of String), wi As Integer(),
+                            pdfrows As Action(Of PdfPTable, iTextSharp.text.Font, iTextSharp.text.Font),
+                            foaie As String, xrows As List(Of Object()), sume As IEnumerable(Of Integer)) As String
+        ' Fonts are registered from the Windows folder so "Arial" resolves, and Identity-H encodes
+        ' the Romanian diacritics.
+        iTextSharp.text.FontFactory.RegisterDirectory(Environment.GetEnvironmentVariable("windir") & "\Fonts")
+        Dim times As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 12)
+        Dim timesbig As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
+        Dim timessmall As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 8)
+        Dim timextra As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
+        Dim writer As PdfWriter = Nothing
+        Dim doc As New Document(PageSize.A4.Rotate, 30, 30, 20, 30)
+        Try
+            writer = PdfWriter.GetInstance(doc, New FileStream(rf & "pdf", FileMode.Create))
+        Catch ex As Exception
+            Return ex.Message
+        End Try
+        writer.PdfVersion = PdfWriter.VERSION_1_7
+        doc.AddTitle(titlu)
+        doc.AddCreator("IxveBex")
+        writer.PageEvent = New proces.pdfevents
+        doc.Open()
+        Dim header As New Paragraph(antet, times)
+        header.Alignment = Element.ALIGN_CENTER
+        Dim table As New PdfPTable(wi.Length)
+        table.HeaderRows = 1
+        table.SetWidths(wi)
+        table.WidthPercentage = 100
+        table.DefaultCell.BorderColor = New BaseColor(Color.Black)
+        table.DefaultCell.Padding = 5
+        For Each cl As String In colh
+            Dim pdfCell As PdfPCell = celula(cl, timesbig)
+            pdfCell.MinimumHeight = 30
+            table.AddCell(pdfCell)
+        Next
+        pdfrows(table, timessmall, timesbig)
+        Dim footer As New Paragraph("BelriLix . " & Date.Now.ToString("dd.MM.yyyy HH:mm"), timextra)
+        footer.Alignment = Element.ALIGN_CENTER
+        table.SpacingBefore = 10.0F
+        doc.Add(header)
+        doc.Add(footer)
+        doc.Add(table)
+        doc.Close()
+
+        Dim package As New ExcelPackage()
+        Dim xws As ExcelWorksheet = package.Workbook.Worksheets.Add(foaie)
+        xws.Row(1).Height = 30
+        Dim x As Integer = 1
+        For Each row As Object() In New List(Of Object()) From {colh.Concat({"Responsabil"}).ToArray}.Concat(xrows)
+            For cc As Integer = 1 To row.Length
+                xws.Cells(x, cc).Value = row(cc - 1)
+            Next
+            x += 1
+        Next
+        Using rgs As ExcelRange = xws.Cells(xws.Dimension.Start.Row, xws.Dimension.Start.Column, Math.Max(2, xws.Dimension.End.Row), xws.Dimension.End.Column)
+            rgs.Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center
+            Dim t2 As OfficeOpenXml.Table.ExcelTable = xws.Tables.Add(rgs, "tbla")
+            t2.TableStyle = OfficeOpenXml.Table.TableStyles.Light14
+            t2.ShowFilter = True
+            If sume IsNot Nothing Then
+                t2.ShowTotal = True
+                t2.Columns(0).TotalsRowLabel = "Total"
+                For Each ci In sume
+                    t2.Columns(ci).TotalsRowFunction = OfficeOpenXml.Table.RowFunctions.Sum
+                Next
+            End If
+            rgs.AutoFitColumns()
+        End Using
+        p.xlsxfit(package, titlu)
+        Try
+            package.SaveAs(New FileInfo(rf & "xlsx"))
+        Catch ex As Exception
+            Return ex.Message
+        End Try
+        Diagnostics.Process.Start(rf & format)
+        bgw.ReportProgress(100, New Object() {0, "Gata"})
         Return ""
     End Function
 End Class

@@ -238,30 +238,7 @@ Public Class Dialog22
         ' av lists the known placeholders. Any braced name outside it is flagged unknown by tk.
         ' The category-specific names here are not produced by vars2vals and must arrive through
         ' oDr.vars.
-        Select Case cat
-            Case "Email declarații"
-                av.AddRange({"TIP", "LUNA", "DESCRIERE"})
-            Case "Email plăți", "Email somații", "SMS plăți"
-                av.AddRange({"LUNA", "SCADENTA", "SUM", "DESCRIERE", "TVA"})
-            Case "Email facturi"
-                av.AddRange({"FURNIZOR", "CUMPARATOR", "TIP", "SUM"})
-            Case "Email facturi sumar", "Email facturi erori"
-                av.AddRange({"DESCRIERE"})
-            Case "Email transporturi"
-                av.AddRange({"PARTENER", "TRANSPORTATOR"})
-            Case "Email spv"
-                av.AddRange({"DESCRIERE", "TIP"})
-            Case "Email notificări"
-                av.AddRange({"SUM"})
-            Case "Email solicitări"
-                av.AddRange({"ACTIVITATE", "SOLICITARE", "RASPUNS", "SUM"})
-            Case "Email reamintiri"
-                av.AddRange({"ACTIVITATE", "SOLICITARE", "SUM"})
-        End Select
-        av.AddRange({"FIRMA", "ROTVA", "CIF", "REGCOM", "ADRESA", "CODPOSTAL", "JUDET", "LOCALITATE", _
-                     "STRADA", "NUMAR", "BLOC", "SCARA", "ETAJ", "APARTAMENT", "TELEFON", "EMAIL", "IBAN", "BANCA", _
-                     "DATA", "AAAA", "LL", "ZZ", "IBANTREZ", "BANCATREZ", "NUME", "PRENUME", "INITIALA", _
-                     "REPREZENTANT", "FUNCTIE", "GRUPA", "RESPONSABIL", "CERTIFICAT", "CAEN", "CAENDES"})
+        av.AddRange(htmvars(cat))
 
         Dim chtms As New Dictionary(Of String, String)
 
@@ -362,6 +339,39 @@ Public Class Dialog22
         tm.Interval = 1000
         tm.Enabled = True
     End Sub
+
+    ''' <summary>
+    ''' The placeholders a template of category cat may use: the category's own, then those every
+    ''' client gives. Dialog5's template editor offers the same list.
+    ''' </summary>
+    Friend Shared Function htmvars(cat As String) As List(Of String)
+        Dim av As New List(Of String)
+        Select Case cat
+            Case "Email declarații"
+                av.AddRange({"TIP", "LUNA", "DESCRIERE"})
+            Case "Email plăți", "Email somații", "SMS plăți"
+                av.AddRange({"LUNA", "SCADENTA", "SUM", "DESCRIERE", "TVA"})
+            Case "Email facturi"
+                av.AddRange({"FURNIZOR", "CUMPARATOR", "TIP", "SUM"})
+            Case "Email facturi sumar", "Email facturi erori"
+                av.AddRange({"DESCRIERE"})
+            Case "Email transporturi"
+                av.AddRange({"PARTENER", "TRANSPORTATOR"})
+            Case "Email spv"
+                av.AddRange({"DESCRIERE", "TIP"})
+            Case "Email notificări"
+                av.AddRange({"SUM"})
+            Case "Email solicitări"
+                av.AddRange({"ACTIVITATE", "SOLICITARE", "RASPUNS", "SUM"})
+            Case "Email reamintiri"
+                av.AddRange({"ACTIVITATE", "SOLICITARE", "SUM"})
+        End Select
+        av.AddRange({"FIRMA", "ROTVA", "CIF", "REGCOM", "ADRESA", "CODPOSTAL", "JUDET", "LOCALITATE", _
+                     "STRADA", "NUMAR", "BLOC", "SCARA", "ETAJ", "APARTAMENT", "TELEFON", "EMAIL", "IBAN", "BANCA", _
+                     "DATA", "AAAA", "LL", "ZZ", "IBANTREZ", "BANCATREZ", "NUME", "PRENUME", "INITIALA", _
+                     "REPREZENTANT", "FUNCTIE", "GRUPA", "RESPONSABIL", "CERTIFICAT", "CAEN", "CAENDES"})
+        Return av
+    End Function
     Public Sub tk()
         Dim bad_var As New List(Of String)
         Dim bad As System.Text.RegularExpressions.Match

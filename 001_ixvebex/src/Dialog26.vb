@@ -24,17 +24,12 @@ Public Class Dialog26
     Const nsCac As String = "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2"
 
     ''' <summary>
-    ''' County codes of CountrySubentity ("RO-" + code) and the county names as the address regex
-    ''' gives them, at the same index.
+    ''' The code lists of exml, as Dialog27 takes them: the counties (jud_d, the code of
+    ''' CountrySubentity after "RO-", and jud_en, the name as the address regex gives it, at the same
+    ''' index) and the units (umt_d, UN/ECE rec. 20, offered in the lines; an unknown code read from
+    ''' an invoice is added to the list).
     ''' </summary>
-    Dim jud_d() As String = {"AB", "AR", "AG", "BC", "BH", "BN", "BT", "BV", "BR", "B", "BZ", "CS", "CL", "CJ", "CT", "CV", "DB", "DJ", "GL", "GR", "GJ", "HR", "HD", "IL", "IS", "IF", "MM", "MH", "MS", "NT", "OT", "PH", "SM", "SJ", "SB", "SV", "TR", "TM", "TL", "VS", "VL", "VN"}
-    Dim jud_en() As String = {"Alba", "Arad", "Arges", "Bacau", "Bihor", "Bistrita-Nasaud", "Botosani", "Brasov", "Braila", "Bucuresti", "Buzau", "Caras-Severin", "Calarasi", "Cluj", "Constanta", "Covasna", "Dambovita", "Dolj", "Galati", "Giurgiu", "Gorj", "Harghita", "Hunedoara", "Ialomita", "Iasi", "Ilfov", "Maramures", "Mehedinti", "Mures", "Neamt", "Olt", "Prahova", "Satu Mare", "Salaj", "Sibiu", "Suceava", "Teleorman", "Timis", "Tulcea", "Vaslui", "Valcea", "Vrancea"}
-    ''' <summary>
-    ''' Unit codes (UN/ECE rec. 20) offered in the lines; an unknown code read from an invoice is
-    ''' added to the list.
-    ''' </summary>
-    Dim umt_d() As String = {"H87", "C62", "KGM", "TNE", "MTR", "MTK", "MTQ", "LTR", "HUR", "DAY", "MON", "SET", "KWH"}
-    Dim umt_ro() As String = {"bucată", "unitate", "kilogram", "tonă", "metru", "metru pătrat", "metru cub", "litru", "oră", "zi", "lună", "set", "kWh"}
+    Dim liste As New exml(New XmlDocument, Form1.pr.db)
     ''' <summary>
     ''' VAT choices of a line: text shown, category (BT-151) and rate.
     ''' </summary>
@@ -65,9 +60,9 @@ Public Class Dialog26
         End If
 
         fjud_f.Items.Add("") : fjud_c.Items.Add("")
-        fjud_f.Items.AddRange(jud_d) : fjud_c.Items.AddRange(jud_d)
-        For i As Integer = 0 To umt_d.Length - 1
-            col_um.Items.Add(umt_d(i) & " - " & umt_ro(i))
+        fjud_f.Items.AddRange(liste.jud_d) : fjud_c.Items.AddRange(liste.jud_d)
+        For i As Integer = 0 To liste.umt_d.Length - 1
+            col_um.Items.Add(liste.umt_d(i) & " - " & liste.umt_ro(i))
         Next
         col_tva.Items.AddRange(tva_t)
         fmon.Items.AddRange({"RON", "EUR", "USD", "GBP", "CHF"})
@@ -238,8 +233,8 @@ Public Class Dialog26
         If IsNothing(Form1.pr.reo_adres) Or adr = "" Then Exit Sub
         Dim m As Match = Form1.pr.reo_adres.Match(Form1.pr.str_dia(adr))
         If Not m.Success Then Exit Sub
-        Dim i As Integer = Array.IndexOf(jud_en, m.Groups(1).Value)
-        If i >= 0 Then jud = jud_d(i)
+        Dim i As Integer = Array.IndexOf(liste.jud_en, m.Groups(1).Value)
+        If i >= 0 Then jud = liste.jud_d(i)
         loc = m.Groups(2).Value
         If jud = "B" Then loc = "SECTOR" & Regex.Replace(loc, "[^\d]", "")
         str = m.Groups(3).Value

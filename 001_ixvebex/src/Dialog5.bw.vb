@@ -230,21 +230,10 @@ Partial Public Class Dialog5
         If htm.Count = 0 Then
             htm = mySy.htmsg
         End If
-        Dim pos As Integer = 0
-        For Each ht In htm
-            If pos >= DataGridView1.Rows.Count Then
-                DataGridView1.Rows.Add()
-            End If
-            DataGridView1.Rows(pos).Cells("ht_id").Value = ht.Key
-            DataGridView1.Rows(pos).Cells("htnume").Value = ht.Value.nume
-            DataGridView1.Rows(pos).Cells("htcat").Value = ht.Value.cat
+        For Each r In gridrows(DataGridView1, htm.Select(Function(ht) New Object() {ht.Key, ht.Value.nume, ht.Value.cat}), "ht_id", "htnume", "htcat")
             ' Magenta text marks imp, as in the users grid.
-            DataGridView1.Rows(pos).DefaultCellStyle.ForeColor = If(ht.Value.imp, Color.Magenta, SystemColors.ControlText)
-            pos += 1
+            r.DefaultCellStyle.ForeColor = If(htm(r.Cells("ht_id").Value).imp, Color.Magenta, SystemColors.ControlText)
         Next
-        While DataGridView1.Rows.Count > pos
-            DataGridView1.Rows.Remove(DataGridView1.Rows(pos))
-        End While
         DataGridView1.Sort(DataGridView1.Columns("htnume"), System.ComponentModel.ListSortDirection.Ascending)
     End Sub
 
@@ -256,19 +245,29 @@ Partial Public Class Dialog5
         If acs.Count = 0 Then
             acs = mySy.acsig
         End If
+        gridrows(DataGridView4, acs.Select(Function(ac) New Object() {ac.Key, ac.Value.nume, ac.Value.signkey, ac.Value.emodel}), "ackey", "acnume", "acsign", "acemail")
+    End Sub
+
+    ''' <summary>
+    ''' Writes one grid row per entry of vals (its values in the columns cols), reusing the rows the
+    ''' grid has and removing those left over. Returns the rows written.
+    ''' </summary>
+    Private Function gridrows(dgv As DataGridView, vals As IEnumerable(Of Object()), ParamArray cols As String()) As List(Of DataGridViewRow)
+        Dim l As New List(Of DataGridViewRow)
         Dim pos As Integer = 0
-        For Each ac In acs
-            If pos >= DataGridView4.Rows.Count Then
-                DataGridView4.Rows.Add()
+        For Each v In vals
+            If pos >= dgv.Rows.Count Then
+                dgv.Rows.Add()
             End If
-            DataGridView4.Rows(pos).Cells("ackey").Value = ac.Key
-            DataGridView4.Rows(pos).Cells("acnume").Value = ac.Value.nume
-            DataGridView4.Rows(pos).Cells("acsign").Value = ac.Value.signkey
-            DataGridView4.Rows(pos).Cells("acemail").Value = ac.Value.emodel
+            For c As Integer = 0 To cols.Length - 1
+                dgv.Rows(pos).Cells(cols(c)).Value = v(c)
+            Next
+            l.Add(dgv.Rows(pos))
             pos += 1
         Next
-        While DataGridView4.Rows.Count > pos
-            DataGridView4.Rows.Remove(DataGridView4.Rows(pos))
+        While dgv.Rows.Count > pos
+            dgv.Rows.Remove(dgv.Rows(pos))
         End While
-    End Sub
+        Return l
+    End Function
 End Class

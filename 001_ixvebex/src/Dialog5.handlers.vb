@@ -48,42 +48,10 @@ Partial Public Class Dialog5
         btnhtmadd.Enabled = False
     End Sub
 
-    ''' <summary>
-    ''' The placeholders of a category, the same list Dialog22 checks the message against.
-    ''' </summary>
-    Private Function htmvars(cat As String) As List(Of String)
-        Dim av As New List(Of String)
-        Select Case cat
-            Case "Email declarații"
-                av.AddRange({"TIP", "LUNA", "DESCRIERE"})
-            Case "Email plăți", "Email somații", "SMS plăți"
-                av.AddRange({"LUNA", "SCADENTA", "SUM", "DESCRIERE", "TVA"})
-            Case "Email facturi"
-                av.AddRange({"FURNIZOR", "CUMPARATOR", "TIP", "SUM"})
-            Case "Email facturi sumar", "Email facturi erori"
-                av.AddRange({"DESCRIERE"})
-            Case "Email transporturi"
-                av.AddRange({"PARTENER", "TRANSPORTATOR"})
-            Case "Email spv"
-                av.AddRange({"DESCRIERE", "TIP"})
-            Case "Email notificări"
-                av.AddRange({"SUM"})
-            Case "Email solicitări"
-                av.AddRange({"ACTIVITATE", "SOLICITARE", "RASPUNS", "SUM"})
-            Case "Email reamintiri"
-                av.AddRange({"ACTIVITATE", "SOLICITARE", "SUM"})
-        End Select
-        av.AddRange({"FIRMA", "ROTVA", "CIF", "REGCOM", "ADRESA", "CODPOSTAL", "JUDET", "LOCALITATE",
-                     "STRADA", "NUMAR", "BLOC", "SCARA", "ETAJ", "APARTAMENT", "TELEFON", "EMAIL", "IBAN", "BANCA",
-                     "DATA", "AAAA", "LL", "ZZ", "IBANTREZ", "BANCATREZ", "NUME", "PRENUME", "INITIALA",
-                     "REPREZENTANT", "FUNCTIE", "GRUPA", "RESPONSABIL", "CERTIFICAT", "CAEN", "CAENDES"})
-        Return av
-    End Function
-
     Private Sub htmmessage_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles htmmessage.DocumentCompleted
         ' sunedit.htm has loaded: the editor starts with the template being edited and the
         ' placeholders of its category.
-        htmmessage.Document.InvokeScript("init", {hmessage & " ", String.Join(",", htmvars(htmcat.Text).ToArray)})
+        htmmessage.Document.InvokeScript("init", {hmessage & " ", String.Join(",", Dialog22.htmvars(htmcat.Text).ToArray)})
     End Sub
 
     Private Sub btnhtmadd_Click(sender As Object, e As EventArgs) Handles btnhtmadd.Click
@@ -490,50 +458,46 @@ Partial Public Class Dialog5
     End Sub
 
     Private Sub btnsfolder_Click(sender As Object, e As EventArgs) Handles btnsfolder.Click
-        If Form1.pr.modpasiv > 1 Then
-            Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
-            Exit Sub
-        End If
-        Dim fbd As New BetterFolderBrowser With {
-            .Title = "Alege folderul din care se preiau fișierele",
-            .RootFolder = sfolder.Text}
-        If fbd.ShowDialog(Me) = DialogResult.OK Then
-            Dim getsh As String = fbd.SelectedFolder
-            Dim pbmsh As String = ""
-            If Not Form1.pr.isfolderpermission(getsh) Then pbmsh = "Utilizatorul nu are drepturi de scriere în folderul selectat."
-            If (getsh + "\").StartsWith(Form1.pr.AppPath) Then pbmsh = "Trebuie să fie diferit de folderul de instalare al BelriLix."
-            If getsh = tfolder.Text Then pbmsh = "Trebuie să fie diferit de folderul de rapoarte."
-            If getsh = iofolder.Text Then pbmsh = "Trebuie să fie diferit de folderul de interconectare cu alte aplicații."
-            If pbmsh = "" Then
-                sfolder.Text = getsh
-                ' Shows vsfolder when the folder fails the checks of fld_TextChanged.
-                fld_TextChanged(sfolder, EventArgs.Empty)
-            Else
-                Form1.pr.probleme(pbmsh)
-            End If
+        If alegefolder(sfolder, "Alege folderul din care se preiau fișierele",
+                       {tfolder, "Trebuie să fie diferit de folderul de rapoarte."},
+                       {iofolder, "Trebuie să fie diferit de folderul de interconectare cu alte aplicații."}) Then
+            ' Shows vsfolder when the folder fails the checks of fld_TextChanged.
+            fld_TextChanged(sfolder, EventArgs.Empty)
         End If
     End Sub
 
     Private Sub btntfolder_Click(sender As Object, e As EventArgs) Handles btntfolder.Click
+        alegefolder(tfolder, "Alege folderul unde se salvează rapoartele",
+                    {sfolder, "Trebuie să fie diferit de folderul «Preia din»"},
+                    {folddump, "Trebuie să fie diferit de folderul de backup."})
+    End Sub
+
+    ''' <summary>
+    ''' Lets the user pick the folder of box (not in Mod Pasiv). A folder without write rights,
+    ''' inside the installation folder or equal to the folder of another box (each {box, message})
+    ''' is refused with the last of those messages; otherwise box takes it and True is returned.
+    ''' </summary>
+    Private Function alegefolder(box As TextBox, titlu As String, ParamArray altele As Object()()) As Boolean
         If Form1.pr.modpasiv > 1 Then
             Form1.pr.probleme("Opțiune indisponibilă în Mod Pasiv")
-            Exit Sub
+            Return False
         End If
         Dim fbd As New BetterFolderBrowser With {
-            .Title = "Alege folderul unde se salvează rapoartele",
-            .RootFolder = tfolder.Text}
-        If fbd.ShowDialog(Me) = DialogResult.OK Then
-            Dim getsh As String = fbd.SelectedFolder
-            Dim pbmsh As String = ""
-            If Not Form1.pr.isfolderpermission(getsh) Then pbmsh = "Utilizatorul nu are drepturi de scriere în folderul selectat."
-            If (getsh + "\").StartsWith(Form1.pr.AppPath) Then pbmsh = "Trebuie să fie diferit de folderul de instalare al BelriLix."
-            If getsh = sfolder.Text Then pbmsh = "Trebuie să fie diferit de folderul «Preia din»"
-            If getsh = folddump.Text Then pbmsh = "Trebuie să fie diferit de folderul de backup."
-            If pbmsh = "" Then
-                tfolder.Text = getsh
-            Else
-                Form1.pr.probleme(pbmsh)
-            End If
+            .Title = titlu,
+            .RootFolder = box.Text}
+        If fbd.ShowDialog(Me) <> DialogResult.OK Then Return False
+        Dim getsh As String = fbd.SelectedFolder
+        Dim pbmsh As String = ""
+        If Not Form1.pr.isfolderpermission(getsh) Then pbmsh = "Utilizatorul nu are drepturi de scriere în folderul selectat."
+        If (getsh + "\").StartsWith(Form1.pr.AppPath) Then pbmsh = "Trebuie să fie diferit de folderul de instalare al BelriLix."
+        For Each a In altele
+            If getsh = CType(a(0), TextBox).Text Then pbmsh = a(1)
+        Next
+        If pbmsh <> "" Then
+            Form1.pr.probleme(pbmsh)
+            Return False
         End If
-    End Sub
+        box.Text = getsh
+        Return True
+    End Function
 End Class

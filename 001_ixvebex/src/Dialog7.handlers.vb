@@ -5,6 +5,9 @@ Imports OfficeOpenXml.Table
 Partial Public Class Dialog7
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>The columns of the "Contracte" sheet, as export() writes them.</summary>
+    Private Shared ReadOnly ctrcols As String() = {"CUI", "Tip", "CUI_Partener", "Contract", "Comandă", "Descriere", "Email"}
+
     ''' <summary>
     ''' Exports the contracts of this company to a "Contracte" sheet with the columns of export(),
     ''' so the file can be read back by btnCtrImport or by import().
@@ -21,7 +24,7 @@ Partial Public Class Dialog7
                 Dim sheet_ctr As ExcelWorksheet = ps.Workbook.Worksheets.Add("Contracte")
                 Dim titlu As Integer = 1
                 sheet_ctr.Row(1).Height = 30
-                For Each titl In {"CUI", "Tip", "CUI_Partener", "Contract", "Comandă", "Descriere", "Email"}
+                For Each titl In ctrcols
                     sheet_ctr.Cells(1, titlu).Value = titl
                     titlu += 1
                 Next
@@ -82,7 +85,7 @@ Partial Public Class Dialog7
                         Exit Sub
                     End If
                     Dim adic As New Dictionary(Of String, Integer)
-                    For Each caz In {"CUI", "Tip", "CUI_Partener", "Contract", "Comandă", "Descriere", "Email"}
+                    For Each caz In ctrcols
                         adic.Add(caz, -1)
                     Next
                     For k As Integer = 1 To ex.Dimension.End.Column

@@ -577,51 +577,33 @@ Public Class exml
             Dim price = num(x(ln, "cac:Price/cbc:PriceAmount"))
             Dim bq = x(ln, "cac:Price/cbc:BaseQuantity")
             If bq <> "" AndAlso num(bq, True) <> "1" Then price &= " / " & num(bq, True)
-            Dim vat = join(" ", x(ln, "cac:Item/cac:ClassifiedTaxCategory/cbc:ID"),
-                           If(x(ln, "cac:Item/cac:ClassifiedTaxCategory/cbc:Percent") <> "", num(x(ln, "cac:Item/cac:ClassifiedTaxCategory/cbc:Percent"), True) & "%", ""))
-            rows.Add({x(ln, "cbc:ID"), desc, unit(uc), num(qty, True), price, vat, num(x(ln, "cbc:LineExtensionAmount"))})
+            rows.Add({x(ln, "cbc:ID"), desc, unit(uc), num(qty, True), price,
+                      join(" ", x(ln, "cac:Item/cac:ClassifiedTaxCategory/cbc:ID"), pct(x(ln, "cac:Item/cac:ClassifiedTaxCategory/cbc:Percent"))),
+                      num(x(ln, "cbc:LineExtensionAmount"))})
         Next
-        pGrid("Linii", {"Nr.", "Denumire", "U.M.", "Cantitate", "Preț unitar", "TVA", "Valoare (" & cur & ")"},
-              {5, 40, 10, 10, 12, 8, 15}, {False, False, False, True, True, False, True}, rows)
 
         ' Document level allowances and charges.
-        rows = New List(Of String())
+        Dim charges As New List(Of String())
         For Each a In nodes(root, "cac:AllowanceCharge")
-            rows.Add({If(x(a, "cbc:ChargeIndicator").ToLower = "true", "Taxă suplimentară", "Reducere"),
+            charges.Add({If(x(a, "cbc:ChargeIndicator").ToLower = "true", "Taxă suplimentară", "Reducere"),
                       join(" ", x(a, "cbc:AllowanceChargeReasonCode"), x(a, "cbc:AllowanceChargeReason")),
-                      num(x(a, "cbc:BaseAmount")), If(x(a, "cbc:MultiplierFactorNumeric") <> "", num(x(a, "cbc:MultiplierFactorNumeric"), True) & "%", ""),
-                      join(" ", x(a, "cac:TaxCategory/cbc:ID"), If(x(a, "cac:TaxCategory/cbc:Percent") <> "", num(x(a, "cac:TaxCategory/cbc:Percent"), True) & "%", "")),
+                      num(x(a, "cbc:BaseAmount")), pct(x(a, "cbc:MultiplierFactorNumeric")),
+                      join(" ", x(a, "cac:TaxCategory/cbc:ID"), pct(x(a, "cac:TaxCategory/cbc:Percent"))),
                       num(x(a, "cbc:Amount"))})
         Next
-        pGrid("Reduceri și taxe suplimentare la nivel de document", {"Tip", "Motiv", "Bază", "Procent", "TVA", "Valoare"},
-              {15, 35, 12, 10, 12, 16}, {False, False, True, True, False, True}, rows)
 
         ' VAT breakdown.
-        rows = New List(Of String())
+        Dim vat As New List(Of String())
         For Each s In nodes(root, "cac:TaxTotal/cac:TaxSubtotal")
-            rows.Add({lk(taxCat, x(s, "cac:TaxCategory/cbc:ID")), If(x(s, "cac:TaxCategory/cbc:Percent") <> "", num(x(s, "cac:TaxCategory/cbc:Percent"), True) & "%", ""),
+            vat.Add({lk(taxCat, x(s, "cac:TaxCategory/cbc:ID")), pct(x(s, "cac:TaxCategory/cbc:Percent")),
                       num(x(s, "cbc:TaxableAmount")), num(x(s, "cbc:TaxAmount")),
                       join(" ", x(s, "cac:TaxCategory/cbc:TaxExemptionReasonCode"), x(s, "cac:TaxCategory/cbc:TaxExemptionReason"))})
         Next
-        pGrid("Defalcare TVA", {"Categorie", "Cotă", "Bază impozabilă", "TVA", "Motiv scutire"},
-              {25, 8, 17, 15, 35}, {False, True, True, True, False}, rows)
 
         ' Totals.
         Dim lm = root.SelectSingleNode("cac:LegalMonetaryTotal", nsm)
-        Dim tot As New kvl From {
-            {"Total valoare linii", num(x(lm, "cbc:LineExtensionAmount"))},
-            {"Total reduceri", num(x(lm, "cbc:AllowanceTotalAmount"))},
-            {"Total taxe suplimentare", num(x(lm, "cbc:ChargeTotalAmount"))},
-            {"Total fără TVA", num(x(lm, "cbc:TaxExclusiveAmount"))}}
-        For Each t In nodes(root, "cac:TaxTotal/cbc:TaxAmount")
-            Dim c = If(t.Attributes("currencyID") IsNot Nothing, t.Attributes("currencyID").Value, cur)
-            tot.Add("Total TVA" & If(c <> cur, " (" & c & ")", ""), num(t.InnerText.Trim) & If(c <> cur, " " & c, ""))
-        Next
-        tot.Add("Total cu TVA", num(x(lm, "cbc:TaxInclusiveAmount")))
-        tot.Add("Sumă plătită în avans", num(x(lm, "cbc:PrepaidAmount")))
-        tot.Add("Rotunjire", num(x(lm, "cbc:PayableRoundingAmount")))
-        tot.Add("TOTAL DE PLATĂ (" & cur & ")", num(x(lm, "cbc:PayableAmount")))
-        pKV("Totaluri (" & cur & ")", tot, 1, 50, True)
+        pAmounts(cur, rows, charges, vat, lm, {"cbc:LineExtensionAmount", "cbc:AllowanceTotalAmount", "cbc:ChargeTotalAmount", "cbc:TaxExclusiveAmount",
+                 "cbc:TaxInclusiveAmount", "cbc:PrepaidAmount", "cbc:PayableRoundingAmount", "cbc:PayableAmount"}, nodes(root, "cac:TaxTotal/cbc:TaxAmount"))
 
         ' Payment.
         Dim pay As New kvl
@@ -637,13 +619,7 @@ Public Class exml
         pay.Add("Termeni de plată", String.Join("; ", nodes(root, "cac:PaymentTerms/cbc:Note").Select(Function(n) n.InnerText.Trim)))
         pKV("Plată", pay, 1)
 
-        Dim notes = nodes(root, "cbc:Note").Select(Function(n) n.InnerText.Trim).Where(Function(s) s <> "").ToList
-        If notes.Count > 0 Then
-            pSection("Note")
-            For Each n In notes
-                doc.Add(New itx.Paragraph(n, fN))
-            Next
-        End If
+        pNotes(nodes(root, "cbc:Note"))
 
         rows = New List(Of String())
         For Each a In nodes(root, "cac:AdditionalDocumentReference")
@@ -724,46 +700,27 @@ Public Class exml
                            If(x(ln, "ram:SpecifiedTradeProduct/ram:SellerAssignedID") <> "", "Cod: " & x(ln, "ram:SpecifiedTradeProduct/ram:SellerAssignedID"), ""),
                            x(ln, "ram:AssociatedDocumentLineDocument/ram:IncludedNote/ram:Content")),
                       unit(uc), num(If(qn Is Nothing, "", qn.InnerText.Trim), True), price,
-                      join(" ", x(tx, "ram:CategoryCode"), If(x(tx, "ram:RateApplicablePercent") <> "", num(x(tx, "ram:RateApplicablePercent"), True) & "%", "")),
+                      join(" ", x(tx, "ram:CategoryCode"), pct(x(tx, "ram:RateApplicablePercent"))),
                       num(x(ln, "ram:SpecifiedLineTradeSettlement/ram:SpecifiedTradeSettlementLineMonetarySummation/ram:LineTotalAmount"))})
         Next
-        pGrid("Linii", {"Nr.", "Denumire", "U.M.", "Cantitate", "Preț unitar", "TVA", "Valoare (" & cur & ")"},
-              {5, 40, 10, 10, 12, 8, 15}, {False, False, False, True, True, False, True}, rows)
 
-        rows = New List(Of String())
+        Dim charges As New List(Of String())
         For Each a In nodes(st, "ram:SpecifiedTradeAllowanceCharge")
-            rows.Add({If(x(a, "ram:ChargeIndicator/udt:Indicator").ToLower = "true", "Taxă suplimentară", "Reducere"),
-                      join(" ", x(a, "ram:ReasonCode"), x(a, "ram:Reason")), num(x(a, "ram:BasisAmount")),
-                      If(x(a, "ram:CalculationPercent") <> "", num(x(a, "ram:CalculationPercent"), True) & "%", ""),
-                      join(" ", x(a, "ram:CategoryTradeTax/ram:CategoryCode"), If(x(a, "ram:CategoryTradeTax/ram:RateApplicablePercent") <> "", num(x(a, "ram:CategoryTradeTax/ram:RateApplicablePercent"), True) & "%", "")),
+            charges.Add({If(x(a, "ram:ChargeIndicator/udt:Indicator").ToLower = "true", "Taxă suplimentară", "Reducere"),
+                      join(" ", x(a, "ram:ReasonCode"), x(a, "ram:Reason")), num(x(a, "ram:BasisAmount")), pct(x(a, "ram:CalculationPercent")),
+                      join(" ", x(a, "ram:CategoryTradeTax/ram:CategoryCode"), pct(x(a, "ram:CategoryTradeTax/ram:RateApplicablePercent"))),
                       num(x(a, "ram:ActualAmount"))})
         Next
-        pGrid("Reduceri și taxe suplimentare la nivel de document", {"Tip", "Motiv", "Bază", "Procent", "TVA", "Valoare"},
-              {15, 35, 12, 10, 12, 16}, {False, False, True, True, False, True}, rows)
 
-        rows = New List(Of String())
+        Dim vat As New List(Of String())
         For Each s In nodes(st, "ram:ApplicableTradeTax")
-            rows.Add({lk(taxCat, x(s, "ram:CategoryCode")), If(x(s, "ram:RateApplicablePercent") <> "", num(x(s, "ram:RateApplicablePercent"), True) & "%", ""),
+            vat.Add({lk(taxCat, x(s, "ram:CategoryCode")), pct(x(s, "ram:RateApplicablePercent")),
                       num(x(s, "ram:BasisAmount")), num(x(s, "ram:CalculatedAmount")), join(" ", x(s, "ram:ExemptionReasonCode"), x(s, "ram:ExemptionReason"))})
         Next
-        pGrid("Defalcare TVA", {"Categorie", "Cotă", "Bază impozabilă", "TVA", "Motiv scutire"},
-              {25, 8, 17, 15, 35}, {False, True, True, True, False}, rows)
 
         Dim ms2 = If(st Is Nothing, Nothing, st.SelectSingleNode("ram:SpecifiedTradeSettlementHeaderMonetarySummation", nsm))
-        Dim tot As New kvl From {
-            {"Total valoare linii", num(x(ms2, "ram:LineTotalAmount"))},
-            {"Total reduceri", num(x(ms2, "ram:AllowanceTotalAmount"))},
-            {"Total taxe suplimentare", num(x(ms2, "ram:ChargeTotalAmount"))},
-            {"Total fără TVA", num(x(ms2, "ram:TaxBasisTotalAmount"))}}
-        For Each t In nodes(ms2, "ram:TaxTotalAmount")
-            Dim c = If(t.Attributes("currencyID") IsNot Nothing, t.Attributes("currencyID").Value, cur)
-            tot.Add("Total TVA" & If(c <> cur, " (" & c & ")", ""), num(t.InnerText.Trim) & If(c <> cur, " " & c, ""))
-        Next
-        tot.Add("Total cu TVA", num(x(ms2, "ram:GrandTotalAmount")))
-        tot.Add("Sumă plătită în avans", num(x(ms2, "ram:TotalPrepaidAmount")))
-        tot.Add("Rotunjire", num(x(ms2, "ram:RoundingAmount")))
-        tot.Add("TOTAL DE PLATĂ (" & cur & ")", num(x(ms2, "ram:DuePayableAmount")))
-        pKV("Totaluri (" & cur & ")", tot, 1, 50, True)
+        pAmounts(cur, rows, charges, vat, ms2, {"ram:LineTotalAmount", "ram:AllowanceTotalAmount", "ram:ChargeTotalAmount", "ram:TaxBasisTotalAmount",
+                 "ram:GrandTotalAmount", "ram:TotalPrepaidAmount", "ram:RoundingAmount", "ram:DuePayableAmount"}, nodes(ms2, "ram:TaxTotalAmount"))
 
         Dim pay As New kvl
         For Each pm In nodes(st, "ram:SpecifiedTradeSettlementPaymentMeans")
@@ -776,13 +733,50 @@ Public Class exml
         pay.Add("Termeni de plată", x(st, "ram:SpecifiedTradePaymentTerms/ram:Description"))
         pKV("Plată", pay, 1)
 
-        Dim notes = nodes(ed, "ram:IncludedNote/ram:Content").Select(Function(n) n.InnerText.Trim).Where(Function(s) s <> "").ToList
-        If notes.Count > 0 Then
-            pSection("Note")
-            For Each n In notes
-                doc.Add(New itx.Paragraph(n, fN))
-            Next
-        End If
+        pNotes(nodes(ed, "ram:IncludedNote/ram:Content"))
+    End Sub
+
+    ''' <summary>A rate as a percentage, "" when there is none.</summary>
+    Private Shared Function pct(ByVal s As String) As String
+        Return If(s <> "", num(s, True) & "%", "")
+    End Function
+
+    ''' <summary>What UBL and CII show alike: the lines, the document level allowances and charges,
+    ''' the VAT breakdown, then the totals read from tn: the eight paths t under it (lines,
+    ''' allowances, charges, without VAT, with VAT, prepaid, rounding, payable) and one VAT total
+    ''' of vt per currency.</summary>
+    Private Sub pAmounts(ByVal cur As String, ByVal lines As List(Of String()), ByVal charges As List(Of String()), ByVal vat As List(Of String()),
+                         ByVal tn As XmlNode, ByVal t As String(), ByVal vt As List(Of XmlNode))
+        pGrid("Linii", {"Nr.", "Denumire", "U.M.", "Cantitate", "Preț unitar", "TVA", "Valoare (" & cur & ")"},
+              {5, 40, 10, 10, 12, 8, 15}, {False, False, False, True, True, False, True}, lines)
+        pGrid("Reduceri și taxe suplimentare la nivel de document", {"Tip", "Motiv", "Bază", "Procent", "TVA", "Valoare"},
+              {15, 35, 12, 10, 12, 16}, {False, False, True, True, False, True}, charges)
+        pGrid("Defalcare TVA", {"Categorie", "Cotă", "Bază impozabilă", "TVA", "Motiv scutire"},
+              {25, 8, 17, 15, 35}, {False, True, True, True, False}, vat)
+        Dim tot As New kvl From {
+            {"Total valoare linii", num(x(tn, t(0)))},
+            {"Total reduceri", num(x(tn, t(1)))},
+            {"Total taxe suplimentare", num(x(tn, t(2)))},
+            {"Total fără TVA", num(x(tn, t(3)))}}
+        For Each v In vt
+            Dim c = If(v.Attributes("currencyID") IsNot Nothing, v.Attributes("currencyID").Value, cur)
+            tot.Add("Total TVA" & If(c <> cur, " (" & c & ")", ""), num(v.InnerText.Trim) & If(c <> cur, " " & c, ""))
+        Next
+        tot.Add("Total cu TVA", num(x(tn, t(4))))
+        tot.Add("Sumă plătită în avans", num(x(tn, t(5))))
+        tot.Add("Rotunjire", num(x(tn, t(6))))
+        tot.Add("TOTAL DE PLATĂ (" & cur & ")", num(x(tn, t(7))))
+        pKV("Totaluri (" & cur & ")", tot, 1, 50, True)
+    End Sub
+
+    ''' <summary>The notes with text, under "Note".</summary>
+    Private Sub pNotes(ByVal ns As List(Of XmlNode))
+        Dim notes = ns.Select(Function(n) n.InnerText.Trim).Where(Function(s) s <> "").ToList
+        If notes.Count = 0 Then Exit Sub
+        pSection("Note")
+        For Each n In notes
+            doc.Add(New itx.Paragraph(n, fN))
+        Next
     End Sub
 
     ''' <summary>Any other XML: every element with text or attributes, by path.</summary>
