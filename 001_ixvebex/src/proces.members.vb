@@ -36,10 +36,11 @@ Partial Public Class proces
 
     ''' <summary>
     ''' A fiscal code in one positioned piece of text; group 1 holds only its digits (2 to 10, or
-    ''' 13 for a CNP), an "RO" before it is left out. The callers keep the matches verif_cif
+    ''' 13 for a CNP), an "RO" before it is left out; digits joined to other digits by "." or ","
+    ''' (an amount such as 1,469.13, a date) are no code. The callers keep the matches verif_cif
     ''' accepts.
     ''' </summary>
-    Public reo_acccif As New Regex("(?:RO\s?)?(?<!\d)(\d{13}|\d{2,10})(?!\d)")
+    Public reo_acccif As New Regex("(?:RO\s?)?(?<!\d|\d[.,])(\d{13}|\d{2,10})(?!\d|[.,]\d)")
 #End Region
 
 #Region "verificare TVA D390/D394"

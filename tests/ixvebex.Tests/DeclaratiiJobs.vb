@@ -110,6 +110,51 @@ Public Class DeclaratiiJobs
         Return ms.ToArray
     End Function
 
+    ''' <summary>
+    ''' A signer model made in the settings (Dialog5 > Signer) from a sample PDF offers the fiscal
+    ''' codes and amounts of its text (reo_acccif, reo_accsum). A PDF of that kind is then queued by
+    ''' analyse_de for signing for the company whose code stands at the model's place, and the mass
+    ''' e-mail dialog (Dialog14) attaches it to that company with the chosen amount as {SUM}.
+    ''' </summary>
+    <Fact>
+    Public Sub SignerModelFindsTheCompanyAndTheSum()
+        Using s As New Setup
+            s.pr.db.GetCollection(Of proces.oCf)("cf").InsertOne(New proces.oCf With {._id = 18547290, .firma = "Clientul Exemplu SA", .activa = True})
+            s.pr.set_load_db()
+            Dim model = Path.Combine(s.dir, "model.pdf"), doc = Path.Combine(s.dir, "decont.pdf")
+            MakePdf(model, "DECONT SERVICII CONTABILE", "Client: CIF RO 1590082", "Abonament 1.234,56 lei, total de plata 1,469.13 lei")
+            MakePdf(doc, "DECONT SERVICII CONTABILE", "Client: CIF RO 18547290", "Abonament 2.000,00 lei, total de plata 2,380.00 lei")
+            Using a As New Answers
+                Dim d = DialogJobs.Settings5(a)
+                a.Keep(d)
+                SetFld(d, "mdPDF", model)
+                Inv(d, "acc_edit", "")
+                Dim cifs As ComboBox = Fld(d, "acccifcrt"), sume As ComboBox = Fld(d, "accsumcrt")
+                Assert.Equal({"", "1590082"}, cifs.Items.Cast(Of String))
+                Assert.Equal({"", "1.234,56", "1,469.13"}, sume.Items.Cast(Of String))
+                cifs.Text = "1590082" : sume.SelectedIndex = 2
+                CType(Fld(d, "acctip"), ComboBox).Text = "DECONT SERVICII CONTABILE"
+                CType(Fld(d, "accnume"), TextBox).Text = "Decont lunar"
+                Inv(d, "btnsaveacc_Click", Nothing, EventArgs.Empty)
+                DialogJobs.Save5(d)
+                Assert.Empty(a.Seen)
+            End Using
+            s.pr.set_load_db() ' as start2 does once the settings are saved
+            DocumentJobs.Upload(s.pr, "de", doc)
+            Dim dc = De(s.pr)
+            s.pr.analyse_de(dc)
+            Assert.Equal(18547290L, dc.cui)
+            Assert.Equal("SIGN", dc.tip)
+            Using d As New Dialog14 With {.cuis = New List(Of Long) From {18547290}}
+                d.Show()
+                Dim e As New DoWorkEventArgs(New Object() {s.pr, New List(Of String) From {doc}})
+                Inv(d, "addpdf_bw", Nothing, e)
+                Assert.Equal("", e.Result)
+                Assert.Equal(2380D, CType(Fld(d, "sums"), Dictionary(Of Long, Decimal))(18547290))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub F150RegistrationAndCompaniesPerCertificate()
         Using s As New Setup
@@ -123,6 +168,10 @@ Public Class DeclaratiiJobs
             ' The answer carried the request number and the eight cells: the form is being filled.
             Assert.DoesNotContain("ANAF", f.msg)
             Assert.True(File.Exists(s.pr.AppData & "temp\F150-1590082.pdf"), f.msg)
+            ' The template stamped with the registered data: request number, the answer's cells, the representative.
+            Dim t = PdfText(s.pr.AppData & "temp\F150-1590082.pdf")
+            Assert.Matches("^\s*15\d{7}\s", t) ' the request number, at the top
+            Has(t, "F150", "TEST BELRILIX SRL", "1590082", "Ion Popescu", "1800101221144", "AB 123", "10/01/2025", "Cluj, Cluj-Napoca, Str. Memorandumului 28", "Administrator")
 
             AnafJobs.Run(s.pr, "bgt_certs")
             Dim cf = s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 1590082L)).FirstOrDefault

@@ -84,7 +84,7 @@ Public Class DialogJobs
         End Using
     End Sub
     ''' <summary>Opens Dialog5 as the settings menu does and waits for its database check.</summary>
-    Private Shared Function Settings5(a As Answers) As Dialog5
+    Friend Shared Function Settings5(a As Answers) As Dialog5
         Dim d As New Dialog5
         d.Show()
         Dim connrez As Control = Fld(d, "connrez")
@@ -93,7 +93,7 @@ Public Class DialogJobs
     End Function
 
     ''' <summary>Closes Dialog5 answering Yes to "Salvează modificările?" (savecf).</summary>
-    Private Shared Sub Save5(d As Dialog5)
+    Friend Shared Sub Save5(d As Dialog5)
         d.Close()
         Assert.True(d.IsDisposed)
     End Sub
@@ -180,6 +180,31 @@ Public Class DialogJobs
                 Assert.Equal(ctrs.Select(Function(x) x.ToJson).ToArray, c.ctrs.Select(Function(x) x.ToJson).ToArray)
                 Assert.Equal("2", CType(Fld(d, "fctr"), Control).Text)
             End Using
+        End Using
+    End Sub
+    ''' <summary>
+    ''' The company editor (Dialog7, as Form1 opens it on a company) saves on closing with
+    ''' "Salvează modificările?" Yes (savefirma); an invalid field keeps it open, nothing written.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog7SavesTheCompanyOnClosing()
+        Using s As New Setup
+            Dim col = s.pr.db.GetCollection(Of proces.oCf)("cf")
+            Dim firma = Function() col.Find(Builders(Of proces.oCf).Filter.Eq("_id", 1590082L)).Single
+            Using d As New Dialog7 With {.myCf = Cf(s, 1590082, "Furnizorul Test SRL")}, a As New Answers(d)
+                d.Show()
+                CType(Fld(d, "fnume"), Control).Text = "AB"
+                d.Close()
+                Assert.False(d.IsDisposed)
+                Assert.Contains("Completați corect și complet formularul!", a.Seen.Single)
+                Assert.Equal("Furnizorul Test SRL", firma().firma)
+                CType(Fld(d, "fnume"), Control).Text = "Furnizorul Nou SRL"
+                CType(Fld(d, "femail"), Control).Text = "office@furnizor.ro"
+                d.Close()
+                Assert.True(d.IsDisposed)
+            End Using
+            Assert.Equal("Furnizorul Nou SRL", firma().firma)
+            Assert.Equal("office@furnizor.ro", firma().email)
         End Using
     End Sub
     <Fact>

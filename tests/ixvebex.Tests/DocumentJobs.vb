@@ -49,19 +49,24 @@ Public Class DocumentJobs
         Return e.Result
     End Function
 
-    Friend Shared Function Settings(folder As String) As proces.oSy
-        Return New proces.oSy With {.ie_folder = folder, .formfa = "{DEC}", .formtr = "{DEC}", .extxmls = True, .extzips = False, .extpdfs = False}
+    ''' <summary>Writes xml as file name in the test's folder and loads it into collection tip; its path.</summary>
+    Private Shared Function Loaded(s As Setup, tip As String, name As String, xml As String) As String
+        Dim f = Path.Combine(s.dir, name)
+        File.WriteAllText(f, xml)
+        Assert.Equal("", Upload(s.pr, tip, f))
+        Return f
+    End Function
+
+    ''' <summary>The export settings: into folder, the XML files, or with pdf the PDFs instead.</summary>
+    Friend Shared Function Settings(folder As String, Optional pdf As Boolean = False) As proces.oSy
+        Return New proces.oSy With {.ie_folder = folder, .formfa = "{DEC}", .formtr = "{DEC}", .extxmls = Not pdf, .extzips = False, .extpdfs = pdf}
     End Function
 
     <Fact>
     Public Sub UploadedFilesComeBackIdentical()
         Using s As New Setup
-            Dim fa = Path.Combine(s.dir, "factura.xml"), tr = Path.Combine(s.dir, "transport.xml")
-            File.WriteAllText(fa, Invoice) : File.WriteAllText(tr, Transport)
-            Assert.Equal("", Upload(s.pr, "fa", fa))
-            Assert.Equal("", Upload(s.pr, "tr", tr))
-            Dim f = s.pr.db.GetCollection(Of proces.oFa)("fa").Find(FilterDefinition(Of proces.oFa).Empty).Single
-            Dim t = s.pr.db.GetCollection(Of proces.oTr)("tr").Find(FilterDefinition(Of proces.oTr).Empty).Single
+            Dim fa = Loaded(s, "fa", "factura.xml", Invoice), tr = Loaded(s, "tr", "transport.xml", Transport)
+            Dim f = Only(Of proces.oFa)(s.pr, "fa"), t = Only(Of proces.oTr)(s.pr, "tr")
             Assert.Equal("factura", f.filename)
             Dim out = Path.Combine(s.dir, "out")
             Dim rf = s.pr.export_fa(f, Settings(out), out)
@@ -75,18 +80,9 @@ Public Class DocumentJobs
     <Fact>
     Public Sub InvoicePdfShowsPartiesAndTotal()
         Using s As New Setup
-            Dim fa = Path.Combine(s.dir, "factura.xml")
-            File.WriteAllText(fa, Invoice)
-            Upload(s.pr, "fa", fa)
-            Dim f = s.pr.db.GetCollection(Of proces.oFa)("fa").Find(FilterDefinition(Of proces.oFa).Empty).Single
-            Dim sy = Settings(s.dir) : sy.extxmls = False : sy.extpdfs = True
-            Dim r = s.pr.export_fa(f, sy, s.dir)
-            Dim text = PdfText(r(7))
-            Assert.Contains("FV-0042", text)
-            Assert.Contains("Furnizorul Test SRL", text)
-            Assert.Contains("Clientul Exemplu SA", text)
-            Assert.Contains("Scaun ergonomic", text)
-            Assert.Contains("2.499,00", text)
+            Loaded(s, "fa", "factura.xml", Invoice)
+            Dim text = PdfText(s.pr.export_fa(Only(Of proces.oFa)(s.pr, "fa"), Settings(s.dir, True), s.dir)(7))
+            Has(text, "FV-0042", "Furnizorul Test SRL", "Clientul Exemplu SA", "Scaun ergonomic", "2.499,00")
             Assert.DoesNotContain("nu a putut fi afișat", text)
         End Using
     End Sub
@@ -94,18 +90,9 @@ Public Class DocumentJobs
     <Fact>
     Public Sub TransportPdfShowsPartnerGoodsAndVehicle()
         Using s As New Setup
-            Dim tr = Path.Combine(s.dir, "transport.xml")
-            File.WriteAllText(tr, Transport)
-            Upload(s.pr, "tr", tr)
-            Dim t = s.pr.db.GetCollection(Of proces.oTr)("tr").Find(FilterDefinition(Of proces.oTr).Empty).Single
-            Dim sy = Settings(s.dir) : sy.extxmls = False : sy.extpdfs = True
-            Dim r = s.pr.export_tr(t, sy, s.dir)
-            Dim text = PdfText(r(7))
-            Assert.Contains("Clientul Exemplu SA", text)
-            Assert.Contains("Scaune birou", text)
-            Assert.Contains("BV01ABC", text)
-            Assert.Contains("28.000,00", text)
-            Assert.Contains("Brașov", text)
+            Loaded(s, "tr", "transport.xml", Transport)
+            Has(PdfText(s.pr.export_tr(Only(Of proces.oTr)(s.pr, "tr"), Settings(s.dir, True), s.dir)(7)),
+                "Clientul Exemplu SA", "Scaune birou", "BV01ABC", "28.000,00", "Brașov")
         End Using
     End Sub
 
@@ -117,7 +104,7 @@ Public Class DocumentJobs
             MakePdf(pdf, "RECIPISA", "Index incarcare: 4821937 din 25.02.2025", "Ati depus D300 Decont de taxa pe valoarea adaugata",
                     "Perioada de raportare: 1/2025", "Cod de identificare fiscala: 1590082")
             Assert.Equal("", Upload(s.pr, "de", pdf))
-            Dim de = s.pr.db.GetCollection(Of proces.oDe)("de").Find(FilterDefinition(Of proces.oDe).Empty).Single
+            Dim de = Only(Of proces.oDe)(s.pr, "de")
             s.pr.analyse_de(de)
             Assert.Equal(4821937L, de.recip_id)
             Assert.Equal("D300", de.tip)
@@ -139,18 +126,13 @@ Public Class DocumentJobs
             s.pr.cursvalutar("RON") = 1D ' as the exchange-rate job leaves it
             Worker(s.pr)
             Inv(s.pr, "bgt_facturare")
-            Dim fa = s.pr.db.GetCollection(Of proces.oFa)("fa").Find(FilterDefinition(Of proces.oFa).Empty).Single
+            Dim fa = Only(Of proces.oFa)(s.pr, "fa")
             Assert.Equal("C-12", fa.fact_ctr)
             Assert.Equal(595D, fa.fact_sum)
             Assert.Equal(luna, s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 18547290L)).Single.abos("C-12").ult_luna)
             Dim pdf = Path.Combine(s.dir, "abonament.pdf")
             Call New exml(fa.file_XML, s.pr.db).buildFacturaPDF(pdf)
-            Dim text = PdfText(pdf)
-            Assert.Contains("Furnizorul Test SRL", text)
-            Assert.Contains("Clientul Exemplu SA", text)
-            Assert.Contains("Abonament contabilitate", text)
-            Assert.Contains("595,00", text)
-            Assert.Contains("Brașov", text)
+            Has(PdfText(pdf), "Furnizorul Test SRL", "Clientul Exemplu SA", "Abonament contabilitate", "595,00", "Brașov")
         End Using
     End Sub
     ''' <summary>
@@ -169,11 +151,7 @@ Public Class DocumentJobs
             s.pr.mySet.tfolder = s.dir
             Dim pdf = Path.Combine(s.dir, "contract.pdf")
             MakePdf(pdf, "Contract de prestari servicii nr. 12")
-            Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .tip = "SIGN", .luna = "2025.03", .filename = "contract", .soft = "1,100,100,300,150", .stare_tip = 1, .time_start = Date.UtcNow.AddMinutes(-1)}
-            Using fs = File.OpenRead(pdf)
-                de.file_PDF = New GridFSBucket(s.pr.db).UploadFromStream("c.pdf", fs)
-            End Using
-            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
+            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .tip = "SIGN", .luna = "2025.03", .filename = "contract", .soft = "1,100,100,300,150", .stare_tip = 1, .time_start = Date.UtcNow.AddMinutes(-1), .file_PDF = InGridFs(s.pr, pdf)})
             Worker(s.pr)
             Inv(s.pr, "bgt_semnare")
             Dim signed = Path.Combine(s.dir, "contract-semnat.pdf")
@@ -207,9 +185,7 @@ Public Class DocumentJobs
                 ' The written report is then opened, which Mono refuses here (see the README).
             End Try
             Dim text = PdfText(Path.Combine(s.dir, "d394.vtva.pdf"))
-            Assert.Contains("1 12345674 ALFA CONSTRUCT L 19 1.000 190 ACTIV, TVA: DA", text)
-            Assert.Contains("INACTIV din 2022-05-01, TVA: NU, inactiv;", text)
-            Assert.Contains("RADIAT, TVA: NU, TVA la încasare: radiat;", text)
+            Has(text, "1 12345674 ALFA CONSTRUCT L 19 1.000 190 ACTIV, TVA: DA", "INACTIV din 2022-05-01, TVA: NU, inactiv;", "RADIAT, TVA: NU, TVA la încasare: radiat;")
             Assert.Matches("Neconcordan\w* g\w*site: 2", text)
         End Using
     End Sub
@@ -344,6 +320,25 @@ Friend Module JobKit
             Next
             doc.Close()
         End Using
+    End Sub
+
+    ''' <summary>A file put in the database's GridFS, as the program keeps its documents' PDFs; its id.</summary>
+    Function InGridFs(pr As proces, path As String) As ObjectId
+        Using fs = File.OpenRead(path)
+            Return New GridFSBucket(pr.db).UploadFromStream(System.IO.Path.GetFileName(path), fs)
+        End Using
+    End Function
+
+    ''' <summary>The one document of collection name.</summary>
+    Function Only(Of T)(pr As proces, name As String) As T
+        Return pr.db.GetCollection(Of T)(name).Find(FilterDefinition(Of T).Empty).Single
+    End Function
+
+    ''' <summary>Asserts that text contains each of parts.</summary>
+    Sub Has(text As String, ParamArray parts As String())
+        For Each p In parts
+            Assert.Contains(p, text)
+        Next
     End Sub
 
     ''' <summary>The text of a PDF as pdftotext (poppler-utils) gives it, spaces collapsed.</summary>
