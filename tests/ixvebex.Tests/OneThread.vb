@@ -43,6 +43,10 @@ Public Class OneThread
                                             w()
                                         Next
                                         r.Dispose()
+                                    Catch ex As ThreadAbortException
+                                        ' The run has ended and xunit unloads the test domain, which aborts this
+                                        ' thread while it is still finishing: let it end (Environment.Exit here
+                                        ' waits on the unload, which waits on this thread).
                                     Catch ex As Exception
                                         ' The test host ends a thread's uncaught exception silently and would wait
                                         ' for this thread's results forever: end the run with the cause instead

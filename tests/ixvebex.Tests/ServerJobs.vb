@@ -81,6 +81,29 @@ Public Class ServerJobs
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An access code typed in the licence dialog (Dialog3; made on the PC that holds the token):
+    ''' six digits go to the OAuth relay (oa_usecode), whose stand-in refuses; the refusal is shown,
+    ''' nothing is stored and the certificates are not checked again. Other text is not sent.
+    ''' </summary>
+    <Fact>
+    Public Sub AccessCodeRefusedByTheRelay()
+        Using s As New Setup, a As New Answers
+            Dim d3 = DefaultForm("Dialog3")
+            d3.Show()
+            Dim codsh = d3.Controls.Find("codsh", True)(0)
+            codsh.Text = "12345"
+            Assert.Empty(a.Seen)
+            codsh.Text = " 123456"
+            Assert.StartsWith("Codul de acces nu a fost acceptat: Forbidden: releul OAuth nu este disponibil", a.Seen.Single)
+            Assert.Equal(" 123456", codsh.Text)
+            Assert.Empty(s.pr.mySet.tokens)
+            Assert.Equal(0L, s.pr.db.GetCollection(Of proces.oSy)("sy").CountDocuments(Builders(Of proces.oSy).Filter.Empty))
+            Assert.Equal("", Fld(s.pr, "nextoperation"))
+            d3.Hide()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UpdateCheckLoadsReferenceFiles()
         Using s As New Setup

@@ -97,6 +97,8 @@ Public Class Setup
                     End Try
                     SyncLock closed
                         closed.Add(f.GetType.Name & " «" & f.Text & "» " & msg)
+                        ' Seen in the test host's output even when the program ends the process next (End).
+                        Console.Error.WriteLine("watchdog closed: " & closed.Last)
                     End SyncLock
                     seen(f) = Date.MaxValue
                     f.BeginInvoke(New Action(AddressOf f.Close))
