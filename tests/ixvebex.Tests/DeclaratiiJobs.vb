@@ -94,20 +94,7 @@ Public Class DeclaratiiJobs
 
     ''' <summary>The representative's confirmation as Dialog4 keeps it (XFA data with the five tags).</summary>
     Private Function Confirmare() As Byte()
-        Dim xdp = "<xdp:xdp xmlns:xdp=""http://ns.adobe.com/xdp/""><xfa:datasets xmlns:xfa=""http://www.xfa.org/schema/xfa-data/1.0/""><xfa:data><form1>" &
-            "<PRENUME2>Ion</PRENUME2><NUME2>Popescu</NUME2><CNP2>1800101221144</CNP2><DATA_CONFIRMARE>10/01/2025</DATA_CONFIRMARE><NR_CERTIF>AB 123</NR_CERTIF>" &
-            "</form1></xfa:data></xfa:datasets></xdp:xdp>"
-        Dim ms As New MemoryStream
-        Dim d As New Document
-        Dim w = PdfWriter.GetInstance(d, ms)
-        d.Open()
-        d.Add(New Paragraph("Confirmare"))
-        Dim af As New PdfDictionary
-        af.Put(PdfName.FIELDS, New PdfArray)
-        af.Put(PdfName.XFA, w.AddToBody(New PdfStream(Encoding.UTF8.GetBytes(xdp))).IndirectReference)
-        w.ExtraCatalog.Put(PdfName.ACROFORM, af)
-        d.Close()
-        Return ms.ToArray
+        Return FormularJobs.Xfa("<form1><PRENUME2>Ion</PRENUME2><NUME2>Popescu</NUME2><CNP2>1800101221144</CNP2><DATA_CONFIRMARE>10/01/2025</DATA_CONFIRMARE><NR_CERTIF>AB 123</NR_CERTIF></form1>")
     End Function
 
     ''' <summary>

@@ -16,7 +16,7 @@ Imports Xunit
 ''' </summary>
 Public Class FormularJobs
     ''' <summary>An editable form as ANAF publishes it: a PDF whose AcroForm holds the XFA, data given.</summary>
-    Private Function Xfa(data As String) As Byte()
+    Friend Shared Function Xfa(data As String) As Byte()
         Dim xdp = "<xdp:xdp xmlns:xdp=""http://ns.adobe.com/xdp/""><xfa:datasets xmlns:xfa=""http://www.xfa.org/schema/xfa-data/1.0/""><xfa:data>" &
             data & "</xfa:data></xfa:datasets></xdp:xdp>"
         Dim ms As New MemoryStream
