@@ -16,6 +16,14 @@ Public Module Efactura
     Private Const NsCbc As String = "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2"
     Private Const NsCac As String = "urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2"
     Private Const PerPage As Integer = 500
+    ''' <summary>
+    ''' How far past 60 days a list may start: a client that asks for the whole 60 days moves the
+    ''' start back by 60 s and by its clock's difference to the service (ixvebex: 60 s plus
+    ''' myTimeAdjust, which its update check keeps within 350 s: at most 410 s), and the request
+    ''' takes its time to arrive. 10 minutes covers both; a start older still means a clock that is
+    ''' really off.
+    ''' </summary>
+    Private ReadOnly Leeway As TimeSpan = TimeSpan.FromMinutes(10)
 
     ''' <summary>Romanian local time, in which the service writes its dates.</summary>
     Friend Function RoNow() As Date
@@ -424,8 +432,8 @@ Public Module Efactura
             t1 = New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc).AddMilliseconds(CDbl(en))
             If t1 < t0 Then
                 err = "endTime nu poate fi inainte de startTime"
-            ElseIf Date.UtcNow - t0 > TimeSpan.FromDays(60) Then
-                err = "startTime = " & TimeZoneInfo.ConvertTimeFromUtc(t0, RoZone()).ToString("dd-MM-yyyy HH:mm:ss") & " nu poate fi mai vechi de 60 de zile fata de momentul requestului"
+            ElseIf Date.UtcNow - t0 > TimeSpan.FromDays(60) + Leeway Then
+                err = "startTime = " & TimeZoneInfo.ConvertTimeFromUtc(t0, RoZone()).ToString("dd-MM-yyyy HH:mm:ss") & " nu poate fi mai vechi de 60 de zile fata de momentul requestului = " & RoNow().ToString("dd-MM-yyyy HH:mm:ss")
             End If
         End If
         If err IsNot Nothing Then Return Json(New Dictionary(Of String, Object) From {{"eroare", err}, {"titlu", "Lista Mesaje"}})

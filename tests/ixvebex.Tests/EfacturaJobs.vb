@@ -190,6 +190,38 @@ Public Class EfacturaJobs
             Assert.Equal(idx, msg.rasp_id)
         End Using
     End Sub
+    ''' <summary>
+    ''' A company added in Dialog7 (e-Factura on by default) has no efa_ult: its first list asks for
+    ''' 60 days, moved back by 60 s and the clock difference the update check found (myTimeAdjust,
+    ''' at most 350 s). One worker pass lists it and sets efa_ult. A start older than the service
+    ''' takes (as a PC clock some minutes behind it asks; here through myTimeAdjust) gives the
+    ''' program's clock message in the e-Factura status, and efa_ult stays unset.
+    ''' </summary>
+    <Theory>
+    <InlineData(350, "")>
+    <InlineData(900, "Ceasul PC-ului este decalat cu ")>
+    Public Sub NewCompanysFirstListAsksForSixtyDays(adjust As Integer, status As String)
+        Using s As New Setup
+            Dim su = Active(s)
+            s.pr.ces.Add(su, TestCert.Cert.SerialNumber)
+            Using d As New Dialog7, a As New Answers(d)
+                d.Show()
+                CType(Fld(d, "fcui"), Control).Text = CStr(Buyer)
+                CType(Fld(d, "fnume"), Control).Text = "BETA TRANSPORT SRL"
+                CType(Fld(d, "fspv"), CheckBox).Checked = True
+                CType(Fld(d, "fcert"), ComboBox).SelectedItem = su
+                d.Close()
+                Assert.True(d.IsDisposed, String.Join("; ", a.Seen))
+            End Using
+            s.pr.db.GetCollection(Of proces.oUp)("up").InsertMany({New proces.oUp With {._id = "fa"}, New proces.oUp With {._id = "fv"}})
+            s.pr.myTimeAdjust = adjust
+            Run(s.pr, "bgt_faupdate")
+            Dim cf = s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", Buyer)).Single
+            Dim up = s.pr.db.GetCollection(Of proces.oUp)("up").Find(Builders(Of proces.oUp).Filter.Eq("_id", "fa")).Single
+            If status = "" Then Assert.Equal("", up.stare_text) Else Assert.StartsWith(status, up.stare_text)
+            Assert.Equal(status = "", cf.efa_ult > Date.Now.AddMinutes(-1))
+        End Using
+    End Sub
     <Fact>
     Public Sub CompanyIsFilledFromVatRegistryByCif()
         Using s As New Setup
