@@ -92,6 +92,16 @@ Public Module Server
         Return d
     End Function
 
+    ''' <summary>
+    ''' The data files of a service (e.g. "tva", "*.xml"), read on each request: those shipped in
+    ''' stubs/anaf/data/NAME (beside the build output's bin/Debug), then those in the data folder's
+    ''' NAME, which a test can fill; each folder's by name.
+    ''' </summary>
+    Public Function DataFiles(name As String, pattern As String) As IEnumerable(Of String)
+        Return {Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "data", name)), Path.Combine(Data, name)}.
+            Where(Function(d) Directory.Exists(d)).SelectMany(Function(d) Directory.GetFiles(d, pattern).OrderBy(Function(f) f))
+    End Function
+
     ''' <summary>A received file as XML, or Nothing with what is wrong with it in err.</summary>
     Public Function LoadXml(b As Byte(), ByRef err As String) As XmlDocument
         Dim x As New XmlDocument

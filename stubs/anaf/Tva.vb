@@ -13,14 +13,11 @@ Public Module Tva
 
     Private Function Registry() As Dictionary(Of String, XmlElement)
         Dim d As New Dictionary(Of String, XmlElement)
-        For Each folder In {Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "data", "tva")), Path.Combine(Server.Data, "tva")}
-            If Not Directory.Exists(folder) Then Continue For
-            For Each f In Directory.GetFiles(folder, "*.xml").OrderBy(Function(x) x)
-                Dim x As New XmlDocument
-                x.Load(f)
-                For Each e As XmlElement In x.SelectNodes("/firme/firma")
-                    d(e.GetAttribute("cui")) = e
-                Next
+        For Each f In DataFiles("tva", "*.xml")
+            Dim x As New XmlDocument
+            x.Load(f)
+            For Each e As XmlElement In x.SelectNodes("/firme/firma")
+                d(e.GetAttribute("cui")) = e
             Next
         Next
         Return d
