@@ -3,7 +3,8 @@
 //   java -jar DUKIntegrator.jar -p TIP DECL.xml|.pdf RESULT.txt 0 0 OUT.pdf   (bgt_semnare, dukintegrator)
 // A type is known when its library lies in lib/ beside this jar (TIPValidator.jar for -v, TIPPdf.jar
 // for -p, as updatedocs fetches them). The declaration must be well-formed XML whose root namespace
-// names that type (mfp:anaf:dgti:TIP:declaratie:vN, read by analyse_xml the same way). -v writes "ok"
+// names that type (mfp:anaf:dgti:TIP:declaratie:vN, read by analyse_xml the same way; the program
+// names declaratie_unica D112, as the type here is given). -v writes "ok"
 // or the errors to RESULT.txt; -p writes OUT.pdf (a page listing the declaration's fields, with the
 // XML attached as an embedded file, where extract_xml finds it) or the errors to RESULT.txt.
 import java.io.*;
@@ -41,7 +42,7 @@ public class DUKIntegrator {
                 String ns = root.getNamespaceURI() == null ? "" : root.getNamespaceURI();
                 String[] p = ns.split(":");
                 if (p.length < 6 || !p[0].equalsIgnoreCase("mfp")) err = "Declaratia nu are spatiul de nume al unui formular: " + ns;
-                else if (!p[3].equalsIgnoreCase(tip)) err = "Declaratia este de tip " + p[3].toUpperCase() + ", nu " + tip;
+                else if (!tipul(p[3]).equals(tip)) err = "Declaratia este de tip " + tipul(p[3]) + ", nu " + tip;
                 else err = "";
             } catch (Exception ex) {
                 err = "Eroare XML: " + ex.getMessage();
@@ -61,6 +62,12 @@ public class DUKIntegrator {
         }
         System.out.println(err.isEmpty() ? "ok" : err);
         System.exit(err.isEmpty() ? 0 : 1);
+    }
+
+    // The type of a namespace's form part, as the program names it.
+    static String tipul(String parte) {
+        String t = parte.toUpperCase();
+        return t.equals("DECLARATIE_UNICA") ? "D112" : t;
     }
 
     // The XML attached to a PDF: the first stream (inflated when compressed) that holds a document

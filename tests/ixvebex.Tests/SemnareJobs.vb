@@ -69,22 +69,26 @@ End Module
 ''' <summary>The signing jobs: a dropped declaration validated, turned into PDF, signed and queued; the PIN.</summary>
 Public Class SemnareJobs
     Private Const decl As String = "<?xml version=""1.0"" encoding=""UTF-8""?><declaratie100 xmlns=""mfp:anaf:dgti:d100:declaratie:v3"" luna=""3"" an=""2025"" cui=""1590082"" den=""Firma Test""><obligatie cod_oblig=""102"" cod_bugetar=""20470101XX"" suma_plata=""100""/></declaratie100>"
+    ''' <summary>A D112: its namespace names the form declaratie_unica, which the program calls D112.</summary>
+    Private Const d112 As String = "<?xml version=""1.0"" encoding=""UTF-8""?><declaratieUnica xmlns=""mfp:anaf:dgti:declaratie_unica:declaratie:v9"" luna_r=""03"" an_r=""2025""><angajator cif=""1590082"" den=""Firma Test""><angajatorA A_codOblig=""602"" A_codBugetar=""5503XXXXXX"" A_plata=""100""/></angajator></declaratieUnica>"
 
     ''' <summary>The company of the declaration, signing with the given certificate.</summary>
     Private Sub Firma(s As Setup, key As String)
         s.pr.db.GetCollection(Of oCf)("cf").InsertOne(New oCf With {._id = 1590082, .firma = "Firma Test", .cert = key})
     End Sub
 
-    <Fact>
-    Public Sub DroppedXmlIsValidatedSignedAndQueued()
+    <Theory>
+    <InlineData("D100", decl)>
+    <InlineData("D112", d112)>
+    Public Sub DroppedXmlIsValidatedSignedAndQueued(tip As String, xml As String)
         Using s As New Setup
             Dim key = Licensed(s.pr)
             Assert.Equal("", s.pr.tksetpin(key, "1234"))
             Firma(s, key)
-            Dist(s.pr, "D100")
+            Dist(s.pr, tip)
             Dim import = Path.Combine(s.dir, "import")
             Directory.CreateDirectory(import)
-            File.WriteAllText(Path.Combine(import, "d100.xml"), decl)
+            File.WriteAllText(Path.Combine(import, tip & ".xml"), xml)
             s.pr.mySet.sfolder = import
             Worker(s.pr)
             Inv(s.pr, "bgt_findnew")
@@ -105,7 +109,7 @@ Public Class SemnareJobs
             Dim sig = r.AcroFields.VerifySignature(names(0))
             Assert.True(sig.Verify())
             Assert.Equal(TestCert.Cert.SerialNumber.TrimStart("0"c), sig.SigningCertificate.SerialNumber.ToString(16).ToUpper)
-            Assert.Contains("cui=""1590082""", s.pr.extract_xml(r))
+            Assert.Equal(xml, s.pr.extract_xml(r))
         End Using
     End Sub
 
