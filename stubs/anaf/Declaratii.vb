@@ -59,6 +59,8 @@ Public Module Declaratii
         If cui = "" Or an = "" Then Return Eroare("Declaratia nu are cod fiscal sau perioada")
         Dim idx = Spv.NextId("index", 538562001)
         Dim tip = rad.Groups(1).Value.ToUpper
+        ' The receipt names the form by its code: declaratie_unica is the D112 (as analyse_xml reads it).
+        If tip = "DECLARATIE_UNICA" Then tip = "D112"
         Dim dt = Efactura.RoNow()
         Dim d = Spv.Dosar("declaratii")
         File.WriteAllBytes(Path.Combine(d, idx & ".pdf"), pdf)
