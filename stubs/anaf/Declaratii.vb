@@ -75,6 +75,26 @@ Public Module Declaratii
         Return If(File.Exists(f), File.ReadAllText(f).Split(vbLf), Nothing)
     End Function
 
+    ''' <summary>The forms of the annual financial statements (balance sheets), as Dialog13 names them.</summary>
+    Private ReadOnly formeBilant As String() = {"S1002", "S1003", "S1004", "S1005", "S1120", "S1121", "S1122"}
+
+    ''' <summary>
+    ''' The text of the SPV answer "Istoric bilant": the balance sheets uploaded for cui for the years
+    ''' up to an, one a line that begins with the financial year and ends with the upload's index
+    ''' ("2023 S1002 depus 28.05.2024 nr. 538562001"), as the BIL report (Dialog13 bilanturi_bw)
+    ''' reads a year and its index from a line; no other line holds a year standing alone.
+    ''' </summary>
+    Public Function Bilanturi(cui As String, an As Integer) As String()
+        Dim l As New List(Of String)
+        For Each idx In Directory.GetFiles(Spv.Dosar("declaratii"), "*.pdf").Select(Function(f) CLng(Path.GetFileNameWithoutExtension(f))).OrderBy(Function(x) x)
+            Dim d = Depusa(idx)
+            If d(0) = cui AndAlso formeBilant.Contains(d(1)) AndAlso CInt(d(2)) <= an Then l.Add(d(2) & " " & d(1) & " depus " & d(4).Substring(0, 10) & " nr. " & idx)
+        Next
+        If l.Count = 0 Then l.Add("Nu exista bilanturi depuse")
+        ' By financial year (each line begins with it), a year's uploads in their order.
+        Return {"Istoric bilant pentru CUI " & cui}.Concat(l.OrderBy(Function(x) x.Substring(0, 4))).ToArray
+    End Function
+
     ''' <summary>The receipt of an upload, in the words the program reads from it (reo_recip).</summary>
     Private Function Recipisa(idx As Long) As Byte()
         Dim d = Depusa(idx)

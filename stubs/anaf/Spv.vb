@@ -212,10 +212,10 @@ Public Module Spv
         Return New Resp With {.Body = File.ReadAllBytes(f), .ContentType = "application/pdf"}
     End Function
 
-    ''' <summary>The answer to a request: its message, with the request's data in the PDF.</summary>
-    Private Sub Raspuns(cif As String, detalii As String, idSol As String)
-        Mesaj(cif, "RASPUNS SOLICITARE", detalii, idSol, PdfText({"Agentia Nationala de Administrare Fiscala", detalii,
-            "Raspuns la solicitarea cu id " & idSol & " din " & Efactura.RoNow().ToString("dd.MM.yyyy HH:mm")}))
+    ''' <summary>The answer to a request: its message, with the request's data (or the lines given) in the PDF.</summary>
+    Private Sub Raspuns(cif As String, detalii As String, idSol As String, Optional continut As String() = Nothing)
+        Mesaj(cif, "RASPUNS SOLICITARE", detalii, idSol, PdfText({"Agentia Nationala de Administrare Fiscala"}.Concat(If(continut, {detalii})).Concat({
+            "Raspuns la solicitarea cu id " & idSol & " din " & Efactura.RoNow().ToString("dd.MM.yyyy HH:mm")})))
     End Sub
 #End Region
 
@@ -233,7 +233,7 @@ Public Module Spv
         ' CUI ...", "duplicat Istoric bilant", "Document Fisa Rol", "Document NeconcordanteD394".
         Dim det = If(tip = "VECTOR FISCAL" Or tip = "Istoric bilant", "duplicat ", "Document ") & tip & " pentru CUI " & cui &
             If(tipuri(tip)(0), ", an " & an, "") & If(tipuri(tip)(1), ", luna " & luna, "")
-        Raspuns(cui, det, id)
+        Raspuns(cui, det, id, If(tip = "Istoric bilant", Declaratii.Bilanturi(cui, CInt(an)), Nothing))
         Return Json(New Dictionary(Of String, Object) From {{"cui", cui}, {"titlu", "Solicitare " & tip}, {"id_solicitare", id}})
     End Function
 
