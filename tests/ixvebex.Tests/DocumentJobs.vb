@@ -82,7 +82,7 @@ Public Class DocumentJobs
         Using s As New Setup
             Loaded(s, "fa", "factura.xml", Invoice)
             Dim text = PdfText(s.pr.export_fa(Only(Of proces.oFa)(s.pr, "fa"), Settings(s.dir, True), s.dir)(7))
-            Has(text, "FV-0042", "Furnizorul Test SRL", "Clientul Exemplu SA", "Scaun ergonomic", "2.499,00")
+            Has(text, "FACTURĂ", "FV-0042", "Furnizorul Test SRL", "Clientul Exemplu SA", "Scaun ergonomic", "2.499,00")
             Assert.DoesNotContain("nu a putut fi afișat", text)
         End Using
     End Sub
@@ -185,7 +185,7 @@ Public Class DocumentJobs
                 ' The written report is then opened, which Mono refuses here (see the README).
             End Try
             Dim text = PdfText(Path.Combine(s.dir, "d394.vtva.pdf"))
-            Has(text, "1 12345674 ALFA CONSTRUCT L 19 1.000 190 ACTIV, TVA: DA", "INACTIV din 2022-05-01, TVA: NU, inactiv;", "RADIAT, TVA: NU, TVA la încasare: radiat;")
+            Has(text, "1 12345674 ALFA CONSTRUCT L 19 1.000 190", "ACTIVĂ, TVA: DA", "INACTIVĂ din 2022-05-01, TVA: NU, inactiv;", "RADIATĂ, TVA: NU, TVA la încasare: radiat;")
             Assert.Matches("Neconcordan\w* g\w*site: 2", text)
         End Using
     End Sub
@@ -337,7 +337,7 @@ Friend Module JobKit
     ''' <summary>Asserts that text contains each of parts.</summary>
     Sub Has(text As String, ParamArray parts As String())
         For Each p In parts
-            Assert.Contains(p, text)
+            Assert.Contains(p, text, StringComparison.Ordinal) ' Mono's culture comparison skips ș and ț
         Next
     End Sub
 
