@@ -234,19 +234,49 @@ Public Class DialogJobs
             Assert.True(back.SequenceEqual(File.ReadAllBytes(Path.Combine(dir, "mesaj5001.pdf"))))
         End Using
     End Sub
+    ''' <summary>
+    ''' Dialog5's Backup dumps the database with mongodump into a dated folder of the one picked;
+    ''' Restaurare, given that folder, reads it back with mongorestore into the database, here lost
+    ''' meanwhile (the tools as getmongopath finds them, see mono-env).
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog5BacksUpAndRestoresTheDatabase()
+        Using s As New Setup
+            s.pr.set_load_db()
+            Cf(s, 1590082, "Furnizorul Test SRL")
+            Dim bak = Path.Combine(s.dir, "backup")
+            Directory.CreateDirectory(bak)
+            Using a As New Answers
+                Dim d = Settings5(a)
+                a.Keep(d)
+                Dim connrez As Control = Fld(d, "connrez")
+                a.Folder = bak
+                Inv(d, "btndbbackup_Click", Nothing, EventArgs.Empty)
+                Dim dump = Directory.GetDirectories(bak).Single
+                Assert.True(Pump(Function() connrez.Text.StartsWith("OK")), connrez.Text)
+                Dim u As New MongoUrl(s.url)
+                Call New MongoClient(u).DropDatabase(u.DatabaseName)
+                a.Folder = dump
+                Inv(d, "btndbrestaurare_Click", Nothing, EventArgs.Empty)
+                Assert.True(Pump(Function() connrez.Text.StartsWith("OK")), connrez.Text)
+                Assert.Empty(a.Seen)
+            End Using
+            Assert.Equal("Furnizorul Test SRL", s.pr.db.GetCollection(Of proces.oCf)("cf").Find(FilterDefinition(Of proces.oCf).Empty).Single.firma)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
 ''' Answers the program's modal windows while it waits on them: a file dialog gets File and its
-''' Save/Open button, a question gets Yes, any other window (a message) is closed. Seen keeps the
-''' messages' titles and texts.
+''' Save/Open button, a folder picker Folder and OK, a question gets Yes, any other window (a
+''' message) is closed. Seen keeps the messages' titles and texts.
 ''' </summary>
 Friend Class Answers
     Implements IDisposable
 
     Private ReadOnly t As New System.Windows.Forms.Timer With {.Interval = 200}
     Private kept As Form()
-    Public File As String = ""
+    Public File As String = "", Folder As String = ""
     Public ReadOnly Seen As New List(Of String)
 
     Public Sub New(ParamArray keep As Form())
@@ -271,9 +301,13 @@ Friend Class Answers
             Dim name = All(frm).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
             Dim go = buttons.FirstOrDefault(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", "")))
             Dim yes = buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+            Dim tree = All(frm).OfType(Of TreeView).FirstOrDefault
             If name IsNot Nothing AndAlso go IsNot Nothing Then
                 name.Text = File
                 go.PerformClick()
+            ElseIf tree IsNot Nothing AndAlso Folder <> "" Then ' Mono's folder picker
+                CType(Fld(tree, "parentDialog"), FolderBrowserDialog).SelectedPath = Folder
+                buttons.Single(Function(b) b.Text = "OK").PerformClick()
             ElseIf yes IsNot Nothing Then
                 yes.PerformClick()
             Else
