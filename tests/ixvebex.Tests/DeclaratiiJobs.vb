@@ -146,8 +146,8 @@ Public Class DeclaratiiJobs
     Public Sub F150RegistrationAndCompaniesPerCertificate()
         Using s As New Setup
             Dim su = AnafJobs.Start(s.pr)
-            ' The F150 template that updatedocs brings from the update server.
-            File.WriteAllBytes(s.pr.AppData & "f150.pdf", Pdf("F150"))
+            ' The F150 template (f150.pdf, a blank page) from the update server.
+            ServerJobs.UpdateCheck(s.pr)
             Dim f As New proces.oF150 With {.confirmare = New GridFSBucket(s.pr.db).UploadFromBytes("Ion Popescu_conf.pdf", Confirmare()),
                 .cif = "1590082", .nume = "TEST BELRILIX SRL", .adresa = "Cluj, Cluj-Napoca, Str. Memorandumului 28", .reprezentant = "Ion Popescu", .functie = "Administrator"}
             Dim e As New DoWorkEventArgs(f)
@@ -158,7 +158,7 @@ Public Class DeclaratiiJobs
             ' The template stamped with the registered data: request number, the answer's cells, the representative.
             Dim t = PdfText(s.pr.AppData & "temp\F150-1590082.pdf")
             Assert.Matches("^\s*15\d{7}\s", t) ' the request number, at the top
-            Has(t, "F150", "TEST BELRILIX SRL", "1590082", "Ion Popescu", "1800101221144", "AB 123", "10/01/2025", "Cluj, Cluj-Napoca, Str. Memorandumului 28", "Administrator")
+            Has(t, "TEST BELRILIX SRL", "1590082", "Ion Popescu", "1800101221144", "AB 123", "10/01/2025", "Cluj, Cluj-Napoca, Str. Memorandumului 28", "Administrator")
 
             AnafJobs.Run(s.pr, "bgt_certs")
             Dim cf = s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 1590082L)).FirstOrDefault

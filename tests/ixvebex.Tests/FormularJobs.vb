@@ -52,26 +52,22 @@ Public Class FormularJobs
     End Function
 
     ''' <summary>
-    ''' formular_bw as Dialog16 and the declarations' menu start it, on a D100 template kept in
-    ''' AppData\formulare (the portal's page is not reached: the kept template is used) with the
-    ''' update server's XML model beside it.
+    ''' formular_bw as Dialog16 and the declarations' menu start it, on the D100 of the update
+    ''' server's forms.txt: its template from the forms' page, its XML model from the update server.
     ''' </summary>
     <Fact>
     Public Sub FormFilledFromCompanyOrCopiedFromDeclaration()
         Using s As New Setup
+            ServerJobs.UpdateCheck(s.pr)
             Firma(s.pr)
-            Dim fo As New proces.oFo With {.tip = "D100", .per = "2025", .file = "D100_2025.pdf", .url = "https://static.anaf.ro/static/10/Anaf/update5/D100.html", .row = 1}
-            Directory.CreateDirectory(s.pr.AppData & "formulare")
-            Dim model = Xfa("<form1><universalCode>D100_A1.0.5</universalCode></form1>")
-            File.WriteAllBytes(s.pr.AppData & "formulare\D100_2025.pdf", model)
-            File.WriteAllText(s.pr.AppData & "formulare\D100_2025.xml", "<form1><cif>{ROTVA}{CIF}</cif><den>{FIRMA}</den><judet>{JUDET}</judet><loc>{LOCALITATE}</loc>" &
-                "<str>{STRADA}</str><nr>{NUMAR}</nr><ap>{APARTAMENT}</ap><tel>{TELEFON}</tel><caen>{CAEN}</caen><nume>{NUME}</nume><prenume>{PRENUME}</prenume><an>{ANUL}</an><luna>{LUNA}</luna></form1>")
+            Dim fo = s.pr.formulare.First(Function(o) o.tip = "D100")
 
             ' From the company's data.
             Dim f As New proces.oFormular With {.formId = fo, .cui = 1590082, .luna = "2025.02", .out = Path.Combine(s.dir, "d100.pdf")}
             AnafJobs.Run(s.pr, "formular_bw", Nothing, New DoWorkEventArgs(f))
             Assert.True(f.ok, f.msg)
             ' Filled in append mode: the template's bytes come first, unchanged.
+            Dim model = File.ReadAllBytes(s.pr.AppData & "formulare\" & fo.file)
             Assert.Equal(model, File.ReadAllBytes(f.out).Take(model.Length).ToArray)
             Dim x = XfaData(f.out)
             Assert.Equal({"RO1590082", "TEST BELRILIX SRL", "Cluj", "Mun. Cluj-Napoca", "Memorandumului", "28", "5", "0264123456", "0692", "Popescu", "Ion", "2025", "02"},
@@ -98,16 +94,14 @@ Public Class FormularJobs
 
     ''' <summary>
     ''' SPV's "Generează F4109" (a4109dinspv): the AMEF's NUI and month read from the message's PDF
-    ''' fill the latest F4109 form, written to the output folder.
+    ''' fill the latest F4109 form of forms.txt, written to the output folder.
     ''' </summary>
     <Fact>
     Public Sub F4109FromSpvMessage()
         Using s As New Setup
             Firma(s.pr)
+            ServerJobs.UpdateCheck(s.pr)
             s.pr.mySet.tfolder = s.dir
-            s.pr.formulare.Add(New proces.oFo With {.tip = "F4109", .per = "2024", .file = "F4109_2024.pdf", .url = "https://static.anaf.ro/static/10/Anaf/update5/F4109.html", .row = 1})
-            Directory.CreateDirectory(s.pr.AppData & "formulare")
-            File.WriteAllBytes(s.pr.AppData & "formulare\F4109_2024.pdf", Xfa("<form1/>"))
             Dim msg = Path.Combine(s.dir, "notificare.pdf")
             MakePdf(msg, "Notificare privind AMEF neutilizate", "NUI: 1234567890", "Perioada: ianuarie 2025")
             Dim sp As New proces.oSp With {.cui = 1590082, .file_PDF = New GridFSBucket(s.pr.db).UploadFromBytes("notificare.pdf", File.ReadAllBytes(msg))}
@@ -117,10 +111,47 @@ Public Class FormularJobs
                 Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
                     ' The written form is then opened, which Mono refuses here (see the README).
                 End Try
+                Assert.Empty(a.Seen)
             End Using
             Dim x = XfaData(Path.Combine(s.dir, "F4109_1590082_2025.01.pdf"))
             Assert.Equal({"1590082", "TEST BELRILIX SRL", "2025", "1", "1", "1234567890", "Popescu Ion|TEST BELRILIX SRL"},
                          {"cif", "denDS", "an_r", "luna_r", "totalPlata_A", "nrAmef", "denAdmin"}.Select(Function(t) Val(x, t)).ToArray)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A D112's "Document de plată" (Dialog9) as an electronic multiple order: the latest F1129 of
+    ''' forms.txt filled from the company's treasury account to the account that trez_obl names for
+    ''' the obligations, in the company's treasury.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog9FillsTheF1129ForADeclaration()
+        Using s As New Setup
+            ServerJobs.UpdateCheck(s.pr)
+            Dim cf = Firma(s.pr)
+            cf.trez = "703" : cf.activa = True : cf.iban.Add("RO65TREZ7035069XXX001234")
+            s.pr.db.GetCollection(Of proces.oCf)("cf").ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", cf._id), cf)
+            Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .firma = cf.firma, .tip = "D112", .luna = "2024.05", .stare_tip = 20}
+            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1000})
+            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "480", .val = 225})
+            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
+            Dim fls As List(Of String)
+            Using d As New Dialog9 With {.myDe = de}, a As New Answers(d)
+                d.Show()
+                CType(Fld(d, "ftip"), ComboBox).SelectedValue = "OPME"
+                Try
+                    Inv(d, "genereaza", Fld(d, "btngenPDF"), EventArgs.Empty)
+                Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
+                    ' The written order is then opened, which Mono refuses here (see the README).
+                End Try
+                Assert.Empty(a.Seen)
+                fls = CType(Fld(d, "opfv"), opfvls).fls
+            End Using
+            Dim x = XfaData(fls.Single)
+            Assert.Equal({"1590082", "TEST BELRILIX SRL", "F1129_A1.0.0", "1225.00"}, {"cif", "DenPlatitor", "universalCode", "Suma_opm"}.Select(Function(t) Val(x, t)))
+            ' The template's empty row first, then the obligations summed per account (the company's default).
+            Assert.Equal({"|RO65TREZ7035069XXX001234", "|RO97TREZ7035502XXXXXXXXX", "|Trezorerie Sector 3", "|1225.00", "|Cont unic pentru plata impozitelor taxelor i contribu ii"},
+                         {"IbanPlatitor", "IbanBeneficiar", "DenBancaTrez", "SumaOp", "Explicatii"}.Select(Function(t) Val(x, t)))
         End Using
     End Sub
 

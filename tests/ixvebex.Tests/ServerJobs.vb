@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading
 Imports MongoDB.Bson
 Imports MongoDB.Driver
@@ -22,7 +23,7 @@ Public Class ServerJobs
     ''' are not installed meanwhile. A clock off by more than 350 s would end the test run
     ''' (autoupdate_ready ends the program).
     ''' </summary>
-    Private Shared Sub UpdateCheck(pr As proces)
+    Friend Shared Sub UpdateCheck(pr As proces)
         WindowsFormsSynchronizationContext.AutoInstall = False
         Try
             Dim t As New Thread(Sub() pr.autoupdate())
@@ -176,6 +177,34 @@ Public Class ServerJobs
             Assert.Equal("Dizolvare,Numire lichidator", r.onrcse)
             Assert.True(r.semnal.ToUniversalTime() >= before)
             Assert.Equal("", s.pr.db.GetCollection(Of proces.oUp)("up").Find(Builders(Of proces.oUp).Filter.Eq("_id", "cf")).First.stare_text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Accesorii > "Optimizare Adobe" (ar_bw): the update server's arr.reg goes to regedit (its
+    ''' stand-in imports it into Mono's registry) and its mfp.cer to the user's trusted roots.
+    ''' </summary>
+    <Fact>
+    Public Sub AdobeOptimisationSetsTheReaderAndTrustsTheCertificate()
+        Using s As New Setup
+            UpdateCheck(s.pr)
+            Const k = "Software\Adobe\Acrobat Reader\DC\Privileged"
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(k, False)
+            Dim e As New ComponentModel.DoWorkEventArgs(Nothing)
+            Inv(MainForm(), "ar_bw", Nothing, e)
+            Assert.Equal("", e.Result)
+            ' The program doesn't wait for regedit.
+            Dim v As Object = Nothing
+            Dim till = Date.Now.AddSeconds(20)
+            While v Is Nothing AndAlso Date.Now < till
+                Thread.Sleep(200)
+                v = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(k)?.GetValue("bProtectedMode")
+            End While
+            Assert.Equal(0, v)
+            Dim st As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
+            st.Open(OpenFlags.ReadOnly)
+            Assert.Contains(st.Certificates.Cast(Of X509Certificate2), Function(c) c.Subject.Contains("Ministerul Finantelor Publice"))
+            st.Close()
         End Using
     End Sub
 End Class
