@@ -195,11 +195,10 @@ Public Class ServerJobs
             Assert.Equal("", e.Result)
             ' The program doesn't wait for regedit.
             Dim v As Object = Nothing
-            Dim till = Date.Now.AddSeconds(20)
-            While v Is Nothing AndAlso Date.Now < till
-                Thread.Sleep(200)
-                v = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(k)?.GetValue("bProtectedMode")
-            End While
+            Pump(Function()
+                     v = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(k)?.GetValue("bProtectedMode")
+                     Return v IsNot Nothing
+                 End Function, 20)
             Assert.Equal(0, v)
             Dim st As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
             st.Open(OpenFlags.ReadOnly)
