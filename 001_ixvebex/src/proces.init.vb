@@ -112,9 +112,10 @@ Partial Public Class proces
         Dim store As New X509Store(StoreName.My, StoreLocation.CurrentUser)
         store.Open(OpenFlags.ReadOnly)
         For Each c As X509Certificate2 In store.Certificates
+            ' su is "Nume (Email)", as Dialog3's grid heads it and Dialog28 and Dialog7 cut it at "(".
             Dim oc As New oCert With {
                 .sn = c.SerialNumber,
-                .su = c.GetNameInfo(X509NameType.SimpleName, False),
+                .su = c.GetNameInfo(X509NameType.SimpleName, False) & " (" & c.GetNameInfo(X509NameType.EmailName, False) & ")",
                 .ii = c.GetNameInfo(X509NameType.SimpleName, True),
                 .ex = c.NotAfter,
                 .cert = c,

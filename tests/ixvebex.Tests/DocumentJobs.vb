@@ -143,7 +143,7 @@ Public Class DocumentJobs
     Public Sub SigningJobSignsAQueuedPdf()
         Using s As New Setup
             Dim cert = TestCert.Cert()
-            Dim su = cert.GetNameInfo(Security.Cryptography.X509Certificates.X509NameType.SimpleName, False)
+            Dim su = TestCert.Su
             ' The certificate as checkupdate keeps it once the user's store was read.
             CType(Fld(s.pr, "myCerts"), SortedDictionary(Of String, proces.oCert))(su) = New proces.oCert With {.sn = cert.SerialNumber, .su = su, .cert = cert, .pk = True, .va = True, .ex = cert.NotAfter}
             s.pr.tksetpin(su, "", True)

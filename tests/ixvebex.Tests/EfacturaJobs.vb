@@ -35,7 +35,7 @@ Public Class EfacturaJobs
         Dim c = TestCert.Cert()
         Dim t = GetType(proces)
         Dim oc = Activator.CreateInstance(t.GetNestedType("oCert", BindingFlags.Public Or BindingFlags.NonPublic))
-        Dim su = c.GetNameInfo(X509NameType.SimpleName, False)
+        Dim su = TestCert.Su
         Dim setf = Sub(n As String, v As Object) oc.GetType().GetField(n).SetValue(oc, v)
         setf("sn", c.SerialNumber) : setf("su", su) : setf("ex", c.NotAfter) : setf("cert", c) : setf("pk", c.HasPrivateKey)
         setf("ii", c.GetNameInfo(X509NameType.SimpleName, True))

@@ -13,7 +13,7 @@ Imports Xunit
 
 ''' <summary>
 ''' E-mail out (Dialog10 -> Dialog22 -> et -> bgt_emailtrimite), e-mail in (bgt_emailing), the
-''' FTP import folder (bgt_ftpfindnew) and the mail checks of Dialog5 and Dialog28, against the
+''' FTP import folder (bgt_ftpfindnew) and the mail check of Dialog5 (Dialog28's is StartJobs'), against the
 ''' servers that stubs/mail/start runs on mail.belrilix.test (127.0.0.1): SMTP 2525 and 465 (TLS),
 ''' IMAP 1143, FTP 2121, with the mailboxes of stubs/mail/users and the FTP account of
 ''' stubs/mail/ftpusers.
@@ -263,20 +263,6 @@ Public Class MailJobs
             Assert.False(e.Result(0))
             Assert.Contains("Eroare SMTP", e.Result(2))
             Assert.Contains("Eroare IMAP", e.Result(2))
-        End Using
-    End Sub
-
-    ''' <summary>The quick setup's check (Dialog28) of an account: mail.&lt;domain&gt;, port 465, TLS.</summary>
-    <Fact>
-    Public Sub Dialog28ChecksTheAccountOverTls()
-        Using s As New Setup, d As New Dialog28
-            d.Show()
-            field(d, "femail").Text = "contabil@belrilix.test"
-            field(d, "femailpass").Text = "contabil123"
-            run(d, "femail_Leave", d, EventArgs.Empty)
-            Dim rez As Label = field(d, "emreztxt")
-            Assert.True(Pump(Function() rez.Text <> "Verificare..."))
-            Assert.Equal("Conexiune OK", rez.Text)
         End Using
     End Sub
 End Class

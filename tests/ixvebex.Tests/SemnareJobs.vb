@@ -40,7 +40,7 @@ Friend Module Behind
         End If
         Dim c = store.Certificates.Find(X509FindType.FindByThumbprint, t.Thumbprint, False)(0)
         store.Close()
-        Dim su = c.GetNameInfo(X509NameType.SimpleName, False)
+        Dim su = TestCert.Su
         my.Add(su, New oCert With {.sn = c.SerialNumber, .su = su, .ii = c.GetNameInfo(X509NameType.SimpleName, True), .ex = c.NotAfter, .cert = c, .pk = c.HasPrivateKey, .ca = True, .va = True})
         pr.set_load_db()
         Return su

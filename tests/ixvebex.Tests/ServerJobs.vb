@@ -46,15 +46,15 @@ Public Class ServerJobs
         Dim c = TestCert.Cert()
         Dim t = GetType(proces)
         Dim certs As SortedDictionary(Of String, proces.oCert) = t.GetField("myCerts", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        certs("Test Belrilix") = New proces.oCert With {.sn = c.SerialNumber, .su = "Test Belrilix", .ii = "Test Belrilix", .ex = c.NotAfter, .cert = c, .pk = True, .va = True, .ca = True}
-        t.GetField("myCurrentCert", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "Test Belrilix")
+        certs(TestCert.Su) = New proces.oCert With {.sn = c.SerialNumber, .su = TestCert.Su, .ii = "Test Belrilix", .ex = c.NotAfter, .cert = c, .pk = True, .va = True, .ca = True}
+        t.GetField("myCurrentCert", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, TestCert.Su)
     End Sub
 
     <Fact>
     Public Sub LicenceCheckRefusesEveryCertificate()
         Using s As New Setup
             Dim c = TestCert.InStore()
-            Dim sta = "", stare = "", err As Exception = Nothing
+            Dim sta = "", stare = "", nume = "", err As Exception = Nothing
             ' initc shows Dialog3 modally; once shown, its state is read and "Mod Pasiv" closes it.
             Dim t As New Thread(Sub()
                                     Try
@@ -63,7 +63,7 @@ Public Class ServerJobs
                                                                 sta = d.Controls.Find("sta", True)(0).Text
                                                                 Dim g As DataGridView = d.Controls.Find("DataGridView1", True)(0)
                                                                 For Each r As DataGridViewRow In g.Rows
-                                                                    If r.Cells("ser").Value = c.SerialNumber Then stare = r.Cells("stare").Value
+                                                                    If r.Cells("ser").Value = c.SerialNumber Then stare = r.Cells("stare").Value : nume = r.Cells("nume").Value
                                                                 Next
                                                                 DirectCast(d.Controls.Find("btnmodpasiv", True)(0), Button).PerformClick()
                                                             End Sub
@@ -78,6 +78,7 @@ Public Class ServerJobs
             Assert.Null(err)
             Assert.Equal("Nu aveți licență pentru niciun certificat.", sta)
             Assert.Equal("Fără licență BelriLix", stare)
+            Assert.Equal(TestCert.Su, nume) ' the column "Nume (Email)"
             Assert.Equal(2, s.pr.modpasiv)
         End Using
     End Sub

@@ -31,7 +31,7 @@ Public Class AnafJobs
     Public Shared Function Start(pr As proces) As String
         Dim c = TestCert.InStore()
         Dim cs As SortedDictionary(Of String, proces.oCert) = Camp(pr, "csCerts")
-        Dim oc As New proces.oCert With {.sn = c.SerialNumber, .su = c.GetNameInfo(X509NameType.SimpleName, False),
+        Dim oc As New proces.oCert With {.sn = c.SerialNumber, .su = TestCert.Su,
             .ii = c.GetNameInfo(X509NameType.SimpleName, True), .ex = c.NotAfter, .cert = c, .pk = c.HasPrivateKey, .va = True}
         cs(oc.su & " " & oc.sn) = oc
         Dim mc As SortedDictionary(Of String, proces.oCert) = Camp(pr, "myCerts")

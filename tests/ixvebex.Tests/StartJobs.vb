@@ -55,6 +55,59 @@ Public Class StartJobs
     End Sub
 
     ''' <summary>
+    ''' The first active start on an empty database: initc collects the user's certificates (its
+    ''' dialog is passed over; a licence would let them through), checkupdate's start2 opens the
+    ''' quick setup (Dialog28), where the account is checked on mail.&lt;domain&gt;, port 465, TLS,
+    ''' and "Închide" saves the user under the certificate's name before "(" with the account; then
+    ''' the program goes on in active mode and keeps the settings in the database.
+    ''' </summary>
+    <Fact>
+    Public Sub QuickSetupSavesTheCheckedAccount()
+        Using s As New Setup
+            Dim f1 = MainForm()
+            f1.Show()
+            Quiet(s.pr)
+            TestCert.InStore()
+            s.pr.modpasiv = 2
+            s.pr.initc()
+            For Each c As proces.oCert In CType(Fld(s.pr, "csCerts"), IDictionary).Values
+                c.va = True
+            Next
+            s.pr.modpasiv = 0
+            Dim rez = ""
+            Dim tm As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler tm.Tick, Sub()
+                                    Dim d = Application.OpenForms.OfType(Of Dialog28).FirstOrDefault
+                                    If d Is Nothing Then Exit Sub
+                                    Dim t As Label = Fld(d, "emreztxt")
+                                    If rez = "" Then
+                                        rez = "Verificare..."
+                                        Fld(d, "femail").Text = "contabil@belrilix.test"
+                                        Fld(d, "femailpass").Text = "contabil123"
+                                        Inv(d, "femail_Leave", d, EventArgs.Empty)
+                                    ElseIf t.Text <> "Verificare..." Then
+                                        rez = t.Text
+                                        tm.Stop()
+                                        CType(Fld(d, "TabControl1"), TabControl).SelectedIndex = 3
+                                        CType(Fld(d, "btn_fwd"), Button).PerformClick()
+                                    End If
+                                End Sub
+            Try
+                s.pr.checkupdate()
+                Quiet(s.pr)
+                Assert.Equal("Conexiune OK", rez)
+                Assert.True(f1.Visible AndAlso s.pr.bgt.IsBusy)
+                Dim u = s.pr.db.GetCollection(Of oSy)("sy").Find(Builders(Of oSy).Filter.Empty).First.users(s.pr.myUsername)
+                Assert.Equal({"Test Belrilix ", "contabil@belrilix.test", "contabil123", "mail.belrilix.test", "465"}, {u.nume, u.email, u.emailpass, u.smtp, u.smtpport})
+            Finally
+                tm.Dispose()
+                Stopped(s.pr)
+                f1.Hide()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Reîncarcă in the token dialog (Dialog1, opened from the main window's token button):
     ''' the workers are stopped and waited for, MongoDB is connected again and the certificates
     ''' are read again from the store and checked with the licence server, whose refusal shows the

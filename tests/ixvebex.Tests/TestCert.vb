@@ -19,18 +19,23 @@ Public Module TestCert
         If p.ExitCode <> 0 Then Throw New Exception(exe & " " & args & " failed")
     End Sub
 
-    ''' <summary>The certificate with its key (subject CN=Test Belrilix, serialNumber 1590082).</summary>
+    ''' <summary>The certificate with its key (subject CN=Test Belrilix, E=test@belrilix.test, serialNumber 1590082).</summary>
     Public Function Cert() As X509Certificate2
         If made Is Nothing Then
             If Not File.Exists(Pfx) Then
                 Directory.CreateDirectory(dir)
-                Run("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout key.pem -out cert.pem -days 3650 -subj ""/CN=Test Belrilix/serialNumber=1590082/C=RO""")
+                Run("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout key.pem -out cert.pem -days 3650 -subj ""/CN=Test Belrilix/emailAddress=test@belrilix.test/serialNumber=1590082/C=RO""")
                 Run("openssl", "x509 -in cert.pem -outform der -out cert.cer")
                 Run("openssl", "pkcs12 -export -in cert.pem -inkey key.pem -out test.pfx -passout pass:" & Password & " -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
             End If
             made = New X509Certificate2(Pfx, Password, X509KeyStorageFlags.Exportable Or X509KeyStorageFlags.PersistKeySet)
         End If
         Return made
+    End Function
+
+    ''' <summary>The certificate's name as initc lists it and myCerts keys it: "Nume (Email)".</summary>
+    Public Function Su() As String
+        Return "Test Belrilix (test@belrilix.test)"
     End Function
 
     ''' <summary>The certificate, also in X509Store My/CurrentUser with its private key.</summary>
