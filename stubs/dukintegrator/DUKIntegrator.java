@@ -3,8 +3,9 @@
 //   java -jar DUKIntegrator.jar -p TIP DECL.xml|.pdf RESULT.txt 0 0 OUT.pdf   (bgt_semnare, dukintegrator)
 // A type is known when its library lies in lib/ beside this jar (TIPValidator.jar for -v, TIPPdf.jar
 // for -p, as updatedocs fetches them). The declaration must be well-formed XML whose root namespace
-// names that type (mfp:anaf:dgti:TIP:declaratie:vN, read by analyse_xml the same way; the program
-// names declaratie_unica D112, as the type here is given). -v writes "ok"
+// names that type (mfp:anaf:dgti:TIP:declaratie:vN, read by analyse_xml the same way); a form part
+// named otherwise than its type is mapped by config/tipuri.properties beside this jar (the program
+// names declaratie_unica D112, as the type here is given), without which nothing is checked. -v writes "ok"
 // or the errors to RESULT.txt; -p writes OUT.pdf (a page listing the declaration's fields, with the
 // XML attached as an embedded file, where extract_xml finds it) or the errors to RESULT.txt.
 import java.io.*;
@@ -26,9 +27,13 @@ public class DUKIntegrator {
         Path in = Paths.get(a[2].replace('\\', '/')), rez = Paths.get(a[3].replace('\\', '/'));
         String err;
         byte[] xml = null;
-        Path lib = Paths.get(DUKIntegrator.class.getProtectionDomain().getCodeSource().getLocation().toURI()).getParent().resolve("lib").resolve(tip + (pdf ? "Pdf.jar" : "Validator.jar"));
+        Path dir = Paths.get(DUKIntegrator.class.getProtectionDomain().getCodeSource().getLocation().toURI()).getParent();
+        Path lib = dir.resolve("lib").resolve(tip + (pdf ? "Pdf.jar" : "Validator.jar"));
+        Path cfg = dir.resolve("config").resolve("tipuri.properties");
         Element root = null;
-        if (!Files.exists(lib)) {
+        if (!Files.exists(cfg)) {
+            err = "Configuratia lipseste: config/tipuri.properties";
+        } else if (!Files.exists(lib)) {
             err = "Tip de declaratie necunoscut: " + tip;
         } else {
             try {
@@ -42,7 +47,7 @@ public class DUKIntegrator {
                 String ns = root.getNamespaceURI() == null ? "" : root.getNamespaceURI();
                 String[] p = ns.split(":");
                 if (p.length < 6 || !p[0].equalsIgnoreCase("mfp")) err = "Declaratia nu are spatiul de nume al unui formular: " + ns;
-                else if (!tipul(p[3]).equals(tip)) err = "Declaratia este de tip " + tipul(p[3]) + ", nu " + tip;
+                else if (!tipul(cfg, p[3]).equals(tip)) err = "Declaratia este de tip " + tipul(cfg, p[3]) + ", nu " + tip;
                 else err = "";
             } catch (Exception ex) {
                 err = "Eroare XML: " + ex.getMessage();
@@ -64,10 +69,14 @@ public class DUKIntegrator {
         System.exit(err.isEmpty() ? 0 : 1);
     }
 
-    // The type of a namespace's form part, as the program names it.
-    static String tipul(String parte) {
-        String t = parte.toUpperCase();
-        return t.equals("DECLARATIE_UNICA") ? "D112" : t;
+    // The type of a namespace's form part, as the program names it: the configuration's name for
+    // it, else the part itself.
+    static String tipul(Path cfg, String parte) throws IOException {
+        Properties c = new Properties();
+        try (Reader r = Files.newBufferedReader(cfg, StandardCharsets.UTF_8)) {
+            c.load(r);
+        }
+        return c.getProperty(parte.toLowerCase(), parte).toUpperCase();
     }
 
     // The XML attached to a PDF: the first stream (inflated when compressed) that holds a document
