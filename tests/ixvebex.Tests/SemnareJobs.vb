@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' What the tests of the token, signing, printing and start jobs share besides JobKit: starting
-''' behind the licence check with the test certificate, the stand-ins' folder and the validator.
+''' behind the licence check with the test certificate, and the stand-ins' folder.
 ''' </summary>
 Friend Module Behind
     ''' <summary>
@@ -54,38 +54,36 @@ Friend Module Behind
         Loop
         Return d
     End Function
-
-    ''' <summary>
-    ''' The validator stand-in in AppData\dist, knowing the given types, as updatedocs leaves it
-    ''' (built with stubs/dukintegrator/build).
-    ''' </summary>
-    Public Sub Dist(pr As proces, ParamArray tips() As String)
-        Dim p = Process.Start(New ProcessStartInfo("sh", """" & Path.Combine(Repo, "stubs", "dukintegrator", "build") & """ """ & (pr.AppData & "dist").Replace("\", "/") & """ " & String.Join(" ", tips)) With {.UseShellExecute = False})
-        p.WaitForExit()
-        Assert.Equal(0, p.ExitCode)
-    End Sub
 End Module
 
-''' <summary>The signing jobs: a dropped declaration validated, turned into PDF, signed and queued; the PIN.</summary>
+''' <summary>The signing jobs: a dropped declaration validated, turned into PDF, signed, queued and uploaded; the PIN.</summary>
 Public Class SemnareJobs
     Private Const decl As String = "<?xml version=""1.0"" encoding=""UTF-8""?><declaratie100 xmlns=""mfp:anaf:dgti:d100:declaratie:v3"" luna=""3"" an=""2025"" cui=""1590082"" den=""Firma Test""><obligatie cod_oblig=""102"" cod_bugetar=""20470101XX"" suma_plata=""100""/></declaratie100>"
     ''' <summary>A D112: its namespace names the form declaratie_unica, which the program calls D112.</summary>
     Private Const d112 As String = "<?xml version=""1.0"" encoding=""UTF-8""?><declaratieUnica xmlns=""mfp:anaf:dgti:declaratie_unica:declaratie:v9"" luna_r=""03"" an_r=""2025""><angajator cif=""1590082"" den=""Firma Test""><angajatorA A_codOblig=""602"" A_codBugetar=""5503XXXXXX"" A_plata=""100""/></angajator></declaratieUnica>"
+    ''' <summary>A balance sheet (S1002), a type the BIL report looks for among the uploads.</summary>
+    Private Const s1002 As String = "<?xml version=""1.0"" encoding=""UTF-8""?><s1002 xmlns=""mfp:anaf:dgti:s1002:declaratie:v1"" an=""2024"" luna=""12"" cui=""1590082"" den=""Firma Test""/>"
 
     ''' <summary>The company of the declaration, signing with the given certificate.</summary>
     Private Sub Firma(s As Setup, key As String)
         s.pr.db.GetCollection(Of oCf)("cf").InsertOne(New oCf With {._id = 1590082, .firma = "Firma Test", .cert = key})
     End Sub
 
+    ''' <summary>
+    ''' A declaration dropped in the import folder, with the validator that the update check
+    ''' installed from the tax authority's catalogue: validated, turned into PDF, signed, checked
+    ''' and uploaded.
+    ''' </summary>
     <Theory>
     <InlineData("D100", decl)>
     <InlineData("D112", d112)>
-    Public Sub DroppedXmlIsValidatedSignedAndQueued(tip As String, xml As String)
+    <InlineData("S1002", s1002)>
+    Public Sub DroppedXmlIsValidatedSignedAndUploaded(tip As String, xml As String)
         Using s As New Setup
+            ServerJobs.UpdateCheck(s.pr)
             Dim key = Licensed(s.pr)
             Assert.Equal("", s.pr.tksetpin(key, "1234"))
             Firma(s, key)
-            Dist(s.pr, tip)
             Dim import = Path.Combine(s.dir, "import")
             Directory.CreateDirectory(import)
             File.WriteAllText(Path.Combine(import, tip & ".xml"), xml)
@@ -110,6 +108,11 @@ Public Class SemnareJobs
             Assert.True(sig.Verify())
             Assert.Equal(TestCert.Cert.SerialNumber.TrimStart("0"c), sig.SigningCertificate.SerialNumber.ToString(16).ToUpper)
             Assert.Equal(xml, s.pr.extract_xml(r))
+            ' The upload stand-in reads the declaration attached to the PDF and answers its index.
+            Inv(s.pr, "bgt_transmite")
+            d = de.Find(Function(x) True).First
+            Assert.Equal(4, d.stare_tip)
+            Assert.True(d.recip_id > 0)
         End Using
     End Sub
 

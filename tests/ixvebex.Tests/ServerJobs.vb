@@ -124,6 +124,28 @@ Public Class ServerJobs
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The update check in a fresh AppData installs the validator from the tax authority's catalogue
+    ''' (updatedocs: DUKIntegrator.jar, its configuration, each type's libraries into dist) and
+    ''' writes dist\config\versiuniCurente.txt, from which Dialog16 finds a D100 signable.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateInstallsTheValidatorFromTheCatalogue()
+        Using s As New Setup
+            UpdateCheck(s.pr)
+            Dim v = System.IO.File.ReadAllLines(s.pr.AppData & "dist\config\versiuniCurente.txt")
+            Assert.Equal("1.0.0", v(0))
+            Assert.Contains("D100;1;1", v)
+            Assert.Contains("S1002;1;1", v)
+            Using d As New Dialog16
+                d.Show()
+                Assert.Equal("D100", CType(Fld(d, "formtip"), ComboBox).Text)
+                Assert.Equal("", CType(Fld(d, "staduk"), Label).Text)
+                Assert.Equal("Poate fi semnată automat sau în Adobe Reader", CType(Fld(d, "stasign"), Label).Text)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub EurSubscriptionInvoicedAtTheDaysRate()
         Using s As New Setup
