@@ -3,9 +3,10 @@
 ' (www.anaf.ro/WAS6DUS/), the state of an upload (StareD112/vizualizareStare.do) and its receipt
 ' (StareD112/ObtineRecipisa), on www.anaf.ro and epatrim.anaf.ro; also the vendor's collector of
 ' unrecognised upload answers (index-upload.example/inx.php). An uploaded PDF is read for the
-' declaration's XML (its namespace mfp:anaf:dgti:<type>:declaratie gives the type, its root the
-' period and the CUI), gets the next index and is kept as data/declaratii/<index>.pdf with its
-' data in <index>.txt; its receipt is also put in the company's SPV list (Spv.Mesaj).
+' declaration's XML attached to it, not for its pages (the XML's namespace
+' mfp:anaf:dgti:<type>:declaratie gives the type, its root the period and the CUI), gets the next
+' index and is kept as data/declaratii/<index>.pdf with its data in <index>.txt; its receipt is
+' also put in the company's SPV list (Spv.Mesaj).
 Imports System.Text.RegularExpressions
 
 Public Module Declaratii
@@ -45,7 +46,7 @@ Public Module Declaratii
         Dim p = Spv.Parti(rq)
         If Not p.ContainsKey("linkdoc") OrElse p("linkdoc").Length = 0 Then Return Eroare("Nu ati selectat niciun fisier")
         Dim pdf = p("linkdoc")
-        Dim xml = Spv.TextDinPdf(pdf, "mfp:anaf:dgti:")
+        Dim xml = Spv.AtasatDinPdf(pdf)
         Dim rad = Regex.Match(xml, "<[\w:]+\s[^>]*xmlns(?::\w+)?=""mfp:anaf:dgti:([^:""]+):declaratie:[^""]*""[^>]*>")
         If Not rad.Success Then Return Eroare("Fisierul nu contine o declaratie")
         Dim at As New Dictionary(Of String, String)

@@ -148,12 +148,25 @@ Public Module Spv
 
     ''' <summary>
     ''' The first stream of a PDF (inflated when /FlateDecode) whose text holds marker: where the
-    ''' XML of a declaration (attached file) or of a form (XFA) sits; "" when none does.
+    ''' XML of a form (XFA) sits; "" when none does.
     ''' </summary>
     Public Function TextDinPdf(pdf As Byte(), marker As String) As String
+        Return If(Fluxuri(pdf).Select(Function(f) f.Value).FirstOrDefault(Function(t) t.Contains(marker)), "")
+    End Function
+
+    ''' <summary>
+    ''' The text of the first file attached to a PDF (a stream of /Type /EmbeddedFile): where the
+    ''' XML of a declaration sits, beside its pages; "" when none is attached.
+    ''' </summary>
+    Public Function AtasatDinPdf(pdf As Byte()) As String
+        Return If(Fluxuri(pdf).Where(Function(f) Regex.IsMatch(f.Key, "/Type\s*/EmbeddedFile\b")).Select(Function(f) f.Value).FirstOrDefault, "")
+    End Function
+
+    ''' <summary>The streams of a PDF in order: each one's dictionary and its text (inflated when /FlateDecode).</summary>
+    Private Iterator Function Fluxuri(pdf As Byte()) As IEnumerable(Of KeyValuePair(Of String, String))
         Dim lat As Encoding = Encoding.GetEncoding("iso-8859-1")
         Dim s = lat.GetString(pdf)
-        For Each m As Match In Regex.Matches(s, "stream\r?\n")
+        For Each m As Match In Regex.Matches(s, "(?<!end)stream\r?\n")
             Dim st = m.Index + m.Length
             Dim en = s.IndexOf("endstream", st)
             If en < 0 Then Continue For
@@ -173,9 +186,8 @@ Public Module Spv
             Catch ex As Exception
                 Continue For
             End Try
-            If t.Contains(marker) Then Return t
+            Yield New KeyValuePair(Of String, String)(dict, t)
         Next
-        Return ""
     End Function
 #End Region
 
