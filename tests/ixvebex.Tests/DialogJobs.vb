@@ -264,6 +264,49 @@ Public Class DialogJobs
             Assert.Equal("Furnizorul Test SRL", s.pr.db.GetCollection(Of proces.oCf)("cf").Find(FilterDefinition(Of proces.oCf).Empty).Single.firma)
         End Using
     End Sub
+    ''' <summary>
+    ''' Dialog5's backup folder (Locație) picked through the folder picker shows its free space
+    ''' (kernel32's GetDiskFreeSpaceExA, stubs/kernel32) as df counts it; saved with a daily backup
+    ''' kept 30 days, the reopened dialog finds the folder and both settings.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog5ShowsTheBackupFolderFreeSpaceAndKeepsIt()
+        Using s As New Setup
+            s.pr.set_load_db()
+            Dim bak = Path.Combine(s.dir, "backup")
+            Directory.CreateDirectory(bak)
+            Using a As New Answers
+                Dim d = Settings5(a)
+                a.Keep(d)
+                a.Folder = bak
+                Inv(d, "folddump_Click", Nothing, EventArgs.Empty)
+                Assert.Equal(bak, CType(Fld(d, "folddump"), Control).Text)
+                Dim shown = CType(Fld(d, "freesp"), Control).Text
+                Dim p = Process.Start(New ProcessStartInfo("df", "-B1 --output=avail """ & bak & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim o = p.StandardOutput.ReadToEnd() : p.WaitForExit()
+                Dim gb = CLng(o.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)(1).Trim) / 1073741824D
+                Assert.EndsWith(" GB Liber", shown)
+                ' Other processes write to the same disk meanwhile.
+                Assert.InRange(Decimal.Parse(shown.Replace(" GB Liber", "")), gb - 0.1D, gb + 0.1D)
+                CType(Fld(d, "perddump"), ComboBox).SelectedItem = "Zilnic"
+                CType(Fld(d, "daysdump"), ComboBox).SelectedIndex = 3
+                Save5(d)
+                Assert.Empty(a.Seen)
+            End Using
+            Using a As New Answers
+                Dim d = Settings5(a)
+                a.Keep(d)
+                Assert.Equal(bak, CType(Fld(d, "folddump"), Control).Text)
+                Assert.EndsWith(" GB Liber", CType(Fld(d, "freesp"), Control).Text)
+                Assert.Equal("Zilnic", CType(Fld(d, "perddump"), ComboBox).SelectedItem)
+                Assert.Equal(3, CType(Fld(d, "daysdump"), ComboBox).SelectedIndex)
+                Save5(d)
+            End Using
+            Dim sy = s.pr.db.GetCollection(Of proces.oSy)("sy").Find(FilterDefinition(Of proces.oSy).Empty).Single
+            Assert.Equal(bak, sy.folddump)
+            Assert.Equal(30, sy.daysdump)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
