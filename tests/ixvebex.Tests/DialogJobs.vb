@@ -267,7 +267,8 @@ Public Class DialogJobs
     ''' <summary>
     ''' Dialog5's backup folder (Locație) picked through the folder picker shows its free space
     ''' (kernel32's GetDiskFreeSpaceExA, stubs/kernel32) as df counts it; saved with a daily backup
-    ''' kept 30 days, the reopened dialog finds the folder and both settings.
+    ''' kept 30 days, the reopened dialog finds the folder and both settings, and the worker's
+    ''' backup writes into it.
     ''' </summary>
     <Fact>
     Public Sub Dialog5ShowsTheBackupFolderFreeSpaceAndKeepsIt()
@@ -305,6 +306,11 @@ Public Class DialogJobs
             Dim sy = s.pr.db.GetCollection(Of proces.oSy)("sy").Find(FilterDefinition(Of proces.oSy).Empty).Single
             Assert.Equal(bak, sy.folddump)
             Assert.Equal(30, sy.daysdump)
+            ' The worker's backup (mongodump) then writes into a dated folder of it.
+            s.pr.set_load_db()
+            Worker(s.pr)
+            Inv(s.pr, "bgt_backup")
+            Assert.NotEmpty(Directory.GetFiles(Directory.GetDirectories(bak).Single, "*", SearchOption.AllDirectories))
         End Using
     End Sub
 End Class
