@@ -264,6 +264,7 @@ Public Class DialogJobs
             Assert.Equal("Furnizorul Test SRL", s.pr.db.GetCollection(Of proces.oCf)("cf").Find(FilterDefinition(Of proces.oCf).Empty).Single.firma)
         End Using
     End Sub
+
     ''' <summary>
     ''' Dialog5's backup folder (Locație) picked through the folder picker shows its free space
     ''' (kernel32's GetDiskFreeSpaceExA, stubs/kernel32) as df counts it; saved with a daily backup
