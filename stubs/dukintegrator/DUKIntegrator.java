@@ -46,8 +46,9 @@ public class DUKIntegrator {
                 root = db.parse(new ByteArrayInputStream(xml)).getDocumentElement();
                 String ns = root.getNamespaceURI() == null ? "" : root.getNamespaceURI();
                 String[] p = ns.split(":");
-                if (p.length < 6 || !p[0].equalsIgnoreCase("mfp")) err = "Declaratia nu are spatiul de nume al unui formular: " + ns;
-                else if (!tipul(cfg, p[3]).equals(tip)) err = "Declaratia este de tip " + tipul(cfg, p[3]) + ", nu " + tip;
+                String t = p.length < 6 || !p[0].equalsIgnoreCase("mfp") ? null : tipul(cfg, p[3]);
+                if (t == null) err = "Declaratia nu are spatiul de nume al unui formular: " + ns;
+                else if (!t.equals(tip)) err = "Declaratia este de tip " + t + ", nu " + tip;
                 else err = "";
             } catch (Exception ex) {
                 err = "Eroare XML: " + ex.getMessage();
