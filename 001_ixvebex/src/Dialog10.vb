@@ -24,7 +24,7 @@ Public Class Dialog10
             DataGridView1.Rows.Clear()
             Dim crt As Integer = 0
             For Each de As proces.oDe In allDes
-                If de.cui = myCf._id AndAlso (de.file_PDF <> Form1.pr.Object0 Or de.file_PDF <> Form1.pr.Object0) Then
+                If de.cui = myCf._id AndAlso (de.file_PDF <> Form1.pr.Object0 Or de.file_recip <> Form1.pr.Object0 Or de.file_vtva <> Form1.pr.Object0) Then
                     des.Add(de._id.ToString, de)
                     ' Inserting at crt keeps the rows in query sort order.
                     DataGridView1.Rows.Insert(crt)
@@ -54,7 +54,7 @@ Public Class Dialog10
             ' preselected. recalcul does nothing in this mode, so the button keeps its designer
             ' state.
             For Each de As proces.oDe In allDes
-                If de.file_PDF <> Form1.pr.Object0 Or de.file_PDF <> Form1.pr.Object0 Then
+                If de.file_PDF <> Form1.pr.Object0 Or de.file_recip <> Form1.pr.Object0 Or de.file_vtva <> Form1.pr.Object0 Then
                     des.Add(de._id.ToString, de)
                     sels.Add(de._id.ToString)
                 End If
@@ -148,11 +148,13 @@ Public Class Dialog10
     Private Sub emails_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         ' The marquee runs while the modal compose dialog is open.
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso IsNothing(e.Error) Then
             Dim myd As New Dialog22
             myd.cat = "Email declarații"
             myd.drs = drs
             myd.ShowDialog()
+        ElseIf Not IsNothing(e.Error) Then
+            MessageBox.Show(e.Error.Message)
         End If
         pgr.Style = ProgressBarStyle.Continuous
         btnemail.Enabled = True
@@ -171,8 +173,8 @@ Public Class Dialog10
         Dim collCf = pr.db.GetCollection(Of proces.oCf)("cf")
         Dim collDe = pr.db.GetCollection(Of proces.oDe)("de")
         Dim vcfs As New Dictionary(Of Long, proces.oCf)
-        ' Lookups below are indexed by cui, and only active companies are loaded.
-        Dim cfs = collCf.Find(Builders(Of proces.oCf).Filter.Eq("activa", True)).ToList
+        ' Lookups below are indexed by cui, and all companies are loaded, active or not.
+        Dim cfs = collCf.Find(Builders(Of proces.oCf).Filter.Empty).ToList
         For Each cfu As proces.oCf In cfs
             vcfs.Add(cfu._id, cfu)
         Next
