@@ -125,8 +125,8 @@ Public Class Dialog12
         Dim pt As New Point(e.RowIndex, e.ColumnIndex)
         ' The tooltip is reset only when the pointer enters another cell, not on every move.
         If pt <> lastcell Then
-            If e.RowIndex >= 0 Then
-                Dim val As String = DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
+                Dim val As String = Convert.ToString(DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                 txt = Form1.dgvtext(val)
             End If
             If txt = "" Then
@@ -156,7 +156,9 @@ Public Class Dialog12
     End Sub
     Private Sub emails_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message)
+        ElseIf Not e.Cancelled Then
             Dim ft As New Dialog22
             ft.cat = "Email spv"
             ft.drs = drs
@@ -179,9 +181,8 @@ Public Class Dialog12
         Dim cf As IMongoCollection(Of proces.oCf) = pr.db.GetCollection(Of proces.oCf)("cf")
         Dim sp As IMongoCollection(Of proces.oSp) = pr.db.GetCollection(Of proces.oSp)("sp")
         Dim dcf As New Dictionary(Of Int64, proces.oCf)
-        ' Documents are looked up here by cui, so each selected document must belong to an active
-        ' company.
-        For Each pcf In cf.Find(Builders(Of proces.oCf).Filter.Eq("activa", True)).ToList
+        ' Documents are looked up here by cui, and all companies are loaded, active or not.
+        For Each pcf In cf.Find(Builders(Of proces.oCf).Filter.Empty).ToList
             dcf.Add(pcf._id, pcf)
         Next
         For Each d In sps
