@@ -582,7 +582,7 @@ Partial Public Class Dialog13
                     Next
                     For Each n In nev
                         cfs(kvp.Key).vector.Add(New oVect With {.cat = 0, .obe = n, .per = 1})
-                        fir(kvp.Key).v.Add(New oFiv With {.obe = "Vector " & n, .nou = per2txt(1)})
+                        fir(kvp.Key).v.Add(New oFiv With {.obe = "AMEF " & n, .nou = per2txt(1)})
                     Next
                 End If
 
@@ -614,7 +614,7 @@ Partial Public Class Dialog13
                         Case "Trezorerie"
                             If pr.trez_id.ContainsKey(kvp.Value.trez) Then ns = pr.trez_id(kvp.Value.trez).nume
                         Case "IBAN"
-                            ns = ns = String.Join(Environment.NewLine, cfs(kvp.Key).iban)
+                            ns = String.Join(Environment.NewLine, cfs(kvp.Key).iban)
                         Case "CAEN"
                             ns = kvp.Value.caen
                         Case "AMEF"
