@@ -44,6 +44,8 @@ Partial Public Class Dialog13
         Dim F6G As Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
 
         Dim excel As New ExcelPackage()
+        Dim pdfStream As FileStream = Nothing
+        Try
         Dim x As String() = {"0", "5", "9", "19", "T"}
         Dim plam As String() = {"", "C", "A", "N", "T", "B", "V", "R", "M", "L"}
 
@@ -205,7 +207,8 @@ Partial Public Class Dialog13
 
                 Dim writer As PdfWriter
                 Try
-                    writer = PdfWriter.GetInstance(pdfDoc, New FileStream(rf + "pdf", FileMode.Create))
+                    pdfStream = New FileStream(rf + "pdf", FileMode.Create)
+                    writer = PdfWriter.GetInstance(pdfDoc, pdfStream)
                 Catch ex As Exception
                     e.Result = ex.Message
                     Exit Sub
@@ -545,6 +548,10 @@ Partial Public Class Dialog13
                 End Try
             End If
         Next
+        Finally
+            excel.Dispose()
+            If pdfStream IsNot Nothing Then pdfStream.Dispose()
+        End Try
         Process.Start(rf + format)
 
         bgw.ReportProgress(100, {0, "Gata"})
