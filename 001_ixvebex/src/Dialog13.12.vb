@@ -112,7 +112,7 @@ Partial Public Class Dialog13
                                             ' hold file specifications.
                                             For n As Integer = 0 To filespecs.Size - 1 Step 2
                                                 Dim fileRef As PdfDictionary = filespecs.GetAsDict(n + 1)
-                                                If fileRef.GetAsString(PdfName.UF).ToString().ToUpper.EndsWith(".XLS") Then
+                                                If Convert.ToString(If(fileRef.GetAsString(PdfName.UF), fileRef.GetAsString(PdfName.F))).ToUpper.EndsWith(".XLS") Then
                                                     Dim refs As PdfDictionary = fileRef.GetAsDict(PdfName.EF)
                                                     ' The file stream is taken from the UF entry,
                                                     ' falling back to F when UF has none.
@@ -127,14 +127,14 @@ Partial Public Class Dialog13
                                                     ' Starts at row index 2, so the first two worksheet
                                                     ' rows are skipped.
                                                     For rx As Integer = 2 To worksheet.Cells.LastRowIndex
-                                                        Dim myl As String = worksheet.Cells(rx, 0).Value.ToString & " - " & worksheet.Cells(rx, 1).Value.ToString
+                                                        Dim myl As String = Convert.ToString(worksheet.Cells(rx, 0).Value) & " - " & Convert.ToString(worksheet.Cells(rx, 1).Value)
                                                         ' Slot 0 stays empty and slots 1–14 take spreadsheet
                                                         ' columns 3–16. This mirrors regex groups 1–14 in
                                                         ' the text path, so r.line receives the same layout
                                                         ' from both sources.
                                                         Dim v() As String = {"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""}
                                                         For i As Integer = 1 To 14
-                                                            v(i) = worksheet.Cells(rx, i + 2).Value.ToString
+                                                            v(i) = Convert.ToString(worksheet.Cells(rx, i + 2).Value)
                                                         Next
                                                         r.line(myl, v, ro)
                                                     Next
