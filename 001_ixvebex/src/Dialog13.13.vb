@@ -41,7 +41,7 @@ Partial Public Class Dialog13
                             ' specification, hence Step 2 and reading the spec at i + 1.
                             For i As Integer = 0 To fileArray.Size() - 1 Step 2
                                 Dim fileSpec As PdfDictionary = fileArray.GetAsDict(i + 1)
-                                Dim ss As String = fileSpec.GetAsString(PdfName.UF).ToString.ToUpper
+                                Dim ss As String = If(fileSpec.GetAsString(PdfName.UF), fileSpec.GetAsString(PdfName.F)).ToString.ToUpper
                                 If ss.EndsWith(".XLS") Then
                                     Dim refs As PdfDictionary = fileSpec.GetAsDict(PdfName.EF)
                                     ' The stream is looked up under the UF key first, falling back
@@ -57,12 +57,12 @@ Partial Public Class Dialog13
                                     ' Rows 0 and 1 are not read. Each line takes the firm from
                                     ' columns 0 and 1.
                                     For j As Integer = 2 To lri
-                                        Dim firm As String = ws.Cells(j, 0).Value.ToString & " - " & ws.Cells(j, 1).Value.ToString
+                                        Dim firm As String = Convert.ToString(ws.Cells(j, 0).Value) & " - " & Convert.ToString(ws.Cells(j, 1).Value)
                                         ' cota(0) is always left empty. Slots 1 to 14 come from
                                         ' sheet columns 3 to 16 (p + 2).
                                         Dim cota() As String = {"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""}
                                         For p As Integer = 1 To 14
-                                            cota(p) = ws.Cells(j, p + 2).Value.ToString
+                                            cota(p) = Convert.ToString(ws.Cells(j, p + 2).Value)
                                         Next p
                                         rv.line(firm, cota, Nothing)
                                     Next
@@ -173,7 +173,7 @@ Partial Public Class Dialog13
                     ' rounds to 24.
                     bgw.ReportProgress(CInt(pos / count * 95), New Object() {0, mySp.firma})
                     Dim rv As New oRdat With {.cui = k, .firma = mySp.firma}
-                    rv.err = rol_lines(c, rv)
+                    rv.err &= rol_lines(c, rv)
                     If rv.err = "" Then
                         rol_comps(rv, vmin, vmax)
                         rv.v.Clear()
@@ -196,6 +196,9 @@ Partial Public Class Dialog13
                                 rv.v("TOTAL")(1) += ff(1)
                             Next
                         End If
+                    Else
+                        rv.v.Clear()
+                        rv.v.Add("TOTAL", New Decimal(1) {})
                     End If
                     rvs.Add(k, rv)
                 End If
