@@ -39,7 +39,10 @@ Partial Public Class Dialog13
     End Sub
 
     Private Sub compensare_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        If e.Result <> "" Then
+        If e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
+            Me.Close()
+        ElseIf e.Result <> "" Then
             Form1.pr.probleme(e.Result)
             Me.Close()
         Else
@@ -150,8 +153,10 @@ Partial Public Class Dialog13
             If cfs(0)._id > 10 ^ 12 Then ss += "CNP" Else ss += "CIF"
             ss += " " & cfs(0)._id & Environment.NewLine
             ss += "Nr. "
-            If fnr.Text <> "" Then
-                ss += fnr.Text & " din " & fdata.Value.ToString("dd.MM.yyyy")
+            Dim fnrText As String = CStr(Me.Invoke(New Func(Of String)(Function() fnr.Text)))
+            Dim fdataValue As Date = CDate(Me.Invoke(New Func(Of Date)(Function() fdata.Value)))
+            If fnrText <> "" Then
+                ss += fnrText & " din " & fdataValue.ToString("dd.MM.yyyy")
             Else
                 ss += ".............."
             End If
@@ -180,7 +185,7 @@ Partial Public Class Dialog13
             par.SpacingBefore = 15 : document.Add(par)
 
             ' A signature field is added only when a document number was entered.
-            If fnr.Text <> "" Then
+            If fnrText <> "" Then
                 Dim yPosition = writer.GetVerticalPosition(True)
                 Dim signature = PdfFormField.CreateSignature(writer)
                 ' A 120 by 30 box spanning y+40 down to y+10, placed above the current position,
@@ -203,7 +208,9 @@ Partial Public Class Dialog13
     End Sub
 
     Private Sub compensarePDF_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        If e.Result <> "" Then
+        If e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
+        ElseIf e.Result <> "" Then
             Form1.pr.probleme(e.Result)
         Else
             Panel2.Enabled = True
