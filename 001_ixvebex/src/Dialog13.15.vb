@@ -538,6 +538,7 @@ Partial Public Class Dialog13
                 ' and the final progress report is never sent.
                 pw = PdfWriter.GetInstance(dc, New IO.FileStream(rf + "pdf", IO.FileMode.Create))
             Catch ex As Exception
+                e.Result = ex.Message
                 Exit Sub
             End Try
             pw.PdfVersion = PdfWriter.VERSION_1_7
@@ -583,7 +584,7 @@ Partial Public Class Dialog13
             Dim haveTotals As Boolean = False
             ' Totals are sized from the first row, since every row has one cell per column.
             If pp.Count > 0 Then
-                ReDim totals(pp(0).Length)
+                ReDim totals(pp(0).Length - 1)
             End If
             For Each po As Object() In pp
                 For j = 0 To po.Length - 1
@@ -695,14 +696,13 @@ Partial Public Class Dialog13
             Try
                 p.SaveAs(fi)
             Catch ex As Exception
-                ' A save error is only recorded in the result; the method still goes on to open
-                ' the file.
+                ' A save error is recorded in the result; the Excel file is then not opened.
                 e.Result = ex.Message
             End Try
         End Using
         ' format supplies the extension that is opened, so it must be "pdf" or "xlsx" to match one
         ' of the two files written above.
-        Process.Start(rf + format)
+        If e.Result Is Nothing OrElse format <> "xlsx" Then Process.Start(rf + format)
         ' Progress 100 is reported only after the file has been opened.
         bgw.ReportProgress(100, {0, "Gata"})
     End Sub
