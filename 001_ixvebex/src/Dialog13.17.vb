@@ -128,7 +128,8 @@ Partial Public Class Dialog13
             p.folder_clear(rf)
             For Each trz As KeyValuePair(Of String, oRtrz) In rtrz
                 For Each kvp2 As KeyValuePair(Of String, oRcnt) In trz.Value.conts
-                    Dim writer As New XmlTextWriter(rf & p.str_firma(trz.Value.firma) & "_" & kvp2.Key & ".xml",
+                    If kvp2.Value.days.Count = 0 Then Continue For
+                    Using writer As New XmlTextWriter(rf & p.str_firma(trz.Value.firma) & "_" & kvp2.Key & ".xml",
                                                     System.Text.Encoding.UTF8)
                     writer.Formatting = Formatting.Indented
                     writer.WriteStartDocument()
@@ -208,6 +209,7 @@ Partial Public Class Dialog13
                     writer.WriteEndElement()
                     writer.WriteEndDocument()
                     writer.Close()
+                    End Using
                 Next
             Next
             Process.Start(rf)
