@@ -270,10 +270,10 @@ Partial Public Class Dialog13
                                             xw101.WriteAttributeString("caen", CStr(kv.Value.caen))
                                             xw101.WriteAttributeString("denumire", kv.Value.firma)
                                             xw101.WriteAttributeString("adresa", kv.Value.adresa)
-                                            If kv.Value.tel <> "" Then
+                                            If telefon <> "" Then
                                                 xw101.WriteAttributeString("telefon", telefon)
                                             End If
-                                            If kv.Value.email <> "" Then
+                                            If email <> "" Then
                                                 xw101.WriteAttributeString("email", email)
                                             End If
                                             xw101.WriteAttributeString("xsi:schemaLocation", "mfp:anaf:dgti:d101:declaratie:v9 D101.xsd")
