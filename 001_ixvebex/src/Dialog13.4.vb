@@ -28,9 +28,9 @@ Partial Public Class Dialog13
             ' "5" the same as the top-row digit.
             searchs += New KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
             For index = 0 To DataGridView1.Rows.Count - 1
-                ' Searches from column 1, skipping the id column. A match is a prefix of any
-                ' visible text.
-                For col = 1 To DataGridView1.ColumnCount - 1
+                ' Searches from column 2, skipping the id column and the check box. A match is a
+                ' prefix of any visible text.
+                For col = 2 To DataGridView1.ColumnCount - 1
                     If DataGridView1.Rows(index).Cells(col).Value.ToString.ToLower.StartsWith(searchs) Then
                         DataGridView1.FirstDisplayedScrollingRowIndex = index
                         ' Pushing both counters to their bounds makes Next exit both loops, so the
@@ -86,7 +86,7 @@ Partial Public Class Dialog13
         ' the row in X and the column in Y, so the F4109 database lookup below runs once per cell,
         ' not on every mouse move.
         If hti <> lastcell Then
-            If e.RowIndex >= 0 Then
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
                 v = DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
                 If tip <> "COM" Then
                     ' Column 0 holds the company id. Every positive id shown must be a key in cfs,
@@ -345,7 +345,7 @@ Partial Public Class Dialog13
     End Sub
     Private Sub emails_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso e.Error Is Nothing Then
             Dim d22 As New Dialog22
             d22.cat = "Email rapoarte"
             d22.drs = drs
@@ -357,6 +357,13 @@ Partial Public Class Dialog13
                     bucket.DeleteAsync(i)
                 Next
             End If
+        ElseIf e.Error IsNot Nothing Then
+            ' A failed upload removes the files it already stored, as a cancelled dialog does.
+            Form1.pr.probleme(e.Error.Message)
+            Dim bucket = New GridFS.GridFSBucket(Form1.pr.db)
+            For Each i In dls
+                bucket.DeleteAsync(i)
+            Next
         End If
         ' The uploaded id list is reset whatever the dialog result.
         dls.Clear()
@@ -405,13 +412,15 @@ Partial Public Class Dialog13
         sta.Text = e.UserState(1)
     End Sub
     Private Sub vector_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso e.Error Is Nothing Then
             ' An empty result means success. Any other text is reported as problems.
             If e.Result <> "" Then
                 Form1.pr.probleme(e.Result)
             Else
                 Panel2.Enabled = True
             End If
+        ElseIf e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
         End If
         For index = 0 To DataGridView1.Rows.Count - 1
             Dim cf As Long = Long.Parse(DataGridView1.Rows(index).Cells(0).Value)
