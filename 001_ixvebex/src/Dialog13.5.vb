@@ -238,8 +238,8 @@ Partial Public Class Dialog13
                                                 ' and are required every month until luna_stop.
                                                 If arg(2) = "raportare la" Then necesita = vl.luna_stop >= luan Or vl.luna_stop = ""
                                                 ' Once set, contine_112 stays true for the rest of
-                                                ' this month's entries, so every later D112 entry in
-                                                ' the same month is split as well.
+                                                ' this month's entries; only quarterly D112 entries
+                                                ' are split.
                                                 If arg(2) = "termen în" AndAlso vl.per = 3 Then contine_112 = True
                                             Case "600", "412e", "432e", "600e"
                                                 vt.dt = "D212"
@@ -284,7 +284,7 @@ Partial Public Class Dialog13
                                         ' month: cc_luna_v and the two months before it, each only
                                         ' when inside the entry's active interval. Example:
                                         ' cc_luna_v 2023.03 gives 2023.03, 2023.02 and 2023.01.
-                                        If vt.dt = "D112" AndAlso contine_112 Then
+                                        If vt.dt = "D112" AndAlso contine_112 AndAlso vl.per = 3 Then
                                             Dim i As Integer = 0
                                             Do
                                                 luan = cc_luna_v.AddMonths(-i).ToString("yyyy.MM")
@@ -855,7 +855,7 @@ Partial Public Class Dialog13
             table1.Columns(0).TotalsRowLabel = "Total"
             ' Column index 2 is zero-based, so this is the Tip column.
             table1.Columns(2).TotalsRowFunction = RowFunctions.Count
-            ws.Column(5).Style.Numberformat.Format = "#,##0.00"
+            ws.Column(6).Style.Numberformat.Format = "#,##0.00"
             tblRange.AutoFitColumns()
         End Using
         p.xlsxfit(xlp, "Raport Vector")
