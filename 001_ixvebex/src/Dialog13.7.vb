@@ -195,7 +195,7 @@ Partial Public Class Dialog13
                                         xml.Load(mStr)
                                         mStr.Close()
                                         Dim xn = xml.DocumentElement
-                                        Dim val As Integer = 0
+                                        Dim val As Long = 0
                                         ' Missing attributes count as zero: R1_1="1000" and
                                         ' R9_1="250" with no others give 1250. A non-numeric value
                                         ' throws, and the month keeps its previous value.
