@@ -25,7 +25,7 @@ Partial Public Class Dialog13
         Dim timesbig As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 9, iTextSharp.text.Font.BOLD)
         Dim timessmall As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 8)
         Dim timextra As iTextSharp.text.Font = FontFactory.GetFont("Arial", "Identity-H", 6, iTextSharp.text.Font.NORMAL, New BaseColor(Color.Gray))
-        Dim package As New ExcelPackage()
+        Using package As New ExcelPackage()
         Dim pf As String = per
         Dim ps As String = per
         ' A four-character period is a year, widened to the string range per.01 through per.12.
@@ -304,5 +304,6 @@ Partial Public Class Dialog13
         Diagnostics.Process.Start(rf & format)
         bgw.ReportProgress(100, New Object() {0, "Gata"})
         e.Result = ""
+        End Using
     End Sub
 End Class
