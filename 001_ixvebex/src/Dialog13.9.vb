@@ -135,7 +135,7 @@ Partial Public Class Dialog13
         End If
 
         ' The PDF, the Excel file and the file opened at the end all use this base name.
-        rf = cf.outfolder(False) & "raport_modificarifirme_" & cf.timest(Date.Now) & "."
+        rf = cf.outfolder(False) & "raport_activitati_" & cf.timest(Date.Now) & "."
         Using doc As New Document(iTextSharp.text.PageSize.A4.Rotate, 30, 30, 20, 30)
             Dim writer As PdfWriter
             ' If the PDF file cannot be created, the worker returns with no Excel file and nothing
@@ -143,6 +143,7 @@ Partial Public Class Dialog13
             Try
                 writer = PdfWriter.GetInstance(doc, New FileStream(rf & "pdf", FileMode.Create))
             Catch ex As Exception
+                e.Result = ex.Message
                 Return
             End Try
             writer.PdfVersion = PdfWriter.VERSION_1_7
@@ -295,7 +296,7 @@ Partial Public Class Dialog13
             Dim j As Integer = 1
             wsh.Row(1).Height = 30
 
-            ' Column 10 holds the responsible person, written from racc.res.
+            ' The last column holds the responsible person, written from racc.res.
             fields.Add("Responsabil")
             Dim c As Integer = 1
             For Each v In fields
@@ -313,11 +314,13 @@ Partial Public Class Dialog13
                         wsh.Cells(j, 3).Value = ctr.Key
                         wsh.Cells(j, 4).Value = act.Key
                         wsh.Cells(j, 5).Value = act.Value.inlucru
-                        wsh.Cells(j, 6).Value = act.Value.respins
-                        wsh.Cells(j, 7).Value = act.Value.finalizat
-                        wsh.Cells(j, 8).Value = act.Value.defacturat
-                        wsh.Cells(j, 9).Value = act.Value.facturat
-                        wsh.Cells(j, 10).Value = racc.res
+                        If Not f(3) Then
+                            wsh.Cells(j, 6).Value = act.Value.respins
+                            wsh.Cells(j, 7).Value = act.Value.finalizat
+                            wsh.Cells(j, 8).Value = act.Value.defacturat
+                            wsh.Cells(j, 9).Value = act.Value.facturat
+                        End If
+                        wsh.Cells(j, fields.Count).Value = racc.res
                     Next
                 Next
             Next
@@ -335,7 +338,7 @@ Partial Public Class Dialog13
                 ' counts and RON amounts (sum).
                 tbl.Columns(0).TotalsRowLabel = "Total"
                 tbl.Columns(3).TotalsRowFunction = RowFunctions.Count
-                For i = 4 To 8
+                For i = 4 To fields.Count - 2
                     tbl.Columns(i).TotalsRowFunction = RowFunctions.Sum
                 Next
                 For i = 7 To 8
