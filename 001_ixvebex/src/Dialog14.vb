@@ -62,7 +62,7 @@ Public Class Dialog14
 
 	''' <summary>
 	''' This is type-ahead search. Typed keys accumulate and scroll to the first cell starting with
-	''' them. Column 0 is skipped because it is the hidden id.
+	''' them. Columns 0 and 1 are skipped: the hidden id and the check box.
 	''' </summary>
 	Private Sub Dialog_KeyUp(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
 		If e.KeyCode = Keys.Back Then
@@ -70,7 +70,7 @@ Public Class Dialog14
 		Else
 			searchs &= New System.Windows.Forms.KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
 			For i = 0 To DataGridView1.Rows.Count - 1
-				For c = 1 To DataGridView1.ColumnCount - 1
+				For c = 2 To DataGridView1.ColumnCount - 1
 					If DataGridView1.Rows(i).Cells(c).Value.ToString.ToLower.StartsWith(searchs) Then
 						DataGridView1.FirstDisplayedScrollingRowIndex = i
 						' Pushing both counters past their bounds ends both loops at the first
@@ -219,15 +219,18 @@ Public Class Dialog14
 		Dim pr As proces = e.Argument(0)
 		Dim ls As List(Of String) = e.Argument(1)
 		Dim err As String = ""
+		Dim lsums As New Dictionary(Of Long, Decimal)
+		Dim lats As New Dictionary(Of Long, List(Of proces.oAtt))
 		Dim cfc = pr.db.GetCollection(Of proces.oCf)("cf")
 		For Each pdff In ls
 			Dim file = IO.Path.GetFileName(pdff)
 			Dim ltes As New MyLocationTextExtractionStrategy
+			Dim rdr As iTextSharp.text.pdf.PdfReader = Nothing
 			Try
 				Dim pagetext As String = ""
 				Dim cp As Integer = 1
 				Dim signpoz As Integer() = {-1, -1, -1, -1, -1}
-				Dim rdr As New iTextSharp.text.pdf.PdfReader(pdff)
+				rdr = New iTextSharp.text.pdf.PdfReader(pdff)
 				Dim mxp = rdr.NumberOfPages
 				While cp <= mxp
 					ltes.myPage = cp
@@ -289,8 +292,8 @@ Public Class Dialog14
 										' If parsing fails the amount is 0, but the company still
 										' gets a sums entry, so its tooltip shows a value.
 										Decimal.TryParse(val, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d)
-										If Not sums.ContainsKey(idf) Then sums.Add(idf, 0)
-										sums(idf) += d
+										If Not lsums.ContainsKey(idf) Then lsums.Add(idf, 0)
+										lsums(idf) += d
 										Exit While
 									End If
 									crt += 1
@@ -353,8 +356,8 @@ Public Class Dialog14
 						' Attachments are kept only for companies loaded into this dialog. Others
 						' are reported, not added.
 						If cfs.ContainsKey(cl._id) Then
-							If Not ats.ContainsKey(cl._id) Then ats.Add(cl._id, New List(Of proces.oAtt))
-							ats(cl._id).Add(New proces.oAtt With {.file = pdff, .sign = signpoz})
+							If Not lats.ContainsKey(cl._id) Then lats.Add(cl._id, New List(Of proces.oAtt))
+							lats(cl._id).Add(New proces.oAtt With {.file = pdff, .sign = signpoz})
 						Else
 							err &= file & " - Firmă neselectată (" & idf & ")" & Environment.NewLine
 						End If
@@ -365,9 +368,21 @@ Public Class Dialog14
 					err &= file & " - Format fișier neidentificat. Adăugați modele de fișiere PDF noi în Accesorii > Setări aplicație > Signer" & Environment.NewLine
 				End If
 			Catch ex As Exception
+				If rdr IsNot Nothing Then rdr.Close()
 				err &= file & " - " & ex.Message & Environment.NewLine
 			End Try
 		Next
+		' The found sums and attachments are merged on the UI thread, which reads them.
+		Me.Invoke(Sub()
+					  For Each kv In lsums
+						  If Not sums.ContainsKey(kv.Key) Then sums.Add(kv.Key, 0)
+						  sums(kv.Key) += kv.Value
+					  Next
+					  For Each kv In lats
+						  If Not ats.ContainsKey(kv.Key) Then ats.Add(kv.Key, New List(Of proces.oAtt))
+						  ats(kv.Key).AddRange(kv.Value)
+					  Next
+				  End Sub)
 		e.Result = err
 	End Sub
 
@@ -432,7 +447,13 @@ Public Class Dialog14
 
 	Private Sub emails_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
 		pgr.Style = ProgressBarStyle.Marquee
-		If Not e.Cancelled Then
+		If e.Error IsNot Nothing Then
+			Form1.pr.probleme(e.Error.Message)
+			Dim bucket As New GridFS.GridFSBucket(Form1.pr.db)
+			For Each d In dls
+				bucket.DeleteAsync(d)
+			Next
+		ElseIf Not e.Cancelled Then
 			Dim dit As New Dialog22
 			dit.cat = "Email notificări"
 			dit.drs = drs
