@@ -14,6 +14,7 @@ Public Class Dialog15
     Dim mspt As Point = Nothing
     Dim lastrow = 0
     Dim closeMenuTbl As Boolean = False
+    Dim tbchs As ContextMenuStrip = Nothing
     '-- sorter
     Private sort_column As DataGridViewColumn = Nothing
     Private sort_order As SortOrder = SortOrder.None
@@ -41,6 +42,7 @@ Public Class Dialog15
     Private Sub Dialog15_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         ' Stops the ticks, so no refresh queries run against a closed form.
         tmr.Enabled = False
+        If tbchs IsNot Nothing Then tbchs.Dispose()
     End Sub
     Private Sub Form_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
         ' Keeps the fixed space on the right for the tools button and the status label. The search
@@ -126,7 +128,7 @@ Public Class Dialog15
             Dim mytxt As String = DataGridView1.Rows(hittest.RowIndex).Cells(hittest.ColumnIndex).Value.ToString
             ' The search item needs at least 2 characters, and its label is cut to 10. For
             ' example, "abcdefghijklmnop" shows as "Caută abcdefghij…".
-            If {"emdata", "emexpe", "emdest", "emfirma", "emcui", "emamef", "emstare", "emusn"}.Contains(DataGridView1.Columns(hittest.ColumnIndex).Name) AndAlso mytxt.Length > 1 Then
+            If {"emdata", "emexpe", "emdest", "emfirma", "emcui", "emamef", "emstare_text", "emusn"}.Contains(DataGridView1.Columns(hittest.ColumnIndex).Name) AndAlso mytxt.Length > 1 Then
                 If mytxt.Length > 10 Then mytxt = mytxt.Substring(0, 10) + "…"
                 Cauta.Text = "Caută " + mytxt
                 Cauta.Visible = True
@@ -176,9 +178,11 @@ Public Class Dialog15
                         sender.Rows(currentcell.X).Cells(i).Style.ForeColor = cbc
                     End If
                 Next
-                ms = sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
-                '-- textul de hover este cel din celula curenta
-                ms = Form1.dgvtext(ms)
+                If sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value IsNot Nothing Then
+                    ms = sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+                    '-- textul de hover este cel din celula curenta
+                    ms = Form1.dgvtext(ms)
+                End If
             End If
             If ms = "" Then
                 ToolTip1.RemoveAll()
@@ -239,7 +243,7 @@ Public Class Dialog15
     End Sub
     '-- meniu Email
     Private Sub MenuEmail_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs) Handles MenuEmail.Closing
-        DataGridView1.Rows(lastrow).DefaultCellStyle.ForeColor = Color.Black
+        If lastrow < DataGridView1.Rows.Count Then DataGridView1.Rows(lastrow).DefaultCellStyle.ForeColor = Color.Black
     End Sub
     '------------------------------------------------------
     '-- flux Cautare
@@ -300,10 +304,10 @@ Public Class Dialog15
                 Builders(Of proces.oTx).Filter.Eq(Function(x) x.tip, mytip),
                 Builders(Of proces.oTx).Filter.Eq(Function(x) x.text, myval) _
                 )) = 0 Then
-                ' Everything after the first 14 entries returned by this unsorted find is deleted.
+                ' Everything after the 14 newest entries is deleted.
                 ' The insert that follows then makes 15. For example, 20 stored entries lose 6,
                 ' and the insert brings the total back to 15.
-                Dim todel As List(Of proces.oTx) = cltx.Find(Builders(Of proces.oTx).Filter.Eq(Function(x) x.tip, mytip)).Skip(14).ToList
+                Dim todel As List(Of proces.oTx) = cltx.Find(Builders(Of proces.oTx).Filter.Eq(Function(x) x.tip, mytip)).Sort(Builders(Of proces.oTx).Sort.Descending(Function(x) x._id)).Skip(14).ToList
                 Dim mydel As New List(Of ObjectId)
                 For Each piece As proces.oTx In todel
                     mydel.Add(piece._id)
@@ -317,7 +321,8 @@ Public Class Dialog15
         '-- construieşte meniul
         Dim mytx As List(Of proces.oTx) = cltx.Find(Builders(Of proces.oTx).Filter.Eq(Function(x) x.tip, mytip)).Sort(Builders(Of proces.oTx).Sort.Descending(Function(x) x._id)).ToList
         If mytx.Count > 0 Then
-            Dim tbchs = New ContextMenuStrip() With {.ShowImageMargin = False}
+            If tbchs IsNot Nothing Then tbchs.Dispose()
+            tbchs = New ContextMenuStrip() With {.ShowImageMargin = False}
             For Each piece As proces.oTx In mytx
                 tbchs.Items.Add(New ToolStripMenuItem(piece.text, Nothing, AddressOf cautms_Click, mytip + "caut_" + piece._id.ToString))
             Next
@@ -376,7 +381,7 @@ Public Class Dialog15
                 '-- comentează următoarele linii pentru ca analiza să se facă indiferent de vizibil
                 If DataGridView1.Rows(i).Visible Then
                     Dim obj As proces.oEm = cle.Find(Builders(Of proces.oEm).Filter.Eq(Function(x) x._id, New ObjectId(DataGridView1.Rows(i).Cells(0).Value.ToString))).FirstOrDefault
-                    em_retry(obj)
+                    If IsNothing(obj) = False Then em_retry(obj)
                 End If
             Next
             showtabelemail()
