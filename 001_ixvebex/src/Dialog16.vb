@@ -235,7 +235,7 @@ Public Class Dialog16
                 formfi.Text = myCf.firma & " · " & myCf._id.ToString
             End If
 
-            formsave.Enabled = True
+            formsave.Enabled = Not IsNothing(vFormular) AndAlso Not IsNothing(vFormular.formId)
         End If
 
     End Sub
