@@ -20,6 +20,7 @@ Public Class Dialog17
 
     Private sort_column As DataGridViewColumn = Nothing
     Private sort_order As SortOrder = SortOrder.None
+    Private histMenu As ContextMenuStrip = Nothing
 
 	Private Sub DataGridView1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGridView1.MouseClick
 		Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
@@ -215,6 +216,10 @@ Public Class Dialog17
 
 	Private Sub Dialog17_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
 		tmr.Enabled = False
+		If Not IsNothing(histMenu) Then
+			histMenu.Dispose()
+			histMenu = Nothing
+		End If
 	End Sub
 	Private Sub Form_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 		' Widths follow the form with fixed offsets: a form width of 884 gives a panel of 654 and
@@ -328,11 +333,11 @@ Public Class Dialog17
 		Dim ftip As String = "et"
 
 		If ftext <> "Caută..." AndAlso ftext <> "" Then
-			' Store the text only if it is new. Before inserting, everything past the first 14
-			' entries returned is deleted, so at most 15 remain: with 20 stored, 6 go and the new
+			' Store the text only if it is new. Before inserting, everything past the 14 newest
+			' entries is deleted, so at most 15 remain: with 20 stored, 6 go and the new
 			' one makes 15.
 			If tx.CountDocuments(Builders(Of oTx).Filter.And(Builders(Of oTx).Filter.Eq("tip", ftip), Builders(Of oTx).Filter.Eq("text", ftext))) = 0 Then
-				Dim tx0 As List(Of oTx) = tx.Find(Builders(Of oTx).Filter.Eq("tip", ftip)).Skip(14).ToList
+				Dim tx0 As List(Of oTx) = tx.Find(Builders(Of oTx).Filter.Eq("tip", ftip)).Sort(Builders(Of oTx).Sort.Descending("_id")).Skip(14).ToList
 				Dim tx0list As New List(Of ObjectId)
 				For Each t As oTx In tx0
 					tx0list.Add(t._id)
@@ -349,7 +354,9 @@ Public Class Dialog17
         ' even when nothing was entered.
         Dim mslist As List(Of oTx) = tx.Find(Builders(Of oTx).Filter.Eq("tip", ftip)).Sort(Builders(Of oTx).Sort.Descending("_id")).ToList
         If mslist.Count > 0 Then
+            If Not IsNothing(histMenu) Then histMenu.Dispose()
             Dim ctms As New ContextMenuStrip With {.ShowImageMargin = False}
+            histMenu = ctms
             For Each t As oTx In mslist
                 ctms.Items.Add(New ToolStripMenuItem(t.text, Nothing, AddressOf cautms_Click, ftip & "caut_" & t._id.ToString))
             Next
@@ -482,7 +489,7 @@ Public Class Dialog17
 				ok = False
 		End Select
 		If ok Then Form1.pr.db.GetCollection(Of oEt)("et").UpdateOne(Builders(Of oEt).Filter.Eq("_id", myEt._id),
-																	 Builders(Of oEt).Update.Set("time_start", Date.Now).Set("stare_tip", myEt.stare_tip).Set("stare_text", myEt.stare_text))
+																	 Builders(Of oEt).Update.Set("time_start", Date.Now).Set("stare_tip", myEt.stare_tip).Set("stare_text", myEt.stare_text).Set("expe", myEt.expe))
 	End Sub
 
 	Private Sub ExportAtasamente_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportAtasamente.Click
