@@ -24,7 +24,7 @@ Public Class Dialog18
             fnume.Text = myCf.firma ' aici se pune indicatie despre client
             Dim i As Integer = 0
             For Each f As oFa In lfa
-                If f.cui = myFa.cui Then
+                If f.cui = myCf._id Then
                     ' Lists only invoices with at least one file that differs from pr.Object0.
                     If f.file_XML <> Form1.pr.Object0 Or f.file_ZIP <> Form1.pr.Object0 Then
                         fas.Add(f._id.ToString, f)
@@ -98,7 +98,7 @@ Public Class Dialog18
     End Sub
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim ht As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
-        If e.Button = MouseButtons.Left AndAlso ht.Type = DataGridViewHitTestType.Cell AndAlso ht.ColumnIndex = 1 Then
+        If e.Button = MouseButtons.Left AndAlso ht.Type = DataGridViewHitTestType.Cell AndAlso ht.ColumnIndex = 1 AndAlso (IsNothing(bgw) OrElse Not bgw.IsBusy) Then
             ' The sel column is read-only, so ticking is done here on clicks in column 1.
             DataGridView1.Rows(ht.RowIndex).Cells.Item("sel").Value = Not DataGridView1.Rows(ht.RowIndex).Cells.Item("sel").Value
             recalcul()
@@ -111,6 +111,7 @@ Public Class Dialog18
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
         ' headcb has AutoCheck off; indeterminate moves to checked, so the next loop ticks every
         ' row.
+        If Not IsNothing(bgw) AndAlso bgw.IsBusy Then Exit Sub
         If headcb.CheckState = CheckState.Checked Then
             headcb.CheckState = CheckState.Unchecked
         Else
@@ -161,7 +162,9 @@ Public Class Dialog18
     Private Sub emails_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         ' The bar stays in marquee mode while the sending dialog is open.
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If Not IsNothing(e.Error) Then
+            Form1.pr.probleme(e.Error.Message)
+        ElseIf Not e.Cancelled Then
             ' emailuri au fost puse in coada
             Dim cap As New Dialog22 With {
                 .cat = "Email facturi",
