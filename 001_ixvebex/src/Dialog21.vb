@@ -96,7 +96,7 @@ Public Class Dialog21
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim ht1 = DataGridView1.HitTest(e.X, e.Y)
         ' Column 1 is "sel". The grid is read-only, so the checkbox is toggled in code.
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso ht1.Type = DataGridViewHitTestType.Cell AndAlso ht1.ColumnIndex = 1 Then
+        If e.Button = Windows.Forms.MouseButtons.Left AndAlso ht1.Type = DataGridViewHitTestType.Cell AndAlso ht1.ColumnIndex = 1 AndAlso (IsNothing(bgw) OrElse Not bgw.IsBusy) Then
             DataGridView1.Rows(ht1.RowIndex).Cells("sel").Value = Not DataGridView1.Rows(ht1.RowIndex).Cells("sel").Value
             recalcul()
         End If
@@ -109,6 +109,7 @@ Public Class Dialog21
     ''' headcb has AutoCheck off, so its state is set here. Indeterminate moves to Checked.
     ''' </summary>
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If Not IsNothing(bgw) AndAlso bgw.IsBusy Then Exit Sub
         If headcb.CheckState = CheckState.Checked Then
             headcb.CheckState = CheckState.Unchecked
         Else
@@ -157,7 +158,7 @@ Public Class Dialog21
     End Sub
     Private Sub emails_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso IsNothing(e.Error) Then
             Dim myE As New Dialog22
             myE.cat = "Email transporturi"
             myE.drs = drs
@@ -169,6 +170,8 @@ Public Class Dialog21
                     bucketC.DeleteAsync(it)
                 Next
             End If
+        ElseIf Not IsNothing(e.Error) Then
+            Form1.pr.probleme(e.Error.Message)
         End If
         ' Cleared on every path, so the next run starts with no leftover ids.
         dls.Clear()
