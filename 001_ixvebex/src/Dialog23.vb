@@ -265,9 +265,9 @@ Public Class Dialog23
 
         End Try
         fistart.Text = "Se încarcă fișierele"
-        ' A single dropped .pdf or .zip is attached as it is. Anything else is zipped first. The
-        ' file dialog keeps only a single .zip as it is.
-        If aa.Count = 1 AndAlso Array.IndexOf({".pdf", ".zip"}, IO.Path.GetExtension(aa(0)).ToLower()) >= 0 Then
+        ' A single dropped .zip is attached as it is, as in the file dialog. Anything else is
+        ' zipped first.
+        If aa.Count = 1 AndAlso IO.Path.GetExtension(aa(0)).ToLower() = ".zip" Then
             attach(aa(0))
         ElseIf aa.Count > 0 Then
             attazip(aa)
@@ -367,7 +367,7 @@ Public Class Dialog23
         End Using
     End Sub
 
-    Private Sub btndel_Click(sender As Object, e As EventArgs) Handles btnDelFilesRas.Click
+    Private Sub btndel_Click(sender As Object, e As EventArgs) Handles btnDelFilesRas.Click, btnDelFilesSol.Click
         ' Only files under AppData are deleted, meaning the temporary zips this dialog built. The
         ' user's own files are only detached. A failed delete is ignored.
         If atta.StartsWith(Form1.pr.AppData) Then
