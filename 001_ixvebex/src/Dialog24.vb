@@ -101,6 +101,9 @@ Public Class Dialog24
     Private Sub aprob_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         'CleanUp On Form
         Me.pgr.Visible = False
+        If e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
+        End If
         ' The dialog closes once the worker ends, including after an early exit.
         Me.Close()
     End Sub
@@ -156,10 +159,11 @@ Public Class Dialog24
                         doc.WriteTo(xw)
                     End Using
                     ms.Position = 0
-                    ' The old file is deleted before the new one is uploaded, and the record then
+                    ' The new file is uploaded before the old one is deleted, and the record then
                     ' points to the new file.
-                    fs.Delete(fa.file_XML)
-                    fa.file_XML = fs.UploadFromStream(myFa._id.ToString & "_fact.xml", ms)
+                    Dim oldXml = fa.file_XML
+                    fa.file_XML = fs.UploadFromStream(fa._id.ToString & "_fact.xml", ms)
+                    fs.Delete(oldXml)
                     fa.file_hash = pr.gethash(ms)
                 End Using
 
