@@ -221,6 +221,7 @@ Public Class Dialog25
                     Form1.pr.probleme("Completați corect și complet formularul!")
                 End If
         End Select
+        If Not bgw.IsBusy Then btntrimite.Enabled = True : pgr.Visible = False
     End Sub
 
     Private Sub confirmare_bw(sender As Object, e As DoWorkEventArgs)
@@ -384,6 +385,7 @@ Public Class Dialog25
     Private Sub trimite_ready(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
         btntrimite.Enabled = True
         pgr.Visible = False
+        If e.Error IsNot Nothing Then Form1.pr.probleme(e.Error.Message)
         Me.Close()
     End Sub
 
