@@ -264,7 +264,7 @@ Partial Public Class Dialog27
 
         ' Header rows have index -1 and get no text.
         If e.RowIndex >= 0 Then
-            Dim s As String = sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+            Dim s As String = Convert.ToString(sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
             myText = Form1.dgvtext(s)
         End If
 
