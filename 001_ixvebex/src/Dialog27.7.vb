@@ -34,6 +34,7 @@ Partial Public Class Dialog27
             Dim bw_cuifirma As New BackgroundWorker
             AddHandler bw_cuifirma.DoWork, AddressOf cuifirma_bw
             AddHandler bw_cuifirma.RunWorkerCompleted, AddressOf cuifirma_ready
+            AddHandler bw_cuifirma.RunWorkerCompleted, Sub(o As Object, a As RunWorkerCompletedEventArgs) If a.Error IsNot Nothing Then sender.BackColor = Nothing
             bw_cuifirma.RunWorkerAsync(New Object() {Form1.pr, data})
         End If
     End Sub
@@ -141,6 +142,7 @@ Partial Public Class Dialog27
     ''' organizer.
     ''' </summary>
     Private Sub cuifirma_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
+        If e.Error IsNot Nothing Then Return
         Dim fi As oFi = e.Result
         Dim s As Object = Nothing
         With fi
@@ -236,7 +238,9 @@ Partial Public Class Dialog27
                     Builders(Of proces.oTr).Filter.Eq(Of Integer)("ver", 2),
                     Builders(Of proces.oTr).Filter.Gt(Of MongoDB.Bson.ObjectId)("file_XML", pr.minFileXML)
                     )).Sort(Builders(Of proces.oTr).Sort.Descending("_id")).Limit(100).ToList
-        sglns.Clear()
+        SyncLock sglns
+            sglns.Clear()
+        End SyncLock
         For Each trImp As proces.oTr In trs
             Using str As New IO.MemoryStream
                 bucket.DownloadToStream(trImp.file_XML, str)
@@ -248,7 +252,9 @@ Partial Public Class Dialog27
                 ' "xsi" is only a prefix here, bound to the root's own namespace so XPath can
                 ' address the default-namespace elements.
                 nsmgr.AddNamespace("xsi", rt.OwnerDocument.DocumentElement.NamespaceURI)
-                map("xsi:notificare/xsi:bunuriTransportate", DataGridView10)
+                SyncLock sglns
+                    map("xsi:notificare/xsi:bunuriTransportate", DataGridView10)
+                End SyncLock
             End Using
         Next
     End Sub
@@ -267,6 +273,7 @@ Partial Public Class Dialog27
                 txt = txt.Replace("  ", " ")
             End While
             DataGridView10.Rows.Clear()
+            SyncLock sglns
             For Each pair As KeyValuePair(Of String, oLine) In sglns
                 ' The first pass is a plain substring match. Keys found here are skipped by the
                 ' regex pass, so no row appears twice.
@@ -302,6 +309,7 @@ gataCaut:
                 Next
             End If
 finalcautare:
+            End SyncLock
             DataGridView10.Visible = countFind > 0
             ' At most 5 rows, 22 px each plus 1. For example, 3 matches give 67 px.
             DataGridView10.Size = New Size(DataGridView10.Width, countFind * 22 + 1)
@@ -323,6 +331,7 @@ finalcautare:
     ''' would vanish before MouseClick.
     ''' </summary>
     Private Sub denumireMarfa_LostFocus(sender As Object, e As EventArgs) Handles denumireMarfa.LostFocus
+        If tt IsNot Nothing Then tt.Dispose()
         tt = New Timer()
         AddHandler tt.Tick, Sub() lftick()
         tt.Enabled = True
