@@ -420,29 +420,33 @@ Public Class Dialog28
             bw = New System.ComponentModel.BackgroundWorker
             AddHandler bw.DoWork, AddressOf emailsend_bw
             AddHandler bw.RunWorkerCompleted, AddressOf emailsend_ready
-            bw.RunWorkerAsync()
+            bw.RunWorkerAsync(New Object() {femail.Text, femailpass.Text, Linkppa.Visible})
         End If
     End Sub
     Private Sub emailsend_bw(sender As Object, e As DoWorkEventArgs)
         Dim msg As String = ""
+        Dim args As Object() = e.Argument
+        Dim em As String = args(0)
+        Dim pw As String = args(1)
+        Dim needAppPass As Boolean = args(2)
         ' The domain part accepts only lowercase letters, which the textbox enforces with
         ' CharacterCasing.Lower.
-        If New System.Text.RegularExpressions.Regex("^([^\s\@]+)\@([a-z\d\-\.]+)\.([a-z\d\-]+)$").IsMatch(femail.Text) Then
+        If New System.Text.RegularExpressions.Regex("^([^\s\@]+)\@([a-z\d\-\.]+)\.([a-z\d\-]+)$").IsMatch(em) Then
             ' Providers that show the link are assumed to need a 16-character application
             ' password.
-            If Linkppa.Visible AndAlso femailpass.Text.Length <> 16 Then
+            If needAppPass AndAlso pw.Length <> 16 Then
                 msg = "Necesită o ""parolă pentru aplicație""!"
             End If
             If msg = "" Then
                 ' Set in advance so that any exception message is appended to this failure text.
                 msg = "Conectarea la server a eșuat."
                 Try
-                    Dim smtpClient As New MailKit.Net.Smtp.SmtpClient()
-                    smtpClient.Timeout = 10000
-                    smtpClient.Connect(smtp, smtpport)
-                    smtpClient.Authenticate(femail.Text, femailpass.Text)
-                    smtpClient.Disconnect(True)
-                    smtpClient.Dispose()
+                    Using smtpClient As New MailKit.Net.Smtp.SmtpClient()
+                        smtpClient.Timeout = 10000
+                        smtpClient.Connect(smtp, smtpport)
+                        smtpClient.Authenticate(em, pw)
+                        smtpClient.Disconnect(True)
+                    End Using
                     msg = ""
                 Catch ex As Exception
                     msg &= " " & ex.Message
