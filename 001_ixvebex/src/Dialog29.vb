@@ -38,7 +38,7 @@ Public Class Dialog29
                         sender.Rows(cell.X).Cells(i).Style.ForeColor = col
                     End If
                 Next
-                Dim val = sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+                Dim val = Convert.ToString(sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
                 mess = Form1.dgvtext(val)
             End If
             If mess = "" Then
