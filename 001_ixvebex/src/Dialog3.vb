@@ -96,7 +96,7 @@ Public Class Dialog3
         Dim hh = New Point(e.RowIndex, e.ColumnIndex)
         ' Tooltip text is only rebuilt when the pointer enters a different cell.
         If hh <> CType(lastcell, Point) Then
-            If e.RowIndex > 0 Then
+            If e.RowIndex >= 0 Then
                 Dim si As String = DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
                 asn = Form1.dgvtext(si)
             End If
