@@ -59,8 +59,8 @@ Public Class Dialog30
         Else
             searchs += New System.Windows.Forms.KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
             For row = 0 To DataGridView1.Rows.Count - 1
-                For col = 1 To DataGridView1.ColumnCount - 1
-                    If DataGridView1.Rows(row).Cells(col).Value.ToString.ToLower.StartsWith(searchs) = True Then
+                For col = 2 To DataGridView1.ColumnCount - 1
+                    If DataGridView1.Columns(col).Visible AndAlso DataGridView1.Rows(row).Cells(col).Value.ToString.ToLower.StartsWith(searchs) = True Then
                         DataGridView1.FirstDisplayedScrollingRowIndex = row
                         ' Pushing both counters past their limits ends the two loops at the first
                         ' match.
@@ -85,6 +85,7 @@ Public Class Dialog30
     ''' Checked, and rows are then set from the new state.
     ''' </summary>
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If bgw.IsBusy Then Exit Sub
         If headcb.CheckState = CheckState.Checked Then
             headcb.CheckState = CheckState.Unchecked
         Else
@@ -97,7 +98,7 @@ Public Class Dialog30
     End Sub
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
-        If e.Button = MouseButtons.Left Then
+        If e.Button = MouseButtons.Left AndAlso Not bgw.IsBusy Then
             If hti.Type = DataGridViewHitTestType.Cell Then
                 ' Column 1 is "sel". The grid is read-only, so ticking happens only through this
                 ' click.
@@ -291,7 +292,9 @@ Public Class Dialog30
     Private Sub emails_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         ' The progress bar stays on Marquee while the send dialog is open.
         pgr.Style = ProgressBarStyle.Marquee
-        If e.Cancelled = False Then
+        If e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
+        ElseIf e.Cancelled = False Then
             Dim fmdr As New Dialog22 With {.cat = "Email facturi sumar", .drs = drs}
             ' Cancelling the send dialog removes the PDFs uploaded for this run, while other
             ' outcomes keep them for the queued messages.
