@@ -163,6 +163,7 @@ Public Class Dialog4
             Dim f As New IO.FileStream(fn, IO.FileMode.Open, FileAccess.Read)
             Dim fdata As New IO.MemoryStream
             f.CopyTo(fdata)
+            f.Close()
 
             If f150_docverif(fdata) Then
                 Dim gf As New GridFSBucket(Form1.pr.db)
@@ -315,7 +316,8 @@ Public Class Dialog4
     ''' kept. If the address has fewer than three parts, loadbycif is never called.
     ''' </summary>
     Private Sub cui2firma_ready(sender As Object, e As RunWorkerCompletedEventArgs)
-        Dim cf As proces.oCf = e.Result
+        Dim cf As New proces.oCf
+        If e.Error IsNot Nothing Then Form1.pr.probleme(e.Error.Message) Else cf = e.Result
 
         Me.fnume.Text = cf.firma
         Dim a As String() = cf.adresa.Split(",")
