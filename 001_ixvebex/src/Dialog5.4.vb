@@ -65,7 +65,7 @@ Partial Public Class Dialog5
                 If Not IsNothing(Form1.pr.db) Then
                     Dim bucket As New GridFSBucket(Form1.pr.db, Nothing)
                     For Each ia In dels
-                        bucket.DeleteAsync(ia)
+                        bucket.Delete(ia)
                     Next
                     If mySy.efatest <> efatest.Checked Then
                         Form1.pr.db.GetCollection(Of oCf)("cf").UpdateMany(Builders(Of oCf).Filter.Empty,
@@ -142,28 +142,35 @@ Partial Public Class Dialog5
                             ' works.
                             ftpR.Timeout = 20000
                             ftpR.Method = WebRequestMethods.Ftp.ListDirectory
-                            Dim ftprsp As FtpWebResponse = ftpR.GetResponse
-                            Dim rsp As StreamReader = New StreamReader(ftprsp.GetResponseStream)
-                            Dim lista As New List(Of String)
-                            rsp.ReadToEnd()
+                            Using ftprsp As FtpWebResponse = ftpR.GetResponse
+                                Using rsp As StreamReader = New StreamReader(ftprsp.GetResponseStream)
+                                    Dim lista As New List(Of String)
+                                    rsp.ReadToEnd()
+                                End Using
+                            End Using
                         Catch sendEx As Exception
                             bd = False
                             vsfolder.Tag = iman + ":" + Environment.NewLine + sendEx.Message
                         End Try
                     Else
-                        If Not Directory.Exists(iman) Then
-                            vsfolder.Tag = iman + ":" + Environment.NewLine + "Folder inexistent / fără permisiuni de scriere"
+                        Try
+                            If Not Directory.Exists(iman) Then
+                                vsfolder.Tag = iman + ":" + Environment.NewLine + "Folder inexistent / fără permisiuni de scriere"
+                                bd = False
+                                Continue For
+                            ElseIf Not Form1.pr.isfolderpermission(iman) Then
+                                vsfolder.Tag = iman + ":" + Environment.NewLine + "Folder inexistent / fără permisiuni de scriere"
+                                bd = False
+                                Continue For
+                            ElseIf Directory.GetFiles(iman, "*.*", SearchOption.AllDirectories).Length > 10000 Then
+                                vsfolder.Tag = iman + ":" + Environment.NewLine + "Folderul conține >10.000 fișiere"
+                                bd = False
+                                Continue For
+                            End If
+                        Catch dirEx As Exception
+                            vsfolder.Tag = iman + ":" + Environment.NewLine + dirEx.Message
                             bd = False
-                            Continue For
-                        ElseIf Not Form1.pr.isfolderpermission(iman) Then
-                            vsfolder.Tag = iman + ":" + Environment.NewLine + "Folder inexistent / fără permisiuni de scriere"
-                            bd = False
-                            Continue For
-                        ElseIf Directory.GetFiles(iman, "*.*", SearchOption.AllDirectories).Length > 10000 Then
-                            vsfolder.Tag = iman + ":" + Environment.NewLine + "Folderul conține >10.000 fișiere"
-                            bd = False
-                            Continue For
-                        End If
+                        End Try
                     End If
                 Next
 
@@ -183,7 +190,7 @@ Partial Public Class Dialog5
             Case "femailnume"
                 bd = New Regex("^.{1,255}$").IsMatch(txt)
             Case "femailuser"
-                If femail.Text = txt Then femailuser.Text = "" : Form1.pr.probleme("Dacă User = Adresă email, câmpul nu trebuie completat.")
+                If txt <> "" AndAlso femail.Text = txt Then femailuser.Text = "" : Form1.pr.probleme("Dacă User = Adresă email, câmpul nu trebuie completat.")
             Case "femailpass"
                 ' For these providers only, the password must be exactly 16 lowercase letters or
                 ' digits. Any other address accepts anything here.
