@@ -144,6 +144,7 @@ Partial Public Class Dialog5
                                      .WindowStyle = ProcessWindowStyle.Hidden,
                                      .CreateNoWindow = True})
             Dim myerr As String = proc.StandardOutput.ReadToEnd & proc.StandardError.ReadToEnd
+            proc.Dispose()
 
             If myerr.Contains("MongoDB") Then
                 If myerr.Contains("STOPPED") Then
@@ -162,7 +163,7 @@ Partial Public Class Dialog5
         End If
     End Sub
     Private Sub dbconn_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Dim res As Object = e.Result
+        Dim res As Object = If(e.Error Is Nothing, e.Result, {False, 0, e.Error.Message})
         btnconnverify.Enabled = True
         loading.Visible = False
         If res(0) Then
@@ -296,7 +297,10 @@ Partial Public Class Dialog5
                     "--db=""" & MyMongoUrl.DatabaseName & """ " &
                     "--out=""" & dumpfolder & """"
                 Try
-                    Process.Start(prmg).WaitForExit()
+                    Using dp As Process = Process.Start(prmg)
+                        dp.WaitForExit()
+                        If dp.ExitCode <> 0 Then Throw New Exception("mongodump a returnat codul " & dp.ExitCode)
+                    End Using
                     Form1.pr.db.GetCollection(Of proces.oSy)("sy").UpdateOne(Builders(Of proces.oSy).Filter.Eq(Of Integer)("_id", 0), Builders(Of proces.oSy).Update.Set(Of Date)("lastdump", Date.Now))
                     dbconn()
                 Catch ex As Exception
