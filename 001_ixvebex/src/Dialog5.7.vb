@@ -94,7 +94,10 @@ Partial Public Class Dialog5
                 Try
                     ' This blocks the dialog until mongorestore exits, and then the database
                     ' connection is opened again.
-                    Process.Start(startInfo).WaitForExit()
+                    Using p As Process = Process.Start(startInfo)
+                        p.WaitForExit()
+                        If p.ExitCode <> 0 Then Form1.pr.probleme("mongorestore s-a încheiat cu codul " & CStr(p.ExitCode))
+                    End Using
                     dbconn()
                 Catch ex As Exception
                     Form1.pr.probleme(ex.Message)
@@ -227,6 +230,7 @@ Partial Public Class Dialog5
     End Sub
     Private Sub cleanup_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         loading.Visible = False
+        If e.Error IsNot Nothing Then Form1.pr.probleme(e.Error.Message)
     End Sub
     Private Sub vtip_SelectedIndexChanged(sender As Object, e As EventArgs) Handles vtip.SelectedIndexChanged
         ' Import is offered only for the first three export types.
@@ -252,7 +256,7 @@ Partial Public Class Dialog5
 
     Private Sub btnexportPDF_Click(sender As Object, e As EventArgs) Handles btnexportPDF.Click
         ' The month names are compared as strings. An empty end month is accepted.
-        If Not (fld_TextChanged(vcifs, EventArgs.Empty) AndAlso formatexp_TextChanged(formdecl, EventArgs.Empty) AndAlso formatexp_TextChanged(formrecp, EventArgs.Empty) AndAlso formatexp_TextChanged(formspvf, EventArgs.Empty) AndAlso formatexp_TextChanged(formfa, EventArgs.Empty) AndAlso (vstart.Text <= vstop.Text Or vstop.Text = "")) Then
+        If Not (fld_TextChanged(vcifs, EventArgs.Empty) AndAlso formatexp_TextChanged(formdecl, EventArgs.Empty) AndAlso formatexp_TextChanged(formrecp, EventArgs.Empty) AndAlso formatexp_TextChanged(formspvf, EventArgs.Empty) AndAlso formatexp_TextChanged(formfa, EventArgs.Empty) AndAlso formatexp_TextChanged(formtr, EventArgs.Empty) AndAlso (vstart.Text <= vstop.Text Or vstop.Text = "")) Then
             Form1.pr.probleme("Completați corect și complet formularul!")
             Exit Sub
         ElseIf Not formtsabs() Then
