@@ -229,8 +229,8 @@ Partial Public Class Dialog5
         Dim mysw As Stopwatch = Stopwatch.StartNew()
 
         If args(0) <> "" AndAlso args(2) <> "" Then
+            Dim client As New MailKit.Net.Smtp.SmtpClient
             Try
-                Dim client As New MailKit.Net.Smtp.SmtpClient
                 client.ServerCertificateValidationCallback = AddressOf CustomCertificateValidationCallback
 
                 ' 10000 ms per client operation, so an unreachable server fails after about 10 s.
@@ -252,12 +252,14 @@ Partial Public Class Dialog5
                 Else
                     errormess += ex.Message & Environment.NewLine
                 End If
+            Finally
+                client.Dispose()
             End Try
         End If
 
         If args(0) <> "" AndAlso args(4) <> "" Then
+            Dim client As New MailKit.Net.Imap.ImapClient
             Try
-                Dim client As New MailKit.Net.Imap.ImapClient
                 client.ServerCertificateValidationCallback = AddressOf CustomCertificateValidationCallback
                 client.Timeout = 10000
                 client.Connect(args(4), CInt(args(5)), MailKit.Security.SecureSocketOptions.Auto)
@@ -273,6 +275,8 @@ Partial Public Class Dialog5
                 Else
                     errormess += ex.Message & Environment.NewLine
                 End If
+            Finally
+                client.Dispose()
             End Try
         End If
 
@@ -443,8 +447,8 @@ Partial Public Class Dialog5
         Else
             searchs += New System.Windows.Forms.KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
             For i As Integer = 0 To DataGridView3.Rows.Count - 1
-                ' Starting at column 1 skips the first column.
-                For j As Integer = 1 To DataGridView3.ColumnCount - 1
+                ' Starting at column 2 skips the id column and the check box.
+                For j As Integer = 2 To DataGridView3.ColumnCount - 1
                     If DataGridView3.Rows(i).Visible Then
                         If DataGridView3.Rows(i).Cells(j).Value.ToString.ToLower.StartsWith(searchs) Then
                             DataGridView3.FirstDisplayedScrollingRowIndex = i
@@ -528,7 +532,7 @@ Partial Public Class Dialog5
         If ncell <> lastcell Then
 
             ' Header cells have a row index of -1 and get no tooltip text.
-            If e.RowIndex >= 0 Then
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
                 Dim ftext As String = DataGridView3.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString()
                 mtext = Form1.dgvtext(ftext)
             End If
