@@ -187,5 +187,5 @@ Partial Public Class Dialog5
     ''' </summary>
     Private Declare Function GetDiskFreeSpaceEx Lib "kernel32" Alias "GetDiskFreeSpaceExA" (ByVal lpDirectoryName As String, _
     ByRef lpFreeBytesAvailableToCaller As Long, ByRef lpTotalNumberOfBytes As Long, _
-    ByRef lpTotalNumberOfFreeBytes As Long) As Long
+    ByRef lpTotalNumberOfFreeBytes As Long) As Integer
 End Class
