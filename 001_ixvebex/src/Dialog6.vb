@@ -88,8 +88,8 @@ Public Class Dialog6
             ' digits search as plain digits.
             searchs &= New KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
             For i = 0 To DataGridView1.Rows.Count - 1
-                ' Starts at 1 to skip the hidden id column.
-                For j = 1 To DataGridView1.ColumnCount - 1
+                ' Starts at 2 to skip the hidden id column and the check box.
+                For j = 2 To DataGridView1.ColumnCount - 1
                     If DataGridView1.Rows(i).Cells(j).Value.ToString.ToLower.StartsWith(searchs) Then
                         DataGridView1.FirstDisplayedScrollingRowIndex = i
                         ' Pushing both counters past their ends leaves both loops after the first
@@ -395,8 +395,14 @@ Public Class Dialog6
                 mys.Close()
             End Using
             myt = New System.IO.FileInfo(tempfile).LastWriteTime
-            ' Blocks the worker until the process opened for the document exits.
-            Process.Start(tempfile).WaitForExit()
+            ' Blocks the worker until the process opened for the document exits, or until the
+            ' user confirms when the document was handed to an already running instance.
+            Dim wp As Process = Process.Start(tempfile)
+            If wp IsNot Nothing Then
+                wp.WaitForExit()
+            Else
+                MessageBox.Show("Salvați fișierul Word, închideți-l și apăsați OK", "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
 
             Dim myf As New System.IO.FileInfo(tempfile)
             ' Only a file written after the download is re-checked and re-uploaded. Unchanged
@@ -412,10 +418,11 @@ Public Class Dialog6
                 ' vars RichTextBox.
                 rez = verif(sr, False)
                 If rez = "" Then
-                    fbucket.Delete(mySab.file_DOCX)
+                    Dim oldDocx = mySab.file_DOCX
                     ' The new GridFS id is kept in mySab. edit_ready stores it back into sabs and
                     ' saves the settings.
                     mySab.file_DOCX = fbucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_template.docx", sr)
+                    fbucket.Delete(oldDocx)
                 End If
 
                 sr.Close()
@@ -447,6 +454,14 @@ Public Class Dialog6
 
     Private Sub btngen_Click(sender As Object, e As EventArgs) Handles btngen.Click
         mySab = Form1.pr.mySet.sabs(fsablon.SelectedIndex)
+        fsablon.Enabled = False
+        btnadd.Enabled = False
+        btnedt.Enabled = False
+        btndel.Enabled = False
+        btngen.Enabled = False
+        DataGridView1.Enabled = False
+        headcb.Enabled = False
+        resp.Enabled = False
         bgw = New BackgroundWorker
         AddHandler bgw.DoWork, AddressOf gen_bw
         AddHandler bgw.RunWorkerCompleted, AddressOf gen_ready
@@ -473,10 +488,20 @@ Public Class Dialog6
     End Sub
     Private Sub gen_ready(sender As Object, e As RunWorkerCompletedEventArgs)
 
-        If Not e.Cancelled AndAlso e.Result <> "" Then
+        If e.Error IsNot Nothing Then
+            Form1.pr.probleme(e.Error.Message)
+        ElseIf Not e.Cancelled AndAlso e.Result <> "" Then
             Form1.pr.probleme(e.Result)
         End If
 
+        fsablon.Enabled = True
+        btnadd.Enabled = True
+        btnedt.Enabled = True
+        btndel.Enabled = True
+        btngen.Enabled = True
+        DataGridView1.Enabled = True
+        headcb.Enabled = True
+        resp.Enabled = True
     End Sub
     Private Sub gen_bw(sender As Object, e As DoWorkEventArgs)
         Dim pr As proces = e.Argument
@@ -521,7 +546,7 @@ Public Class Dialog6
                     Next
                     ' The id is appended so clients with the same company name get separate files.
                     ' FileMode.Create overwrites the output of an earlier run.
-                    Using fs As New IO.FileStream(outf & co.Value.firma & " " & co.Value._id.ToString & ".docx", IO.FileMode.Create, IO.FileAccess.Write)
+                    Using fs As New IO.FileStream(outf & numeFisier(co.Value.firma) & " " & co.Value._id.ToString & ".docx", IO.FileMode.Create, IO.FileAccess.Write)
                         arch.SaveTo(fs, New WriterOptions(CompressionType.Deflate))
                     End Using
                 End Using
@@ -538,5 +563,11 @@ Public Class Dialog6
         bgw.ReportProgress(100, {0, "Gata"})
         Process.Start(outf)
     End Sub
+    Private Function numeFisier(s As String) As String
+        For Each c As Char In IO.Path.GetInvalidFileNameChars
+            s = s.Replace(c, "_"c)
+        Next
+        Return s
+    End Function
 
 End Class
