@@ -153,6 +153,7 @@ Partial Public Class Dialog7
                 ' relies on it.
                 Dim textValid = System.Text.RegularExpressions.Regex.Replace(ftext, "[^\d\-]", "")
                 If ftext <> textValid Then sender.Text = textValid
+                ftext = textValid
                 okbckfld = Form1.pr.verif_cif(ftext) Or ftext = "-1"
             Case "fnume"
                 okbckfld = ftext.Length >= 4 Or fcui.Text = "-1" 'only in this case accept name without cif
