@@ -105,7 +105,8 @@ Partial Public Class Dialog7
     ''' change only when the lookup returned a value.
     ''' </summary>
     Private Sub cuifirma_ready(sender As Object, e As RunWorkerCompletedEventArgs)
-        Dim myfs As oCf = e.Result
+        Dim myfs As New oCf
+        If e.Error IsNot Nothing Then Form1.pr.probleme(e.Error.Message) Else myfs = e.Result
         fnume.Text = myfs.firma
         ftiptva.SelectedIndex = myfs.tiptva
 
@@ -173,7 +174,7 @@ Partial Public Class Dialog7
                 Case 6
                     ve_per = "S"
                     If ve.ter > 0 AndAlso ve.ter < 13 AndAlso ve.tes > 0 AndAlso ve.tes < 13 Then
-                        ve_ter = luns(Math.Max(0, ve.ter)) & "/" & luns(Math.Max(7, ve.tes))
+                        ve_ter = luns(Math.Max(0, ve.ter)) & "/" & luns(Math.Max(6, ve.tes))
                     End If
                 Case 12
                     ve_per = "A"
