@@ -342,7 +342,10 @@ Partial Public Class Dialog7
       End If
       ' This runs after the old key is removed, so saving under an unchanged number does not count
       ' as a duplicate.
-      If myCf.abos.ContainsKey(bcontract.Text) Then Form1.pr.probleme("Există deja un contract cu acest număr!") : Exit Sub
+      If myCf.abos.ContainsKey(bcontract.Text) Then
+        If Not IsNothing(myClickAb.Key) Then myCf.abos.Add(myClickAb.Key, myClickAb.Value)
+        Form1.pr.probleme("Există deja un contract cu acest număr!") : Exit Sub
+      End If
       myCf.abos.Add(bcontract.Text, ao)
       loadabos() : Panel4.Visible = False : abcable(True)
     Else
