@@ -178,9 +178,9 @@ Partial Public Class Dialog7
         ' ccontract text is "name · key". A name that itself contains " · " gives more than two
         ' parts, and then nothing is recalculated.
         If actNums.Length = 2 Then
-            ' This keeps myClickAb on the contract now chosen in ccontract, which btnSavAc then
-            ' uses to remove the edited action.
-            myClickAb = New KeyValuePair(Of String, oAbo)(actNums(1), myCf.abos(actNums(1)))
+            ' This reads the contract now chosen in ccontract into a local copy, so the shared
+            ' myClickAb stays on the contract that btnSavAc uses to remove the edited action.
+            Dim myClickAb As New KeyValuePair(Of String, oAbo)(actNums(1), myCf.abos(actNums(1)))
             Dim exDay As Integer = Integer.Parse(czi.Value)
             Dim freq As Integer = 0
             ' The index order matches AcModifica_Click and btnSavAc_Click: 0 is initial, 1 is
@@ -257,7 +257,7 @@ Partial Public Class Dialog7
         ' -1) clear it.
         If currcell <> lastcell Then
             If e.RowIndex >= 0 Then
-                Dim st As String = sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+                Dim st As String = If(sender.Rows(e.RowIndex).Cells(e.ColumnIndex).Value, "").ToString
                 vv = Form1.dgvtext(st)
             End If
             If vv = "" Then
