@@ -624,15 +624,23 @@ kact:                       Next
                 ' every stored company missing from the sheet is removed, apart from the -1 rule
                 ' below.
                 If cfl.Count > 0 Then
-                    ' CUI -1 marks a special record. If the workbook has a company with CUI -1,
-                    ' every stored company is deleted. Otherwise every stored company except the
-                    ' one with _id -1 is deleted, so the stored -1 record survives the import.
-                    If lcf.ContainsKey(-1) Then   ' se trimite fișierul întreg, cu toate datele
+                    Try
+                        ' CUI -1 marks a special record. If the workbook has a company with CUI -1,
+                        ' every stored company is deleted. Otherwise every stored company except the
+                        ' one with _id -1 is deleted, so the stored -1 record survives the import.
+                        If lcf.ContainsKey(-1) Then   ' se trimite fișierul întreg, cu toate datele
+                            minc.DeleteMany(Builders(Of oCf).Filter.Empty)
+                        Else
+                            minc.DeleteMany(Builders(Of oCf).Filter.Ne("_id", -1L))
+                        End If
+                        minc.InsertMany(cfl)
+                    Catch
+                        ' The companies loaded at the start are written back before the error is
+                        ' reported.
                         minc.DeleteMany(Builders(Of oCf).Filter.Empty)
-                    Else
-                        minc.DeleteMany(Builders(Of oCf).Filter.Ne("_id", -1L))
-                    End If
-                    minc.InsertMany(cfl)
+                        If ff.Count > 0 Then minc.InsertMany(ff)
+                        Throw
+                    End Try
                 End If
 
                 ' The count is the number of distinct CUIs imported, including a -1 record if
