@@ -79,8 +79,8 @@ Public Class Dialog8
             If searchs.Length > 0 Then searchs = searchs.Substring(0, searchs.Length - 1)
         Else : searchs &= New KeysConverter().ConvertToString(e.KeyCode).ToLower.Replace("numpad", "")
             For row = 0 To DataGridView1.Rows.Count - 1
-                For col = 1 To DataGridView1.ColumnCount - 1
-                    If DataGridView1.Rows(row).Cells(col).Value.ToString.ToLower.StartsWith(searchs) Then
+                For col = 2 To DataGridView1.ColumnCount - 1
+                    If DataGridView1.Columns(col).Visible AndAlso DataGridView1.Rows(row).Cells(col).Value.ToString.ToLower.StartsWith(searchs) Then
                         DataGridView1.FirstDisplayedScrollingRowIndex = row : col = DataGridView1.ColumnCount : row = DataGridView1.Rows.Count
                     End If
                 Next
@@ -228,6 +228,7 @@ Public Class Dialog8
     End Sub
 
     Private Sub recalcul_ready(ByVal sender As System.Object, ByVal e As RunWorkerCompletedEventArgs)
+        If e.Error IsNot Nothing Then Me.pls.Clear() : MessageBox.Show(e.Error.Message, "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Dim i As Integer = 0
         ' Existing grid rows are reused and extra ones removed afterwards. Row order follows
         ' insertion order in pls, and every row starts selected until recalcul filters it.
@@ -279,6 +280,7 @@ Public Class Dialog8
     End Sub
 
     Private Sub btnemail_Click(sender As Object, e As EventArgs) Handles btnemail.Click
+        If bgw.IsBusy Then Return
         pgr.Visible = True : tipdoc = "-"
         ' SMS overrides the chosen format. "-" keeps each company's preferred payment document.
         If tip_SMS.Checked Then tipdoc = "SMS" Else If ftip.SelectedItem.Key <> "-" Then tipdoc = ftip.SelectedItem.Key
@@ -297,7 +299,13 @@ Public Class Dialog8
     End Sub
     Private Sub emails_ready(ByVal sender As System.Object, ByVal e As RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Dim bucket As New GridFSBucket(Form1.pr.db)
+            For Each fid As MongoDB.Bson.ObjectId In Me.dls
+                bucket.DeleteAsync(fid)
+            Next
+        ElseIf Not e.Cancelled Then
             Dim dialog22 As New Dialog22 With {.cat = "Email plăți", .drs = Me.drs}
             If tipdoc = "SMS" Then dialog22.cat = "SMS plăți"
             ' On Cancel only the files generated and uploaded here are deleted. Declaration and
@@ -339,7 +347,7 @@ Public Class Dialog8
                         ccf.UpdateOne(Builders(Of proces.oCf).Filter.Eq(Of Long)("_id", opv.myCf._id), Builders(Of proces.oCf).Update.Set(Of Integer)("nropfv", opv.myCf.nropfv))
                         For Each fn In opv.fls
                             Using strm As New IO.FileStream(fn, IO.FileMode.Open, IO.FileAccess.Read)
-                                Dim id As ObjectId = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati." & IO.Path.GetExtension(fn), strm)
+                                Dim id As ObjectId = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati" & IO.Path.GetExtension(fn), strm)
                                 ' dls records every uploaded file so a cancelled send can delete
                                 ' them.
                                 strm.Close() : odr.ats.Add(New proces.oAtt With {._id = id, .file = IO.Path.GetFileName(fn)}) : dls.Add(id)
