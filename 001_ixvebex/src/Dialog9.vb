@@ -352,7 +352,13 @@ Public Class Dialog9
                 ' becomes "100+20.5" and gives 120.5. An empty result is not parsed, so the stored
                 ' amount stays unchanged.
                 s = New Regex("[^\d\+\-\*\/\%\.]").Replace(s.ToString().Replace(",", "."), "")
-                If s.Length > 0 Then s = New DataTable().Compute(s, Nothing)
+                If s.Length > 0 Then
+                    Try
+                        s = New DataTable().Compute(s, Nothing)
+                    Catch ex As Exception
+                        s = ""
+                    End Try
+                End If
                 If Decimal.TryParse(s, d) AndAlso opfv.plati(j).val <> d Then
                     opfv.plati(j).val = d
 
@@ -417,6 +423,7 @@ Public Class Dialog9
                 For Each i In fiban.Items
                     If i.ToString().Contains("TREZ") Then
                         fiban.SelectedItem = i
+                        Exit For
                     End If
                 Next
             End If
@@ -462,7 +469,7 @@ Public Class Dialog9
                     ' A typed entry without " · " must be a valid IBAN that contains "TREZ"
                     ' followed by the selected treasury's three-character code. Entries picked
                     ' from the list always contain " · " and skip this check.
-                    ok = Form1.pr.verif_iban(t) AndAlso t.Contains("TREZ" & ftrez.Text.Substring(ftrez.Text.Length - 3, 3))
+                    ok = Form1.pr.verif_iban(t) AndAlso ftrez.Text.Length >= 3 AndAlso t.Contains("TREZ" & ftrez.Text.Substring(ftrez.Text.Length - 3, 3))
                 End If
         End Select
         Dim x() As Control = Controls.Find("v" & s, True)
@@ -620,6 +627,9 @@ Public Class Dialog9
                     DataGridView1.DoDragDrop(odo, DragDropEffects.Copy)
                     Me.Cursor = Cursors.Default
                     mspt = Nothing
+                Else
+                    Me.Cursor = Cursors.Default
+                    mspt = Nothing
                 End If
             End If
         End If
@@ -725,7 +735,13 @@ Public Class Dialog9
     End Sub
     Private Sub emails_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
-        If Not e.Cancelled Then
+        If Not IsNothing(e.Error) Then
+            Form1.pr.probleme(e.Error.Message)
+            Dim myGridFs = New GridFSBucket(Form1.pr.db)
+            For Each i As ObjectId In dls
+                myGridFs.DeleteAsync(i)
+            Next
+        ElseIf Not e.Cancelled Then
             Dim dial As New Dialog22 With {.cat = "Email plăți", .drs = drs}
             If is_sms Then
                 dial.cat = "SMS plăți"
@@ -771,7 +787,7 @@ Public Class Dialog9
             Dim myGridFs = New GridFSBucket(pr.db)
             For Each f In opfv.fls
                 Using fStream1 = New FileStream(f, FileMode.Open, FileAccess.Read)
-                    Dim fid = myGridFs.UploadFromStream(ObjectId.GenerateNewId.ToString() & "_plati." & Path.GetExtension(f), fStream1)
+                    Dim fid = myGridFs.UploadFromStream(ObjectId.GenerateNewId.ToString() & "_plati" & Path.GetExtension(f), fStream1)
                     fStream1.Close()
                     dr.ats.Add(New proces.oAtt() With {._id = fid, .file = Path.GetFileName(f)})
                     dls.Add(fid)
