@@ -76,9 +76,11 @@ Partial Public Class Form1
     End Sub
 
     Private Sub faMarcheazaCaNou_Click(sender As System.Object, e As System.EventArgs) Handles FaMarcheazaCaNou.Click
-        ' Only the stored field changes. myClickFa.nou keeps its previous value.
+        ' The in-memory object is updated first, so it matches what is stored.
+        myClickFa.nou = Not myClickFa.nou
         pr.db.GetCollection(Of proces.oFa)("fa").UpdateOne(Builders(Of proces.oFa).Filter.Eq("_id", myClickFa._id),
-                                                           Builders(Of proces.oFa).Update.Set("nou", Not myClickFa.nou))
+                                                           Builders(Of proces.oFa).Update.Set("nou", myClickFa.nou))
+        showtabel(False)
     End Sub
 
     Private Sub faModifica_Click(sender As System.Object, e As System.EventArgs) Handles FaModifica.Click
@@ -351,6 +353,9 @@ Partial Public Class Form1
 
     Private Sub FaTiparesteToate_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         FaTiparesteToate.Enabled = True
+        If e.Error IsNot Nothing Then
+            pr.probleme("Tipărirea facturilor a fost întreruptă: " & e.Error.Message)
+        End If
     End Sub
 
     Private Sub faVizibilitate_Click(sender As System.Object, e As System.EventArgs) Handles FaVizibilitate.Click
