@@ -128,6 +128,9 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub TrTiparesteToate_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         TrTiparesteToate.Enabled = True
+        If e.Error IsNot Nothing Then
+            pr.probleme("Tipărirea transporturilor a fost întreruptă: " & e.Error.Message)
+        End If
     End Sub
 
     Private Sub TrVizibilitate_Click(sender As Object, e As EventArgs) Handles TrVizibilitate.Click
@@ -208,7 +211,7 @@ Partial Public Class Form1
 
             spvOP_tsmenu.Visible = ((myClickSp.detalii.Contains("Obligatii de plata") Or myClickSp.detalii.Contains("Decizii de calcul accesorii") Or myClickSp.detalii.Contains("Somatii si Titluri executorii") Or myClickSp.detalii.Contains("Decizie de impunere anuala")) AndAlso myClickSp.stare_tip = 20)
             SpvCerereDeCompensare.Visible = (myClickSp.detalii.Contains("Document Fisa Rol") AndAlso myClickSp.stare_tip = 20)
-            SpvGenereazaF4109.Visible = (myClickSp.detalii.Contains("4109") Or myClickSp.detalii.ToLower.Contains("notificare amef") AndAlso myClickSp.stare_tip = 20)
+            SpvGenereazaF4109.Visible = ((myClickSp.detalii.Contains("4109") Or myClickSp.detalii.ToLower.Contains("notificare amef")) AndAlso myClickSp.stare_tip = 20)
             IncearcaDinNouSPV.Visible = (myClickSp.stare_tip <> 20 AndAlso myClickSp.stare_tip <> 21 AndAlso myClickSp.stare_tip <> 22)
 
             If myClickSp.hide Then
@@ -293,6 +296,7 @@ Partial Public Class Form1
         v_spintrebare.Checked = DataGridView2.Columns("spintrebare").Visible
         v_spemail_sp_stare.Checked = DataGridView2.Columns("spemail_sp_stare").Visible
         v_spusn.Checked = DataGridView2.Columns("spusn").Visible
+        v_spplati.Checked = DataGridView2.Columns("spplati").Visible
 
         SpOrdonareImplicita.Checked = (myfsort.ContainsKey("sp") AndAlso myfsort("sp").col = "sp_id" AndAlso myfsort("sp").ord = SortOrder.Descending)
         ' The menu opens 22 pixels below the top of the button.
