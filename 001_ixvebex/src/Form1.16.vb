@@ -316,6 +316,9 @@ Partial Public Class Form1
 
     Private Sub print_tsp_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
         spvTiparesteToate.Enabled = True
+        If e.Error IsNot Nothing Then
+            pr.probleme("Tipărirea documentelor SPV a fost întreruptă: " & e.Error.Message)
+        End If
     End Sub
 
     Private Sub spvTransmiteEmailToate_Click(sender As Object, e As EventArgs) Handles spvTransmiteEmailToate.Click
