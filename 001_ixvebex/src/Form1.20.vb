@@ -542,7 +542,7 @@ xit2:
                 Dim tx As Match = dper.Match(txt)
                 Do While tx.Success
                     vstart = Date.ParseExact(tx.Groups(1).Value & ".01", "yyyy.MM.dd", CultureInfo.InvariantCulture)
-                    vstop = Date.ParseExact(tx.Groups(2).Value & ".01", "yyyy.MM.dd", CultureInfo.InvariantCulture).AddSeconds(-1)
+                    vstop = Date.ParseExact(tx.Groups(2).Value & ".01", "yyyy.MM.dd", CultureInfo.InvariantCulture).AddMonths(1).AddSeconds(-1)
                     dtivadd()
                     If tb.Find(tx.Groups(0).Value) <> -1 Then
                         tb.SelectionColor = Color.DarkOrange
@@ -1263,7 +1263,7 @@ oth:
                             whr.Add(Builders(Of oEm).Filter.And(wxc))
                         End If
                     End If
-                    If pr.myFilterCui.Count > 0 Then whr.Add(Builders(Of oEm).Filter.And(myFiltersEm, Builders(Of oEm).Filter.In("cui", pr.myFilterCui)))
+                    If pr.myFilterCui.Count > 0 Then whr.Add(Builders(Of oEm).Filter.In("cui", pr.myFilterCui))
                     myFiltersEm = Builders(Of oEm).Filter.And(whr)
                 Case "lg"
                     Dim whr As New List(Of FilterDefinition(Of oLg))
@@ -1314,7 +1314,7 @@ oth:
                             whr.Add(Builders(Of oLg).Filter.And(wxc))
                         End If
                     End If
-                    If pr.myFilterCui.Count > 0 Then whr.Add(Builders(Of oLg).Filter.And(myFiltersLg, Builders(Of oLg).Filter.In("cui", pr.myFilterCui)))
+                    If pr.myFilterCui.Count > 0 Then whr.Add(Builders(Of oLg).Filter.In("cui", pr.myFilterCui))
                     myFiltersLg = Builders(Of oLg).Filter.And(whr)
             End Select
             ' Turning the timer off and on restarts its 500 ms countdown. In a quick run of calls,
