@@ -101,16 +101,16 @@ Partial Public Class Form1
                 Else
                     Panel3.BackColor = Nothing
                 End If
-            End If
-            If upvs01.stare_tip = 21 Then
-                If fvpp.Tag <> "pause" Then
-                    fvpp.Image = My.Resources.apause
-                    fvpp.Tag = "pause"
-                End If
-            Else
-                If fvpp.Tag <> "play" Then
-                    fvpp.Image = My.Resources.aplay
-                    fvpp.Tag = "play"
+                If upvs01.stare_tip = 21 Then
+                    If fvpp.Tag <> "pause" Then
+                        fvpp.Image = My.Resources.apause
+                        fvpp.Tag = "pause"
+                    End If
+                Else
+                    If fvpp.Tag <> "play" Then
+                        fvpp.Image = My.Resources.aplay
+                        fvpp.Tag = "play"
+                    End If
                 End If
             End If
             If faibox.Text <> "" AndAlso faibox.Text <> upde.stare_text AndAlso upde.stare_text <> "" Then
@@ -140,16 +140,16 @@ Partial Public Class Form1
                 Else
                     Panel2.BackColor = Nothing
                 End If
-            End If
-            If uptv01.stare_tip = 21 Then
-                If tvpp.Tag <> "pause" Then
-                    tvpp.Image = My.Resources.apause
-                    tvpp.Tag = "pause"
-                End If
-            Else
-                If tvpp.Tag <> "play" Then
-                    tvpp.Image = My.Resources.aplay
-                    tvpp.Tag = "play"
+                If uptv01.stare_tip = 21 Then
+                    If tvpp.Tag <> "pause" Then
+                        tvpp.Image = My.Resources.apause
+                        tvpp.Tag = "pause"
+                    End If
+                Else
+                    If tvpp.Tag <> "play" Then
+                        tvpp.Image = My.Resources.aplay
+                        tvpp.Tag = "play"
+                    End If
                 End If
             End If
             If tribox.Text <> "" AndAlso tribox.Text <> upde.stare_text AndAlso upde.stare_text <> "" Then
