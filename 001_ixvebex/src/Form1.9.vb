@@ -265,6 +265,7 @@ Partial Public Class Form1
         End If
     End Sub
 
+    Private ccautms As ContextMenuStrip = Nothing
     Private Sub fss_Click(sender As Object, e As EventArgs) Handles defss.Click, fafss.Click, trfss.Click, spfss.Click, acfss.Click, fifss.Click
         Dim ttip = pr.db.GetCollection(Of proces.oTx)("tx")
         Dim text As String = defsearch.Text
@@ -283,7 +284,7 @@ Partial Public Class Form1
                 ' History keeps at most 15 entries per tip: everything after the first 14 returned
                 ' is deleted before the new one goes in. For example, 15 stored gives Skip(14) one
                 ' entry to delete, leaving 14 plus the new one.
-                Dim toclean = ttip.Find(Builders(Of proces.oTx).Filter.Eq("tip", tip)).Skip(14).ToList
+                Dim toclean = ttip.Find(Builders(Of proces.oTx).Filter.Eq("tip", tip)).Sort(Builders(Of proces.oTx).Sort.Descending("_id")).Skip(14).ToList
                 Dim key As New List(Of ObjectId)
                 For Each txx In toclean
                     key.Add(txx._id)
@@ -297,7 +298,8 @@ Partial Public Class Form1
         ' first.
         Dim all = ttip.Find(Builders(Of proces.oTx).Filter.Eq("tip", tip)).Sort(Builders(Of proces.oTx).Sort.Descending("_id")).ToList
         If all.Count > 0 Then
-            Dim ccautms As New ContextMenuStrip With {.ShowImageMargin = False}
+            If Not IsNothing(ccautms) Then ccautms.Dispose()
+            ccautms = New ContextMenuStrip With {.ShowImageMargin = False}
             For Each txx In all
                 ' The name starts with the two-letter tip, which cautms_Click reads back with
                 ' Substring(0, 2).
