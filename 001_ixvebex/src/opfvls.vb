@@ -391,15 +391,16 @@ Public Class opfvls
         For Each kvp In pls
             Dim pl = kvp.Value.pl
             ' Entries that came from add already carry the account set there, so a single
-            ' "account:cui" key serves both sources.
+            ' "account:cui" key serves both sources; obligation 398 keeps its fixed CIF.
             Dim plati_key As String = pl.buget & ":" & pl.cui
+            If pl.oblig = "398" Then plati_key = pl.buget & ":4193117"
             Dim xplat As String = pl.oblig
             If Not fsu Then
                 plati_key &= ":" & pl.oblig
             Else
                 xplat = Sp.docnr
             End If
-            If pl.val <> 0 Or Not fnn Then
+            If pl.buget <> "XXXXXXXXXX" AndAlso (pl.val <> 0 Or Not fnn) Then
                 If Not plati.ContainsKey(plati_key) Then
                     plati.Add(plati_key, New oPl With {.obiect = xplat, .xpl = xplat})
                 End If
@@ -409,6 +410,7 @@ Public Class opfvls
                 End If
                 itm.xpl = xplat
                 itm.val += pl.val
+                If pl.oblig = "398" Then itm.mon = "EUR"
             End If
         Next
         reload()
@@ -451,7 +453,7 @@ Public Class opfvls
         Dim html_rons As String = ""
         Dim html_euro As String = ""
         Dim txt_des As String = ""
-        Dim tot_rons As Long = 0
+        Dim tot_rons As Decimal = 0
         Dim tot_euro As Decimal = 0
         If TVA_NEG <> 0 Then
             tva &= " TVA negativa=" & Math.Abs(TVA_NEG)
@@ -547,7 +549,7 @@ Public Class opfvls
             For Each kvp In plati
                 Dim suma As Decimal = kvp.Value.val
                 total += kvp.Value.val
-                c += 1
+                If kvp.Value.val <> 0 Or Not fnn Then c += 1
             Next
             Dim an As String = dataazi.ToString("yyyy")
             Dim luna As String = dataazi.ToString("MM")
@@ -571,7 +573,7 @@ Public Class opfvls
             oXmlWriter.WriteElementString("universalCode", xfa)
             ' This control value is the fiscal code plus the total. For example, CUI 1234567 with
             ' a total of 250.50 gives 1234817.50.
-            oXmlWriter.WriteElementString("totalPlata_A", (Long.Parse(myCf._id) + total).ToString)
+            oXmlWriter.WriteElementString("totalPlata_A", (Long.Parse(myCf._id) + total).ToString(nfi))
             oXmlWriter.WriteElementString("d_rec", 0)
             oXmlWriter.WriteElementString("an_r", an)
             oXmlWriter.WriteElementString("luna_r", luna)
@@ -638,11 +640,14 @@ Public Class opfvls
             Dim ch As XmlNode = cnxml.SelectSingleNode("/form1")
 
 
+            Dim fJson As PdfReader = Nothing
+            Dim fsOut As IO.FileStream = Nothing
             Try
-                Dim fJson As New PdfReader(cale_om)
+                fJson = New PdfReader(cale_om)
+                fsOut = New IO.FileStream(Fn, IO.FileMode.Create)
                 ' The stamper works in append mode, so the template's original bytes are kept and
                 ' the filled data is added after them.
-                Dim stamper As New PdfStamper(fJson, New IO.FileStream(Fn, IO.FileMode.Create), ChrW(0), True)
+                Dim stamper As New PdfStamper(fJson, fsOut, ChrW(0), True)
 
 
                 stamper.AcroFields.Xfa.FillXfaForm(ch)
@@ -651,6 +656,8 @@ Public Class opfvls
             Catch ex As Exception
                 ' If the stamp fails, fls gets no file and nropfv keeps its old value, because the
                 ' method leaves before the final assignment.
+                If fsOut IsNot Nothing Then fsOut.Dispose()
+                If fJson IsNot Nothing Then fJson.Close()
                 Exit Sub
             End Try
             fls.Add(Fn)
@@ -780,7 +787,7 @@ Public Class opfvls
                     op_addlabel(cb, True, 258, dp + 792, "PLATITI", 8)
                     op_addval(cb, 300, dp + 789, 192, 15, sum, 12)
                     op_addlabel(cb, True, 506, dp + 792, mon & " , adicã", 8)
-                    op_addval(cb, 24, dp + 771, 528, 15, num2txt(sum, kvp.Value.mon), 10)
+                    op_addval(cb, 24, dp + 771, 528, 15, num2txt(val, kvp.Value.mon), 10)
                     op_addlabel(cb, True, 24, dp + 750, "PLATITOR", 8)
                     op_addval(cb, 84, dp + 747, 234, 15, pfi, 8)
                     op_addlabel(cb, True, 24, dp + 731, "Cod de identificare fiscalã", 8)
@@ -1152,6 +1159,10 @@ Public Class opfvls
                             ' the one on the obligation loop have to stay identical.
                             If prc.mySet.lsngtva OrElse Not l.buget.StartsWith("TVA") Then rnd += 1
                         Next
+                        If rnd = 0 Then
+                            c -= 1
+                            Continue For
+                        End If
                         If oD.recip_data <> Nothing Then dta = oD.recip_data.toRomanianTime.ToString("dd.MM.yyyy", Globalization.CultureInfo.CreateSpecificCulture("ro-RO"))
                         lin.Clear()
                         lin.AddRange({c, oD.luna, tip, oD.recip_id, dta})
@@ -1477,7 +1488,7 @@ Public Class opfvls
                             Case "PIRBROBU"
                                 ' The amount is quoted because the separator for this bank is a
                                 ' comma and sum contains one.
-                                lon.AddRange({ba.iban, iban, Chr(34) & sum & Chr(34), kvp.Value.xpl, beneficiar,
+                                lon.AddRange({ba.iban, iban, Chr(34) & sum & Chr(34), Chr(34) & kvp.Value.xpl & Chr(34), beneficiar,
                                               "TREZROBU", "RON", "", "", nrdoc, "", 0, cif, ""})
                                 'cod TVA cel mai potrivitin general cazul nostru, facturi intracomunitare = 1
                             Case "RZBRROBU"     'Raiffeisen
@@ -1488,7 +1499,7 @@ Public Class opfvls
                                                   nrdoc.ToString("0000000000")})
                             Case "BRMAROBU"
                                 lon.AddRange({nrdoc.ToString("0000000000"), ba.iban, sum, nrdoc, dataazi.ToString("dd.MM.yyyy"),
-                                              kvp.Value.xpl, beneficiar, iban, "TREZROBU", "", cif, "", cif, "T"})
+                                              Chr(34) & kvp.Value.xpl & Chr(34), beneficiar, iban, "TREZROBU", "", cif, "", cif, "T"})
                         End Select
                         nrdoc += 1
                         Dim tlin As String = ""
@@ -1659,10 +1670,12 @@ Public Class opfvls
                 sz = Integer.Parse(iu.Substring(1, 1))
                 su = Integer.Parse(iu.Substring(2, 1))
                 sl = ""
-                ' A group equal to "001" above the units takes a single fixed word ("unamie",
+                ' A group equal to "001" takes a single fixed word ("unu", "unamie",
                 ' "unmilion", "unmiliard") instead of "un" plus the plural.
                 If iu = "001" Then
                     Select Case c
+                        Case 1
+                            sl = "unu"
                         Case 2
                             sl = "unamie"
                         Case 3
