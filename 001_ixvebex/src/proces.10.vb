@@ -71,10 +71,10 @@ Partial Public Class proces
         If fn.ToLower.EndsWith("xml") Then ft = "xml"
 
         If ft = "pdf" Then
-            pdfr = New PdfReader(fn)
-            Dim s = pdfr.AcroFields.GetField("universalCode")
-            If Not IsNothing(s) AndAlso s.Contains("J") Then myDe.soft = "J"
             Try
+                pdfr = New PdfReader(fn)
+                Dim s = pdfr.AcroFields.GetField("universalCode")
+                If Not IsNothing(s) AndAlso s.Contains("J") Then myDe.soft = "J"
                 Dim st As String = extract_xml(pdfr)
                 ' A leading "!" marks an error message from extract_xml instead of XML.
                 If st.StartsWith("!") Then
@@ -86,6 +86,7 @@ Partial Public Class proces
             Catch ex As Exception
                 myDe.stare_text = "XML: " & ex.Message
             End Try
+            If Not IsNothing(pdfr) Then pdfr.Close()
         Else
             Try
                 Dim myPKCS7 As Byte() = IO.File.ReadAllBytes(fn), st As String
@@ -109,6 +110,7 @@ Partial Public Class proces
                     ' Outputs from an earlier run are removed first so the polling below only sees
                     ' files from this run.
                     If File.Exists(dest & "e.txt") Then File.Delete(dest & "e.txt")
+                    If File.Exists(dest & "r.txt") Then File.Delete(dest & "r.txt")
                     If File.Exists(fn_semnat) Then File.Delete(fn_semnat)
                     If File.Exists(dest & nume & "-semnat.pdf") Then File.Delete(dest & nume & "-semnat.pdf")
                     Dim dt1 As DateTime = DateTime.Now
@@ -118,7 +120,7 @@ Partial Public Class proces
                     ' quoted for spaces.
                     pi.Arguments = "-jar """ & (AppData & "dist\DUKIntegrator.jar").Replace("\", "/") & """ -p " & myDe.tip & " """ & fn & """ """ & dest & "r.txt"" 0 0 """ & fn_semnat & """"
                     pi.WindowStyle = ProcessWindowStyle.Hidden
-                    Process.Start(pi)
+                    Dim pj As Process = Process.Start(pi)
                     Dim t_end As DateTime = DateTime.Now.AddMinutes(1)
                     If myDe.tip = "D406" Then t_end = DateTime.Now.AddMinutes(30)
                     ' Java is started without waiting; completion is detected only by polling for
@@ -157,6 +159,11 @@ Partial Public Class proces
                             If stare = "" Then Thread.Sleep(100)
                         Loop Until stare <> "" Or DateTime.Now > t_end
                     End If
+                    Try
+                        If Not IsNothing(pj) AndAlso Not pj.HasExited Then pj.Kill()
+                    Catch ex As Exception
+                    End Try
+                    If Not IsNothing(pj) Then pj.Dispose()
                     If File.Exists(dest & "r.txt") Then File.Delete(dest & "r.txt")
                     ' Empty here means neither output appeared before the deadlines.
                     If stare = "" Then stare = "fără rezultat de la DUKIntegrator"
@@ -168,6 +175,7 @@ Partial Public Class proces
                             ' signer.
                             If myCurrentCert <> "" Then mytk = myTokens(myCerts(myCurrentCert).sn)
                             Dim fs As New FileStream(dest & nume & "-semnat.pdf", FileMode.Create)
+                            Try
                             Dim stamper As PdfStamper = PdfStamper.CreateSignature(pdfr, fs, ControlChars.NullChar)
                             Dim sap As PdfSignatureAppearance = stamper.SignatureAppearance
                             sap.SetVisibleSignature(New Rectangle(500, 775, 600, 675), 1, "Signature1")
@@ -180,6 +188,10 @@ Partial Public Class proces
                             ' The stamper must close before its stream. The unsigned validated
                             ' file is then removed and the signed copy becomes the result.
                             stamper.Close() : fs.Close() : pdfr.Close()
+                            Catch ex As Exception
+                                fs.Close() : pdfr.Close()
+                                Throw
+                            End Try
                             File.Delete(fn_semnat)
                             fn_semnat = dest & nume & "-semnat.pdf"
                         Else
@@ -209,7 +221,7 @@ Partial Public Class proces
     End Sub
 
     Private Sub dukintegrator_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        MessageBox.Show(e.Result, "DUKIntegrator", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+        MessageBox.Show(If(e.Error Is Nothing, e.Result, e.Error.Message), "DUKIntegrator", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Form1.Button_Dukintegrator.Enabled = True
     End Sub
 
@@ -334,7 +346,7 @@ Partial Public Class proces
     End Sub
 
     Private Sub verificaretva_ready(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Dim res As String = e.Result
+        Dim res As String = If(e.Error Is Nothing, e.Result, e.Error.Message)
         ' An empty result means there is nothing to report.
         If res <> "" Then probleme(res)
         Form1.Button_VerificareD394.Enabled = True
