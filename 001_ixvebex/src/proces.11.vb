@@ -19,7 +19,7 @@ Partial Public Class proces
 
         ' Old entries are trimmed from the front. This relies on the list being in time order,
         ' which holds because entries are only appended, with DateTime.Now.
-        If locIdxLastExpired >= 0 Then qrs(myCurrentCert).RemoveRange(0, locIdxLastExpired)
+        If locIdxLastExpired >= 0 Then qrs(myCurrentCert).RemoveRange(0, locIdxLastExpired + 1)
         ' A denied call is not recorded. With limoauth 3 and three uses in the last minute, True
         ' is returned until one of them is over a minute old. With limoauth 0 every call is
         ' denied.
