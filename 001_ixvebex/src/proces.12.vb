@@ -109,7 +109,7 @@ Partial Public Class proces
                                 Dim allf As String
                                 ' Forward-only reader. Only entries whose name ends in a .p7*
                                 ' extension are written out; all other entries are skipped.
-                                Using reader = SharpCompress.Readers.ReaderFactory.Open(IO.File.OpenRead(f))
+                                Using arcfs = IO.File.OpenRead(f), reader = SharpCompress.Readers.ReaderFactory.Open(arcfs)
                                     While reader.MoveToNextEntry()
                                         If Not reader.Entry.IsDirectory Then
                                             allf = reader.Entry.Key
@@ -126,11 +126,11 @@ Partial Public Class proces
                                                 If noutfile.StartsWith(noutbaza, StringComparison.OrdinalIgnoreCase) Then
                                                     Dim noutcale = IO.Path.GetDirectoryName(noutfile)
                                                     If Not IO.Directory.Exists(noutcale) Then IO.Directory.CreateDirectory(noutcale)
-                                                    Dim st As IO.Stream = reader.OpenEntryStream()
-                                                    Dim outfile = IO.File.Create(noutfile)
-                                                    st.CopyTo(outfile)
-                                                    outfile.Close()
-                                                    st.Close()
+                                                    Using st As IO.Stream = reader.OpenEntryStream(), outfile = IO.File.Create(noutfile)
+                                                        st.CopyTo(outfile)
+                                                        outfile.Close()
+                                                        st.Close()
+                                                    End Using
                                                 End If
                                             End If
                                         End If
@@ -169,6 +169,7 @@ Partial Public Class proces
                                 ' The companion file has the same path with the last 3 characters
                                 ' swapped: "x.pdf" becomes "x.spv". It is read only for PDFs.
                                 Dim spv = f.Substring(0, f.Length - 3) & "spv"
+                                Dim ffadd0 = ffadd
                                 If extension = ".pdf" AndAlso IO.File.Exists(spv) Then
                                     Try
                                         Dim x = IO.File.ReadAllText(spv)
@@ -259,9 +260,9 @@ Partial Public Class proces
                                             ffadd += 1
                                     End Select
                                 End If
-                                ' Runs for every PDF or XML, whether or not a record was inserted.
+                                ' Runs for a PDF or XML only when a record was inserted.
                                 ' The .spv read with a PDF is left in place.
-                                If mov Then
+                                If mov AndAlso ffadd > ffadd0 Then
                                     Try
                                         IO.File.Delete(f)
                                     Catch ex As Exception
