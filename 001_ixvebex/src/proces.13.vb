@@ -51,7 +51,7 @@ Partial Public Class proces
                                 bucket.DownloadToStream(it.file_PDF, fs)
                                 fs.Close()
                             End Using
-                            Dim p As New Process
+                            Using p As New Process
                             p.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
                             p.StartInfo.FileName = myAdobePath
                             ' Reader gets /n /t with the quoted file path and, when set, the
@@ -85,11 +85,17 @@ Partial Public Class proces
                             If Not p.HasExited Then
                                 p.Kill()
                             End If
+                            End Using
                             ' Reaching this point counts as success, even when the process was
                             ' killed above.
                             it.stare_text = ""
                         Catch ex As Exception
                             it.stare_text = ex.Message
+                        Finally
+                            Try
+                                IO.File.Delete(path)
+                            Catch ex As Exception
+                            End Try
                         End Try
                     Else
                         it.stare_text = "Adobe neinstalat"
@@ -237,6 +243,10 @@ Partial Public Class proces
                             End If
                         Catch ex As Exception
                             myTokens(cui).oa_err = ex.Message
+                        Finally
+                            If Not IsNothing(resp) Then
+                                resp.Close()
+                            End If
                         End Try
                     End If
                     ' Any error clears the access token. A Forbidden reply with access_denied
@@ -280,6 +290,10 @@ Partial Public Class proces
     Private Sub bgt_findnew()
         Dim ss As String() = mySet.sfolder.Split({","}, StringSplitOptions.RemoveEmptyEntries)
         Dim i As Integer = 0
+        Dim n As Integer = 0
+        For Each s In ss
+            If (Not s.StartsWith("ftp://")) AndAlso Directory.Exists(s) Then n += 1
+        Next
         For Each s In ss
             If (Not s.StartsWith("ftp://")) AndAlso Directory.Exists(s) Then
                 If i = 0 Then
@@ -327,7 +341,7 @@ Partial Public Class proces
                         End If
                     Next
                     If fld.Count > 0 Then
-                        err = upload_files(fld, True, "de")
+                        err = (err & " " & upload_files(fld, True, "de")).Trim
                     End If
                 End If
                 err = err.Trim
@@ -341,9 +355,8 @@ Partial Public Class proces
                     End If
                 End If
                 i += 1
-                ' i counts only processed folders, while ss.Length counts every entry. With 2
-                ' local folders among 4 entries, progress ends at 50.
-                bgt.ReportProgress(CInt(i / ss.Length * 100), New Object() {0, "Găsește fișiere noi"})
+                ' i counts only processed folders, and n counts the local folders found at start.
+                bgt.ReportProgress(CInt(i / n * 100), New Object() {0, "Găsește fișiere noi"})
                 If bgt.CancellationPending Then Exit For
             End If
         Next
@@ -351,6 +364,7 @@ Partial Public Class proces
     Private Sub bgt_ftpfindnew()
         Dim ss As String() = mySet.sfolder.Split({","}, StringSplitOptions.RemoveEmptyEntries)
         Dim i As Integer = 0
+        Dim n As Integer = ss.Count(Function(x) x.StartsWith("ftp://"))
         For Each sx In ss
             Dim s As String = sx
             If s.StartsWith("ftp://") Then
@@ -416,7 +430,7 @@ Partial Public Class proces
                     err &= " " & ex.Message
                 End Try
                 If fld.Count > 0 Then
-                    err = upload_files(fld, True, "de")
+                    err = (err & " " & upload_files(fld, True, "de")).Trim
                 End If
                 If err <> "" Then
                     err = "Eroare preluare " & err
@@ -427,7 +441,7 @@ Partial Public Class proces
                     End If
                 End If
                 i += 1
-                bgt.ReportProgress(CInt(i / ss.Length * 100), New Object() {0, "Găsește fișiere noi prin FTP"})
+                bgt.ReportProgress(CInt(i / n * 100), New Object() {0, "Găsește fișiere noi prin FTP"})
                 If bgt.CancellationPending Then Exit For
             End If
         Next
