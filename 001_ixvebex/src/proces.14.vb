@@ -85,7 +85,7 @@ Partial Public Class proces
                                 ' 30 days. The regex limits it to 00–99.
                                 de_filter.Add(Builders(Of oDe).Filter.Gte(Of DateTime)("recip_data", Date.Today.AddDays(-Integer.Parse(zile)).ToUniversalTime))
                             End If
-                            If tip <> "" Then
+                            If tip <> "" AndAlso tip <> "ULTIM" Then
                                 Dim recip_id As Long = 0
                                 ' A positive number selects one recip_id. Anything else, including
                                 ' "0", is matched against the type code.
@@ -96,7 +96,7 @@ Partial Public Class proces
                                     de_filter.Add(Builders(Of oDe).Filter.Eq(Of String)("tip", tip))
                                 End If
                             End If
-                            mydes = de_col.Find(Builders(Of oDe).Filter.And(de_filter)).Sort(Builders(Of oDe).Sort.Descending("_id")).ToList
+                            If tip <> "ULTIM" Then mydes = de_col.Find(Builders(Of oDe).Filter.And(de_filter)).Sort(Builders(Of oDe).Sort.Descending("_id")).ToList
                             For Each myde As oDe In mydes
                                 ' all_de_id holds type codes, not ids. Because results are sorted
                                 ' newest _id first, only the newest declaration of each type is
@@ -192,11 +192,12 @@ Partial Public Class proces
                             ElseIf an <> "" AndAlso luna <> "" Then
                                 ' Builds a calendar-month window, from the first of the month up
                                 ' to the first of the next month.
-                                fa_filt.AddRange({Builders(Of oFa).Filter.Gte(Of DateTime)("recip_data", DateTime.ParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture)), Builders(Of oFa).Filter.Lt(Of DateTime)("recip_data", DateTime.ParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture).AddMonths(1))})
+                                Dim mydt As DateTime
+                                If DateTime.TryParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, mydt) Then fa_filt.AddRange({Builders(Of oFa).Filter.Gte(Of DateTime)("recip_data", mydt), Builders(Of oFa).Filter.Lt(Of DateTime)("recip_data", mydt.AddMonths(1))})
                             ElseIf zile <> "" Then
                                 fa_filt.Add(Builders(Of oFa).Filter.Gte(Of DateTime)("recip_data", Date.Today.AddDays(-Integer.Parse(zile)).ToUniversalTime))
                             End If
-                            If tip <> "" Then
+                            If tip <> "" AndAlso tip <> "ULTIM" Then
                                 ' P and T are type codes. A positive number matches either
                                 ' recip_id or fact_id. Any other text matches fact_id only.
                                 If tip = "P" OrElse tip = "T" Then
@@ -211,7 +212,7 @@ Partial Public Class proces
                                     End If
                                 End If
                             End If
-                            myfa = fa_col.Find(Builders(Of oFa).Filter.And(fa_filt)).Sort(Builders(Of oFa).Sort.Descending("_id")).ToList
+                            If tip <> "ULTIM" Then myfa = fa_col.Find(Builders(Of oFa).Filter.And(fa_filt)).Sort(Builders(Of oFa).Sort.Descending("_id")).ToList
                             ' Unlike declarations, every matching invoice is listed, with no
                             ' grouping by type.
                             For Each myfatura As oFa In myfa
@@ -287,16 +288,17 @@ Partial Public Class proces
                                     tr_filt.Add(Builders(Of oTr).Filter.Lt(Of DateTime)("recip_data", (mydt.AddDays(1)).ToUniversalTime))
                                 End If
                             ElseIf an <> "" AndAlso luna <> "" Then
-                                tr_filt.AddRange({Builders(Of oTr).Filter.Gte(Of DateTime)("recip_data", DateTime.ParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture)), Builders(Of oTr).Filter.Lt(Of DateTime)("recip_data", DateTime.ParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture).AddMonths(1))})
+                                Dim mydt As DateTime
+                                If DateTime.TryParseExact(an & "." & luna & ".01", "yyyy.MM.dd", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, mydt) Then tr_filt.AddRange({Builders(Of oTr).Filter.Gte(Of DateTime)("recip_data", mydt), Builders(Of oTr).Filter.Lt(Of DateTime)("recip_data", mydt.AddMonths(1))})
                             End If
                             ' A reference takes priority over the day count. With a reference
                             ' given, the day field adds no filter.
-                            If tip <> "" Then
+                            If tip <> "" AndAlso tip <> "ULTIM" Then
                                 tr_filt.Add(Builders(Of oTr).Filter.Or(Builders(Of oTr).Filter.Eq(Of String)("recip_uit", tip), Builders(Of oTr).Filter.Eq(Of String)("tr_ref", tip)))
                             ElseIf zile <> "" Then
                                 tr_filt.Add(Builders(Of oTr).Filter.Gte(Of DateTime)("recip_data", Date.Today.AddDays(-Integer.Parse(zile)).ToUniversalTime))
                             End If
-                            mytr = tr_col.Find(Builders(Of oTr).Filter.And(tr_filt)).Sort(Builders(Of oTr).Sort.Descending("_id")).ToList
+                            If tip <> "ULTIM" Then mytr = tr_col.Find(Builders(Of oTr).Filter.And(tr_filt)).Sort(Builders(Of oTr).Sort.Descending("_id")).ToList
                             For Each mytransport As oTr In mytr
 
                                 Dim sluna As String = "0001;01;01"
@@ -360,8 +362,8 @@ Partial Public Class proces
                                 If Not inIoFolder(splits(1)) OrElse Not inIoFolder(outfilename) Then Throw New IOException("File is outside the I/O folder")
                                 myxml.Load(mySet.iofolder & "\" & splits(1))
                                 Dim ex As exml = New exml(myxml, db)
-                                If splits(0) = "F" Then ex.buildFacturaPDF(mySet.iofolder & "\" & outfilename)
-                                If splits(0) = "T" Then ex.buildTransportPDF(mySet.iofolder & "\" & outfilename)
+                                If splits(0).ToUpperInvariant() = "F" Then ex.buildFacturaPDF(mySet.iofolder & "\" & outfilename)
+                                If splits(0).ToUpperInvariant() = "T" Then ex.buildTransportPDF(mySet.iofolder & "\" & outfilename)
                                 mask += "Y;" & outfilename & Environment.NewLine
                             Catch exc As Exception
                                 mask += "N;" & Regex.Replace(exc.Message, "[;\r\n]", "") & Environment.NewLine
