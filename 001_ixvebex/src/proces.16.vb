@@ -112,7 +112,7 @@ Partial Public Class proces
 
                         ' The process is not awaited. Its end is detected only by r.txt appearing,
                         ' within 10 seconds, or within 1 minute for D394.
-                        Process.Start(pInfo)
+                        Dim pr As Process = Process.Start(pInfo)
                         Dim rt As Date = Date.Now.AddSeconds(10)
                         If oD.tip = "D394" Then rt = Date.Now.AddMinutes(1)
                         While Not File.Exists(dir & "r.txt") AndAlso Date.Now < rt
@@ -133,6 +133,11 @@ Partial Public Class proces
                             ' These two validator messages are accepted as passing.
                             If eroare.Contains("continut nepermis (spatii)") Or eroare.Contains("urmeaza sa fie prelucrat") Then eroare = "ok"
                         End If
+                        Try
+                            If Not IsNothing(pr) AndAlso Not pr.HasExited Then pr.Kill()
+                        Catch ex As Exception
+                        End Try
+                        If Not IsNothing(pr) Then pr.Dispose()
                         ' Order matters here. The accepted messages were first turned into "ok" so
                         ' they survive this test, and only then is "ok" cleared to mean passed.
                         ' Empty text at this point means the validator never answered in time,
