@@ -204,6 +204,7 @@ Partial Public Class proces
                         ' GetRequestStream.
                         r.ContentLength = byteBoundary.Length
                         Dim upStream As Stream = r.GetRequestStream()
+                        Try
 
                         Dim bufferLength As Integer = 4096
                         Dim i As Integer = 0
@@ -224,6 +225,10 @@ Partial Public Class proces
                             End Try
                             i += bufferLength
                         End While
+                        Catch
+                            r.Abort()
+                            Throw
+                        End Try
 
                         upStream.Close()
 
@@ -257,6 +262,7 @@ Partial Public Class proces
                     Catch ex As Exception
                         ' Any failure in download, upload or index parsing is retried within the
                         ' 30-minute window.
+                        If TypeOf ex Is WebException AndAlso DirectCast(ex, WebException).Response IsNot Nothing Then DirectCast(ex, WebException).Response.Close()
                         bg_transmite_err(de, "Upload fișier a eșuat: " & ex.Message, True)
                     End Try
                 Else
