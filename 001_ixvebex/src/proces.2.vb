@@ -19,11 +19,13 @@ Partial Public Class proces
         If req.go Then
             Try
                 Dim myarray As Byte() = req.bytearray
-                Dim fs As New IO.FileStream(setupfile, IO.FileMode.Create, IO.FileAccess.Write)
-                Dim bw As New IO.BinaryWriter(fs)
-                bw.Write(myarray)
-                bw.Close()
-                fs.Close()
+                Using fs As New IO.FileStream(setupfile, IO.FileMode.Create, IO.FileAccess.Write)
+                    Using bw As New IO.BinaryWriter(fs)
+                        bw.Write(myarray)
+                        bw.Close()
+                    End Using
+                    fs.Close()
+                End Using
             Catch ex As Exception
                 msg = ex.Message
             End Try
