@@ -292,9 +292,7 @@ Partial Public Class proces
                                 doc.stare_text = "Obținerea stării a eșuat: " & ce
                             End If
                         End If
-                        tts.Add("fu", doc.time_init)
                     Catch ex As Exception
-                        tts.Add("fu", False)
                         doc.stare_tip = 14
                         doc.stare_text = "Obținerea stării a eșuat: Răspunsul nu este în format XML: " & ex.Message & " " & wb.raspuns
                         doc.time_start = Nothing
