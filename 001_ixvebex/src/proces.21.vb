@@ -52,12 +52,13 @@ Partial Public Class proces
                             Try
                                 Using memzip As New IO.MemoryStream(req.bytearray)
                                     Dim fBucket = New MongoDB.Driver.GridFS.GridFSBucket(db)
-                                    ' The old archive is deleted first, so only one stays linked
-                                    ' to the record.
-                                    If rFa.file_ZIP <> Object0 Then
-                                        fBucket.Delete(rFa.file_ZIP)
-                                    End If
+                                    ' The old archive is deleted once the new one is stored, so
+                                    ' only one stays linked to the record.
+                                    Dim oldZip = rFa.file_ZIP
                                     rFa.file_ZIP = fBucket.UploadFromStream(rFa._id.ToString & "_rasp.zip", memzip)
+                                    If oldZip <> Object0 Then
+                                        fBucket.Delete(oldZip)
+                                    End If
                                     rFa.nou = True
                                     memzip.Close()
                                 End Using
