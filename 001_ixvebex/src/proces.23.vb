@@ -34,6 +34,8 @@ Partial Public Class proces
                         ' Each declaration version has its own schema file, e.g. ver 2 uses
                         ' schema2.xsd.
                         Dim xsd As String = AppData & "dist\etransport\schema" & p.ver & ".xsd"
+                        ' The handler appends, so the text must be cleared before each file.
+                        xsdmsg = ""
                         If File.Exists(xsd) Then
                             settings.Schemas.Add(Nothing, xsd)
                             settings.ValidationType = ValidationType.Schema
@@ -46,8 +48,6 @@ Partial Public Class proces
                             ' instead of stopping the load. Only well-formedness errors throw and
                             ' reach the Catch.
                             AddHandler settings.ValidationEventHandler, AddressOf ValidationEventHandler
-                            ' The handler appends, so the text must be cleared before each file.
-                            xsdmsg = ""
                             Try
                                 Dim reader As XmlReader = XmlReader.Create(str, settings)
                                 doc2.Load(reader)
