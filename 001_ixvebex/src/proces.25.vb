@@ -105,7 +105,7 @@ Partial Public Class proces
                                     ' On success solicitare is overwritten with the numeric
                                     ' registration id, so the original form data is gone and is
                                     ' never sent twice.
-                                    i.solicitare = onlynum(valueintre(s, "id=", "<"))
+                                    i.solicitare = onlynum(valueintre(s, "inregistrata cu id=", "<"))
                                     i.solicitat = Date.Now
                                     i.stare_tip = 21
                                     i.stare_text = "Solicitare efectuată"
