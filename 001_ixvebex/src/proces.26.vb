@@ -195,9 +195,9 @@ Partial Public Class proces
                             End If
                         End If
                         spc.ReplaceOne(Builders(Of oSp).Filter.Eq(Function(x) x._id, sp._id), sp)
-                        ' cti/ctmax is a fraction, so CInt reports only 0 or 1; 30 of 100 messages
-                        ' gives 0.
-                        bgt.ReportProgress(CInt(cti / ctmax), New Object() {0, "Descarcă mesaje SPV"})
+                        ' Progress is cti as a percentage of ctmax; 30 of 100 messages
+                        ' gives 30.
+                        bgt.ReportProgress(CInt(cti * 100 / ctmax), New Object() {0, "Descarcă mesaje SPV"})
                     End If
                     cti += 1
                 End If
@@ -265,6 +265,7 @@ Partial Public Class proces
                                     Dim ncf As oCf = Me.DeepClone(lastCf)
                                     ncf._id = cui
                                     cfo2ins.Add(ncf)
+                                    cfs.Add(cui, ncf)
                                 End If
                             Next
                             wa.url = "https://app.anaf.ro/exit"
@@ -368,15 +369,15 @@ Partial Public Class proces
                             la = ls
                         End If
 
-                        ' per -1 is a one-off dated abo.data; per is set to 0 so it is not created
-                        ' again.
+                        ' per -1 is a one-off dated abo.data; per is set to 0 once it is due, so
+                        ' it is not created again.
                         If abo.per <> 0 Then 'Facem toate activitatile indiferent de perioada sau tva
                             If la < ll Then
 
                                 Dim dta As Date = New Date(2011, 1, 1)
                                 If abo.per = -1 Then
                                     dta = abo.data
-                                    abo.per = 0
+                                    If dta < Date.Today.AddDays(1) Then abo.per = 0
                                 Else
                                     ' Mod binds tighter than the minus, so luna is minus (month
                                     ' Mod per), or minus per when that is 0. With per 3, la in
