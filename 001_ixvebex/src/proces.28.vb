@@ -162,7 +162,7 @@ Partial Public Class proces
                                 ' FileMode.Open throws on a missing file, which ends this
                                 ' method.
                                 Using stream As FileStream = New FileStream(s, FileMode.Open, FileAccess.Read) 'using dispose
-                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati." & System.IO.Path.GetExtension(s), stream)
+                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati" & System.IO.Path.GetExtension(s), stream)
                                     stream.Close()
                                     myet.attas.Add(New oAtt() With {._id = fid, .file = System.IO.Path.GetFileName(s)})
                                 End Using
@@ -184,7 +184,7 @@ Partial Public Class proces
             p1 = "SMS plăți"
             bgt.ReportProgress(0, {0, p1})
             For Each dosub As oCf In lstcf
-                If dSub.ContainsKey(p1) AndAlso expeuseradmin <> "" AndAlso dosub.stp AndAlso dosub.tel <> "" AndAlso dosub.trez <> "" AndAlso dosub.stp_luna <> str_luna Then
+                If dSub.ContainsKey(p1) AndAlso expeuseradmin <> "" AndAlso dosub.stp AndAlso dosub.tel <> "" AndAlso dosub.trez <> "" AndAlso Not dosub.stp_luna.StartsWith(str_luna) Then
                     Dim myds As New obligsVector(db, dosub, Nothing)
                     If myds.vectorcomplet Then
                         Dim myvals As New opfvls(Me, dosub)
@@ -420,7 +420,7 @@ Partial Public Class proces
 
                             For Each s In myvals.fls
                                 Using stream As FileStream = New FileStream(s, FileMode.Open, FileAccess.Read) 'using dispose
-                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati." & System.IO.Path.GetExtension(s), stream)
+                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati" & System.IO.Path.GetExtension(s), stream)
                                     stream.Close()
                                     myet.attas.Add(New oAtt() With {._id = fid, .file = System.IO.Path.GetFileName(s)})
                                 End Using
@@ -459,7 +459,7 @@ Partial Public Class proces
 
                             For Each s In myvals.fls
                                 Using stream As FileStream = New FileStream(s, FileMode.Open, FileAccess.Read) 'using dispose
-                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati." & System.IO.Path.GetExtension(s), stream)
+                                    Dim fid = bucket.UploadFromStream(ObjectId.GenerateNewId.ToString & "_plati" & System.IO.Path.GetExtension(s), stream)
                                     stream.Close()
                                     myet.attas.Add(New oAtt() With {._id = fid, .file = System.IO.Path.GetFileName(s)})
                                 End Using
@@ -505,7 +505,7 @@ Partial Public Class proces
                                 Dim dk As String = dosub.cui & ":" & emaila
                                 If mySet.etcumul = 1 Then dk &= ":" & dosub._id.ToString
                                 If Not dets.ContainsKey(dk) Then
-                                    Dim myet = New oEt() With {._id = ObjectId.GenerateNewId, .dest = disufDict(dosub.cui).email, .firma = disufDict(dosub.cui).firma, .cui = dosub.cui, .usn = myUsername}
+                                    Dim myet = New oEt() With {._id = ObjectId.GenerateNewId, .dest = emaila, .firma = disufDict(dosub.cui).firma, .cui = dosub.cui, .usn = myUsername}
                                     dets.Add(dk, myet)
                                     dids.Add(dk, New List(Of ObjectId))
                                 End If
@@ -562,7 +562,7 @@ Partial Public Class proces
                             If mySet.etcumul = 1 Then dk &= ":" & dosub._id.ToString
                             Dim myfls As String
                             If Not dets.ContainsKey(dk) Then
-                                Dim myet = New oEt() With {._id = ObjectId.GenerateNewId, .dest = disufDict(dosub.cui).email, .firma = disufDict(dosub.cui).firma, .cui = dosub.cui, .usn = myUsername}
+                                Dim myet = New oEt() With {._id = ObjectId.GenerateNewId, .dest = emaila, .firma = disufDict(dosub.cui).firma, .cui = dosub.cui, .usn = myUsername}
                                 dets.Add(dk, myet)
                                 dids.Add(dk, New List(Of ObjectId))
                             End If
@@ -630,7 +630,7 @@ Partial Public Class proces
                             Dim sb1 As String = ""
                             Dim sb2 As String = ""
                             dbla.Add("ACTIVITATE", dosub.activitate)
-                            dbla.Add("SOLICITARE", dosub.raspuns)
+                            dbla.Add("SOLICITARE", dosub.solicitare)
                             ' SUM is cant times tarif with two decimals in the current
                             ' culture. For example, 3 × 150 gives 450.00 or 450,00, followed
                             ' by mon.
@@ -980,7 +980,7 @@ Partial Public Class proces
                                                             Dim gr As String = "Arhivă fără P7*"
                                                             Try
                                                                 Dim fold As String = dest & "\" & ObjectId.GenerateNewId.ToString
-                                                                Using reader As IReader = ReaderFactory.Open(File.OpenRead(cfis))
+                                                                Using reader As IReader = ReaderFactory.Open(File.OpenRead(cfis), New ReaderOptions With {.LeaveStreamOpen = False})
                                                                     Do While reader.MoveToNextEntry()
                                                                         If Not reader.Entry.IsDirectory Then
                                                                             Dim rfl As String = reader.Entry.Key
@@ -1223,6 +1223,8 @@ Partial Public Class proces
                                                                         ' A PDF import ends the folder. So at most one PDF
                                                                         ' per folder is imported, and files that would come
                                                                         ' after it are skipped.
+                                                                        myrep &= Environment.NewLine & att & " (" & ind & ") - " & firma & " - " & lfid
+                                                                        mar.Add(emrow)
                                                                         Exit For
                                                                     ElseIf Not IsNothing(fa) Then
                                                                         With fa
