@@ -57,6 +57,8 @@ Partial Public Class proces
                             If oatt.sign(0) > -1 Then
                                 If oatt.sign(0) > 0 Then
                                     rectanglesign = New iTextSharp.text.Rectangle(oatt.sign(1), oatt.sign(2), oatt.sign(3), oatt.sign(4))
+                                Else
+                                    rectanglesign = Nothing
                                 End If
 
                                 'sign
@@ -93,15 +95,16 @@ Partial Public Class proces
                                             CryptoStandard.CMS)
                                         End Using
                                         reader.Close()
-                                        'original file remove
-                                        gfs.Delete(oatt._id)
                                         ms1.Close()
                                         ' Read only after the stamper is disposed, because closing
                                         ' it writes the signature bytes. ToArray still works on a
                                         ' closed MemoryStream.
                                         Dim b() As Byte = wms.ToArray()
                                         Dim mss As New MemoryStream(b)
+                                        Dim oldid = oatt._id
                                         oatt._id = gfs.UploadFromStream(ObjectId.GenerateNewId.ToString & "_doc-signed.pdf", mss)
+                                        'original file remove
+                                        gfs.Delete(oldid)
                                     End Using
                                 Catch ex As Exception
                                     ' Signing continues with the remaining attachments. A later
@@ -181,6 +184,8 @@ Partial Public Class proces
                             ' Encoded once and reused for every destination.
                             Dim api_mesaj = System.Web.HttpUtility.UrlEncode(str_dia(mesaj))
                             For Each dst In dests
+                                Dim eerp As String = eer
+                                eer = ""
                                 Select Case mySet.users(oexpe).smsgw
                                     Case "bulkgate.com"
                                         wsms.url = "https://portal.bulkgate.com/api/1.0/simple/transactional?application_id=" & mySet.users(oexpe).smsuser & "&application_token=" & mySet.users(oexpe).smspass & "&number=4" & dst & "&text=" & api_mesaj
@@ -309,6 +314,7 @@ Partial Public Class proces
                                         End If
 
                                 End Select
+                                If eer = "" Then eer = eerp
                             Next
 
                         End If
@@ -348,7 +354,6 @@ Partial Public Class proces
                                     Dim msg As New MimeMessage
                                     'expeditor
                                     msg.From.Add(New MailboxAddress(mySet.users(oexpe).nume, mySet.users(oexpe).email))
-                                    oet.expe = mySet.users(oexpe).email
                                     'add-ons
                                     If mySet.users(oexpe).replyto <> "" Then
                                         Dim adrst As New InternetAddressList
@@ -405,22 +410,23 @@ Partial Public Class proces
                                         msg.Body = bodypart
                                         Dim uname As String = mySet.users(oexpe).email
                                         If mySet.users(oexpe).emailuser <> "" Then uname = mySet.users(oexpe).emailuser
-                                        Dim client As New MailKit.Net.Smtp.SmtpClient
-                                        ' Timeout in milliseconds, so one minute per SMTP
-                                        ' operation.
-                                        client.Timeout = 60000
-                                        ' Auto lets MailKit choose SSL or STARTTLS from the port
-                                        ' and the server's capabilities.
-                                        client.Connect(mySet.users(oexpe).smtp, CInt(mySet.users(oexpe).smtpport), MailKit.Security.SecureSocketOptions.Auto)
-                                        ' Without auth, the message is sent unauthenticated; uname
-                                        ' falls back to the sender address when no separate login
-                                        ' is set.
-                                        If mySet.users(oexpe).auth Then
-                                            client.Authenticate(uname, mySet.users(oexpe).emailpass)
-                                        End If
-                                        client.Send(msg)
-                                        client.Disconnect(True)
-                                        client.Dispose()
+                                        Using client As New MailKit.Net.Smtp.SmtpClient
+                                            ' Timeout in milliseconds, so one minute per SMTP
+                                            ' operation.
+                                            client.Timeout = 60000
+                                            ' Auto lets MailKit choose SSL or STARTTLS from the port
+                                            ' and the server's capabilities.
+                                            client.Connect(mySet.users(oexpe).smtp, CInt(mySet.users(oexpe).smtpport), MailKit.Security.SecureSocketOptions.Auto)
+                                            ' Without auth, the message is sent unauthenticated; uname
+                                            ' falls back to the sender address when no separate login
+                                            ' is set.
+                                            If mySet.users(oexpe).auth Then
+                                                client.Authenticate(uname, mySet.users(oexpe).emailpass)
+                                            End If
+                                            client.Send(msg)
+                                            oet.expe = mySet.users(oexpe).email
+                                            client.Disconnect(True)
+                                        End Using
                                     End If
                                 Catch ex As Exception
                                     eer = ex.Message
