@@ -369,9 +369,9 @@ Partial Public Class proces
                 Dim xll As XmlNodeList = xmlDok.SelectNodes("/ns:DataSet/ns:Body/ns:Cube/ns:Rate", ns)
                 For Each xln In xll
                     ' The value is parsed with the invariant culture because the file uses "." as
-                    ' the decimal mark. A quoted rate is multiplied by its multiplier, so 0.0310
-                    ' with multiplier 100 is stored as 3.10.
-                    Dim curs As Decimal = Decimal.Parse(xln.InnerText, Globalization.CultureInfo.InvariantCulture) *
+                    ' the decimal mark. A quoted rate is divided by its multiplier, so 3.10
+                    ' with multiplier 100 is stored as 0.0310.
+                    Dim curs As Decimal = Decimal.Parse(xln.InnerText, Globalization.CultureInfo.InvariantCulture) /
                         If(Not IsNothing(xln.Attributes("multiplier")), Integer.Parse(xln.Attributes("multiplier").Value), 1)
                     cursvalutar.Add(CStr(xln.Attributes("currency").Value), curs)
                 Next
