@@ -169,7 +169,10 @@ Partial Public Class proces
                     mySet.dumperr = ""
                     xsy2.ReplaceOne(Builders(Of oSy).Filter.Eq(Of Integer)("_id", 0), mySet)
                     If IO.Directory.Exists(mydir) = False Then IO.Directory.CreateDirectory(mydir)
-                    Process.Start(myprocess).WaitForExit()
+                    Using dumpproc As Process = Process.Start(myprocess)
+                        dumpproc.WaitForExit()
+                        If dumpproc.ExitCode <> 0 Then eroare = "(" & myUsername & ") mongodump: " & dumpproc.ExitCode.ToString & Environment.NewLine & myprocess.FileName
+                    End Using
                 Catch ex As Exception
                     eroare = "(" & myUsername & ") " & ex.Message & Environment.NewLine &
                         myprocess.FileName
