@@ -149,7 +149,7 @@ Partial Public Class proces
                             Loop
                             If pdfext AndAlso mzets.Count > 0 Then
                                 Dim bzi = db.GetCollection(Of oRz)("rz")
-                                bzi.UpdateMany(Builders(Of oRz).Filter.And(Builders(Of oRz).Filter.Eq("cui", myDe.cui), Builders(Of oRz).Filter.Eq("nui", caut), Builders(Of oRz).Filter.In(Of Integer)("zet", mzets)), Builders(Of oRz).Update.Set("recip_id", myDe.recip_id).Set("recip_data", myDe.recip_data))
+                                bzi.UpdateMany(Builders(Of oRz).Filter.And(Builders(Of oRz).Filter.Eq("cui", myDe.cui), Builders(Of oRz).Filter.Eq("nui", caut), Builders(Of oRz).Filter.In(Of Integer)("zet", mzets)), Builders(Of oRz).Update.Set("recip_id", mid).Set("recip_data", mdt))
                             End If
                             ' This second pattern has two spaces before the number and no line
                             ' anchor. It only widens the min/max range and adds nothing to mzets.
@@ -324,7 +324,7 @@ Partial Public Class proces
                                                     Dim oPRStream As PRStream = PdfReader.GetPdfObject(oEFSpec.GetAsIndirectObject(PdfName.UF))
                                                     If IsNothing(oPRStream) Then oPRStream = PdfReader.GetPdfObject(oEFSpec.GetAsIndirectObject(PdfName.F))
                                                     Dim oFileBytes As Byte() = PdfReader.GetStreamBytes(oPRStream)
-                                                    Dim nname As String = oFileSpec.GetAsString(PdfName.UF).ToString
+                                                    Dim nname As String = If(oFileSpec.GetAsString(PdfName.UF), oFileSpec.GetAsString(PdfName.F)).ToString
                                                     ' XML attachments go into the ZIP as .p7b only while
                                                     ' no ZIP is stored yet for this declaration.
                                                     If nname.ToUpper.EndsWith(".XML") AndAlso myDe.file_ZIP = Object0 Then zip.AddEntry(IO.Path.GetFileNameWithoutExtension(nname) & ".p7b", New MemoryStream(oFileBytes))
@@ -774,24 +774,27 @@ Partial Public Class proces
                     myDe.firma = "-"
                 ElseIf nrrec <> 2 AndAlso myDe.stare_tip <> 10 Then
                     If pdfext AndAlso Not IsNothing(myxfams) Then
-                        ' An existing GridFS file is deleted before its replacement is uploaded,
+                        ' An existing GridFS file is deleted once its replacement is uploaded,
                         ' so the old one is not left behind.
-                        If myDe.file_XFA <> Object0 Then myfs.Delete(myDe.file_XFA)
+                        Dim oldXfa = myDe.file_XFA
                         myDe.file_XFA = myfs.UploadFromStream(myDe._id.ToString & "_decl.date.xml", myxfams)
+                        If oldXfa <> Object0 Then myfs.Delete(oldXfa)
                         myxfams.Close()
                     End If
                     ' For A4200 the signed content is kept in the ZIP instead of file_XML.
                     If pdfext AndAlso Not IsNothing(mysignedms) AndAlso myDe.tip <> "A4200" Then
-                        If myDe.file_XML <> Object0 Then myfs.Delete(myDe.file_XML)
+                        Dim oldXml = myDe.file_XML
                         mysignedms.Position = 0
                         myDe.file_XML = myfs.UploadFromStream(myDe._id.ToString & "_decl.xml", mysignedms)
+                        If oldXml <> Object0 Then myfs.Delete(oldXml)
                         myDe.file_hash = gethash(mysignedms)
                         mysignedms.Close()
                     End If
                     If pdfext AndAlso Not IsNothing(myzipms) Then
-                        If myDe.file_ZIP <> Object0 Then myfs.Delete(myDe.file_ZIP)
+                        Dim oldZip = myDe.file_ZIP
                         myzipms.Position = 0
                         myDe.file_ZIP = myfs.UploadFromStream(myDe._id.ToString & "_decl.zip", myzipms)
+                        If oldZip <> Object0 Then myfs.Delete(oldZip)
                         myzipms.Close()
                     End If
                     ' The new content makes earlier payment and e-mail notifications stale.
