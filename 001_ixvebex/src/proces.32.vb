@@ -43,13 +43,12 @@ Partial Public Class proces
                         Dim pdf As New PdfReader(AttData)
                         Dim pagesnr As Integer = pdf.NumberOfPages
                         For pagenr = 1 To pagesnr
-                            ' Pages are joined with a newline. An extraction error is swallowed,
-                            ' so sir may be partial or empty; the sections below then find
-                            ' nothing, and the record still ends as state 20 with no lines.
+                            ' Pages are joined with a newline. An extraction error ends the
+                            ' analysis, and the record stays at state 10.
                             sir = sir & PdfTextExtractor.GetTextFromPage(pdf, pagenr, New SimpleTextExtractionStrategy()) & Environment.NewLine
                         Next
                     Catch ex As Exception
-
+                        Exit Sub
                     End Try
 
                     ' The sections are tried in this order, and the first whose label appears in
@@ -182,13 +181,14 @@ Partial Public Class proces
                             xPlata.oblig = "Regularizari CAS"
                             xPlata.val = Long.Parse(myMatch.Groups(3).Captures(0).Value.ToString)
                             ' Two sums give two lines. The first is named "Regularizari CASS", and
-                            ' the second, on the second account, is named "Regularizari CAS".
+                            ' the second, on the second account (the first when there is only
+                            ' one), is named "Regularizari CAS".
                             If myMatch.Groups(4).Captures.Count = 1 Then
                                 xPlata.oblig = xPlata.oblig & "S"
                                 mySp.plati.Add(xPlata)
                                 xPlata = New oPlata
                                 xPlata.cui = mySp.cui
-                                xPlata.buget = myMatch.Groups(2).Captures(0).Value
+                                xPlata.buget = If(myMatch.Groups(2).Success, myMatch.Groups(2).Value, myMatch.Groups(1).Value)
                                 xPlata.oblig = "Regularizari CAS"
                                 xPlata.val = Long.Parse(myMatch.Groups(4).Captures(0).Value.ToString)
                             Else
@@ -444,7 +444,7 @@ Partial Public Class proces
                 ' Characters matched by this class are removed, and the rest is re-encoded as
                 ' UTF-8 and loaded again. This step decodes the original bytes in ms, not the
                 ' output of the encoding step.
-                Dim cleanstring As String = Regex.Replace(codedtext, "[^\x09\x0A\x0D\x20-\xD7FF\xE000-\xFFFD\x10000-x10FFFF]", "")
+                Dim cleanstring As String = Regex.Replace(codedtext, "[^\x09\x0A\x0D\x20-\uD7FF\uD800-\uDFFF\uE000-\uFFFD]", "")
                 'copiaza arrayul de bytes in noul memorystream
                 copyContent = New MemoryStream(Text.Encoding.UTF8.GetBytes(cleanstring))
                 Try
@@ -455,31 +455,34 @@ Partial Public Class proces
                     Eroare = ex.Message
                 End Try
             End If
-            ' The stored GridFS file is replaced only after a repaired load succeeds. The old file
-            ' is deleted and the repaired copy is uploaded as <_id>_decl.xml, _fact.xml or
-            ' _tran.xml. Invoices of tip "E" keep their stored file.
+            ' The stored GridFS file is replaced only after a repaired load succeeds. The repaired
+            ' copy is uploaded as <_id>_decl.xml, _fact.xml or _tran.xml and the old file is then
+            ' deleted. Invoices of tip "E" keep their stored file.
             If Eroare = "" Then
                 Dim mybucket As New GridFSBucket(db)
                 ' Load has already read copyContent, so it must be rewound or the upload would be
                 ' empty.
                 copyContent.Position = 0
                 If Not IsNothing(myDe) Then 'se incarca un XML de Declaration
-                    mybucket.Delete(myDe.file_XML)
+                    Dim oldXml = myDe.file_XML
                     myDe.file_XML = mybucket.UploadFromStream(myDe._id.ToString & "_decl.xml", copyContent)
+                    mybucket.Delete(oldXml)
                     ' The hash is taken over ms, which holds the original bytes, not the repaired
                     ' copy that was just uploaded.
                     myDe.file_hash = gethash(ms)
                 End If
                 If Not IsNothing(myFa) Then 'se incarca un XML de Factura
                     If (myFa.tip) <> "E" Then
-                        mybucket.Delete(myFa.file_XML)
+                        Dim oldXml = myFa.file_XML
                         myFa.file_XML = mybucket.UploadFromStream(myFa._id.ToString & "_fact.xml", copyContent)
+                        mybucket.Delete(oldXml)
                         myFa.file_hash = gethash(ms)
                     End If
                 End If
                 If Not IsNothing(myTr) Then 'se incarca un XML de Tran
-                    mybucket.Delete(myTr.file_XML)
+                    Dim oldXml = myTr.file_XML
                     myTr.file_XML = mybucket.UploadFromStream(myTr._id.ToString & "_tran.xml", copyContent)
+                    mybucket.Delete(oldXml)
                     myTr.file_hash = gethash(ms)
                 End If
             End If
@@ -533,11 +536,14 @@ Partial Public Class proces
                     ' step starts again from the original file f.
                     Using fs1 As New FileStream(fNewContent, FileMode.Create, FileAccess.Write)
                         Dim buffer(4095) As Byte
+                        Dim utf8Decoder As Text.Decoder = Text.Encoding.UTF8.GetDecoder()
                         While True
                             Dim bytesRead As Integer = fileStream.Read(buffer, 0, buffer.Length)
                             If bytesRead = 0 Then Exit While
-                            Dim codedtext As String = Text.Encoding.UTF8.GetString(buffer, 0, bytesRead)
-                            Dim cleanstring As String = Regex.Replace(codedtext, "[^\x09\x0A\x0D\x20-\xD7FF\xE000-\xFFFD\x10000-x10FFFF]", "")
+                            Dim chars(utf8Decoder.GetCharCount(buffer, 0, bytesRead) - 1) As Char
+                            utf8Decoder.GetChars(buffer, 0, bytesRead, chars, 0)
+                            Dim codedtext As String = New String(chars)
+                            Dim cleanstring As String = Regex.Replace(codedtext, "[^\x09\x0A\x0D\x20-\uD7FF\uD800-\uDFFF\uE000-\uFFFD]", "")
                             Dim newbuffer As Byte() = Text.Encoding.UTF8.GetBytes(cleanstring)
                             fs1.Write(newbuffer, 0, newbuffer.Length)
                         End While
@@ -557,8 +563,9 @@ Partial Public Class proces
                 Using fileStream As New FileStream(fNewContent, FileMode.Open)
                     Dim mybucket As New GridFSBucket(db)
                     fileStream.Position = 0
-                    mybucket.Delete(myDe.file_XML)
+                    Dim oldXml = myDe.file_XML
                     myDe.file_XML = mybucket.UploadFromStream(myDe._id.ToString & "_decl.xml", fileStream)
+                    mybucket.Delete(oldXml)
                     myDe.file_hash = gethash(fileStream)
                 End Using
             End If
