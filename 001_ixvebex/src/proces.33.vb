@@ -113,7 +113,7 @@ Partial Public Class proces
                         ' + 1 is the spec.
                         For i = 0 To FileArray.Size - 1 Step 2
                             Dim FileSpec As PdfDictionary = FileArray.GetAsDict(i + 1)
-                            If FileSpec.GetAsString(PdfName.UF).ToString().ToUpper.EndsWith(".XML") Then
+                            If Not IsNothing(FileSpec.GetAsString(PdfName.UF)) AndAlso FileSpec.GetAsString(PdfName.UF).ToString().ToUpper.EndsWith(".XML") Then
 
                                 Dim EmbeddedFile As PdfDictionary = FileSpec.GetAsDict(PdfName.EF)
                                 ' The embedded stream is looked up under UF first, then under F.
