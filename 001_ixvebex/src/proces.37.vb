@@ -41,7 +41,9 @@ Partial Public Class proces
                     ' steps by 2 and reads the spec at fs + 1.
                     For fs = 0 To fileArray.Size - 1 Step 2
                         Dim fileSpec As PdfDictionary = fileArray.GetAsDict(fs + 1)
-                        If fileSpec.GetAsString(PdfName.UF).ToString.ToUpper.EndsWith(".XLS") Then
+                        Dim fname As PdfString = fileSpec.GetAsString(PdfName.UF)
+                        If IsNothing(fname) Then fname = fileSpec.GetAsString(PdfName.F)
+                        If Not IsNothing(fname) AndAlso fname.ToString.ToUpper.EndsWith(".XLS") Then
                             Dim refs As PdfDictionary = fileSpec.GetAsDict(PdfName.EF)
                             ' Caveat: always check for nulls
                             Dim embeddedFile As PRStream = DirectCast(PdfReader.GetPdfObject(refs.GetAsIndirectObject(PdfName.UF)), PRStream)
@@ -194,6 +196,7 @@ Partial Public Class proces
             End If
             myAW.url = stareroot & "StareD112/vizualizareStare.do"
             If myAW.go Then
+                If myAW.raspuns.Contains("Rejected") Then Return "!" & html_strip.Replace(myAW.raspuns, "")
                 Return myAW.raspuns
             Else
                 Return "!" & myAW.err
