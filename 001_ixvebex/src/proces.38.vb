@@ -168,6 +168,11 @@ Partial Public Class proces
     End Sub
 
     Private Sub f150_ready(sender As Object, e As RunWorkerCompletedEventArgs)
+        If e.Error IsNot Nothing Then
+            probleme(e.Error.Message)
+            Dialog4.f_ena(True)
+            Exit Sub
+        End If
         Dim dt As oF150 = e.Result
         ' An empty msg means success. The dialog is re-enabled in every case.
         If dt.msg <> "" Then probleme(dt.msg)
