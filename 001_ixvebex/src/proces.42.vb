@@ -331,6 +331,10 @@ Partial Public Class proces
             Catch ex As Exception
                 err = ex.Message
                 Return False
+            Finally
+                If Not IsNothing(response) Then
+                    response.Close()
+                End If
             End Try
 
             ' The server can report this refusal inside a successful reply, so it is turned into a
