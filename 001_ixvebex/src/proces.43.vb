@@ -197,7 +197,7 @@ Partial Public Class proces
                             opls.Remove(Kod)
                             amg = True
                         Else
-                            Dim cod As String = "2_" & pla.oblig
+                            Dim cod As String = pla.oblig
                             If Not ola.Contains(cod) Then
                                 If (pla.oblig >= "101" AndAlso pla.oblig <= "107") Then
                                     cod = "100"
