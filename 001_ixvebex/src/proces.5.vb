@@ -333,7 +333,7 @@ Partial Public Class proces
             ' Brazi", and the loop below turns that into "Brazi".
             If loc.StartsWith("Sat ") Then loc = loc.Substring(loc.IndexOf(" ", 5) + 1)
             For Each q As String In {"Mun. ", "Ors. ", "Com. ", " Loc. "}
-                If loc.IndexOf(q) >= 0 Then loc = loc.Substring(loc.IndexOf(q) + 5)
+                If loc.IndexOf(q) >= 0 Then loc = loc.Substring(loc.IndexOf(q) + q.Length)
             Next
             loc = loc.Replace(" De ", " de ")
             ' The first match in dictionary order wins. A medium taxpayer takes the first treasury
