@@ -267,10 +267,8 @@ Partial Public Class proces
             For i = 0 To k.Length - 1
                 inter = n Mod 10
                 n = Math.Floor(n / 10)
-                If inter >= 5 Then n += 1
                 suma += inter * k.Substring(i, 1)
             Next
-            If inter >= 5 Then n -= 1
             ' The leading digit must equal 1 + suma Mod 9, so a leading 0 never passes.
             inter = suma Mod 9
             verif_nui = n = 1 + inter
