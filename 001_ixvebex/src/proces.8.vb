@@ -33,9 +33,10 @@ Partial Public Class proces
         ' When the template is missing, only the message from formular_anaf is reported.
         If File.Exists(fisier) Then
             If Not IsNothing(myFormular.copyDe) Then
+                Dim pdfReader1 As PdfReader = Nothing
                 Try
                     Dim myRegex As New Regex("_A(\d+)")
-                    Dim pdfReader1 As New PdfReader(fisier)
+                    pdfReader1 = New PdfReader(fisier)
                     Dim verPDF As String = "", verXFA As String = ""
                     Dim domDocument As XmlDocument = pdfReader1.AcroFields.Xfa.DomDocument
                     If Not IsNothing(domDocument) Then
@@ -80,10 +81,12 @@ Partial Public Class proces
                     pdfReader1.Close()
                 Catch ex As Exception
                     myFormular.msg = "Copierea datelor a eșuat." & Environment.NewLine & ex.Message
+                    If Not IsNothing(pdfReader1) Then pdfReader1.Close()
                 End Try
             ElseIf myFormular.cui > 0 Then
                 Dim fisierXML As String = AppData & "formulare\" & myFormular.formId.file.Replace(".pdf", ".xml")
                 If File.Exists(fisierXML) Then
+                    Dim myReader As PdfReader = Nothing
                     Try
                         Dim myCol As IMongoCollection(Of oCf) = db.GetCollection(Of oCf)("cf")
                         Dim myCf As oCf = myCol.Find(Builders(Of oCf).Filter.Eq("_id", myFormular.cui)).FirstOrDefault
@@ -193,7 +196,7 @@ Partial Public Class proces
                             ' Characters 5 to 8 of the IBAN select the bank, for example "AAAA" in
                             ' "RO49AAAA...". The BIC is the first swift_id key that starts with
                             ' them.
-                            Dim cod As String = myIBAN.Substring(4, 4)
+                            Dim cod As String = If(myIBAN.Length >= 8, myIBAN.Substring(4, 4), "")
                             myBancaTrez = iban2banca(myIbanTrez).Replace("-", " ")
                             For Each myK As KeyValuePair(Of String, String) In swift_id
                                 If cod = myK.Key.Substring(0, 4) Then
@@ -263,7 +266,7 @@ Partial Public Class proces
                         Dim myXml As New XmlDocument
                         myXml.LoadXml(textXML)
                         Dim myXfa As XmlElement = myXml.DocumentElement
-                        Dim myReader As New PdfReader(fisier)
+                        myReader = New PdfReader(fisier)
                         Dim pdfStamper1 As New PdfStamper(myReader, New FileStream(myFormular.out, FileMode.Create), Nothing, True)
                         pdfStamper1.AcroFields.Xfa.FillXfaForm(myXfa)
                         pdfStamper1.Close()
@@ -272,6 +275,7 @@ Partial Public Class proces
                         myFormular.ok = True
                     Catch ex As Exception
                         myFormular.msg = "Completarea datelor a eșuat." & Environment.NewLine & ex.Message
+                        If Not IsNothing(myReader) Then myReader.Close()
                     End Try
                 Else
                     myFormular.msg = "Completarea datelor a eșuat. Nu există model XML."
@@ -447,12 +451,20 @@ Partial Public Class proces
                     xml.LoadXml(xmlString.Substring(1))
 
                     Dim xmlNode As XmlNode = xml.SelectSingleNode("/form1")
-                    Dim pdfReader1 As New PdfReader(fisier)
-                    Dim pdfStamper1 As New PdfStamper(pdfReader1, New FileStream(pdfOut, FileMode.Create), Nothing, True)
-                    pdfStamper1.AcroFields.Xfa.FillXfaForm(xmlNode)
-                    pdfStamper1.Close()
-                    pdfReader1.Close()
-                    Process.Start(pdfOut)
+                    Dim pdfReader1 As PdfReader = Nothing
+                    Dim filled As Boolean = False
+                    Try
+                        pdfReader1 = New PdfReader(fisier)
+                        Dim pdfStamper1 As New PdfStamper(pdfReader1, New FileStream(pdfOut, FileMode.Create), Nothing, True)
+                        pdfStamper1.AcroFields.Xfa.FillXfaForm(xmlNode)
+                        pdfStamper1.Close()
+                        filled = True
+                    Catch ex As Exception
+                        myError &= If(myError <> "", Environment.NewLine, "") & ex.Message
+                    Finally
+                        If Not IsNothing(pdfReader1) Then pdfReader1.Close()
+                    End Try
+                    If filled Then Process.Start(pdfOut)
                 End If
             End If
         End If
