@@ -376,6 +376,7 @@ Partial Public Class proces
     ''' shows the failure in the info box. 4: warns and ends the application. 2 does nothing here.
     ''' </summary>
     Private Sub autoupdate_ready(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+        If e.Error Is Nothing Then
         Dim ua As Object = e.Result
         Select Case ua.rez
             Case 1
@@ -396,6 +397,7 @@ Partial Public Class proces
                 MessageBox.Show("Ceasul PC-ului este decalat cu " & myTimeAdjust & " secunde." & Environment.NewLine & "Reglați-l, apoi porniți din nou BelriLix!", "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
         End Select
+        End If
         ' Reached for every result except 4, which has already ended the program.
         If Dialog2.Visible Then Dialog2.ch()
         updatedocs()
