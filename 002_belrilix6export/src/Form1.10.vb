@@ -144,6 +144,7 @@ Partial Public Class Form1
             ' written.
             If Not _currentFirm.amefs.ContainsKey(z.TaxpayerId) Then
                 e.Result = {"E", "AMEF " & z.TaxpayerId & " nedefinit în BelriLix"}
+                myCmd.Close() : cnSql.Close()
                 Exit Sub
             ElseIf _currentFirm.amefs(z.TaxpayerId).IsSelected Then
                 If Not zets.ContainsKey(z.TaxpayerId) Then zets.Add(z.TaxpayerId, New oAmef_ciel)
@@ -180,12 +181,14 @@ Partial Public Class Form1
                         cont = _currentFirm.amefs(z.TaxpayerId).Quotas(tva.Key)
                     Else
                         e.Result = {"E", "Contul vânzări cu TVA " & tva.Key & "% nedefinit în BelriLix pentru AMEF " & z.TaxpayerId}
+                        myCmd.Close() : cnSql.Close()
                         Exit Sub
                     End If
                     ' A quota missing from Ciel aborts, even if its account is empty and the line
                     ' would have been skipped.
                     If Not vatquotas.ContainsKey(tva.Key) Then
                         e.Result = {"E", "Cota TVA " & tva.Key & "% nedefinită în Ciel"}
+                        myCmd.Close() : cnSql.Close()
                         Exit Sub
                     End If
                     If cont = "" Then
