@@ -38,6 +38,8 @@ Partial Public Class Form1
                 Try
                     File.Delete(myfile)
                 Catch ex As Exception
+                    e.Result = {"E", ex.Message}
+                    Exit Sub
 
                 End Try
             End If
@@ -95,9 +97,9 @@ Partial Public Class Form1
         Next
 
         Try
-            Dim fout As New StreamWriter(myloc & _currentFirm.Id & "_" & myLuna & ".csv")
-            fout.Write(myshet)
-            fout.Close()
+            Using fout As New StreamWriter(myloc & _currentFirm.Id & "_" & myLuna & ".csv")
+                fout.Write(myshet)
+            End Using
         Catch ex As Exception
             e.Result = {"E", ex.Message}
             Exit Sub
@@ -130,6 +132,8 @@ Partial Public Class Form1
                 Try
                     File.Delete(myfile)
                 Catch ex As Exception
+                    e.Result = {"E", ex.Message}
+                    Exit Sub
 
                 End Try
             End If
@@ -248,7 +252,7 @@ Partial Public Class Form1
 
     Private Sub export_ready(sender As Object, e As RunWorkerCompletedEventArgs)
 
-        If IsNothing(e.Result) Then
+        If Not IsNothing(e.Error) OrElse IsNothing(e.Result) Then
             If IsNothing(e.Error) Then
                 MessageBox.Show("Eroare necunoscută", "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
