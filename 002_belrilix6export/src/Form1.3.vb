@@ -211,6 +211,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub load_ready(sender As Object, e As RunWorkerCompletedEventArgs)
+        If e.Error IsNot Nothing Then
+            probleme(e.Error.Message)
+            End
+        End If
         If e.Result <> "" Then
             probleme(e.Result)
             End
