@@ -75,7 +75,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub DataGridView1_MouseLeave(sender As Object, e As EventArgs) Handles DataGridView1.MouseLeave
+    Private Sub DataGridView1_MouseLeave(sender As Object, e As EventArgs) Handles DataGridView1.MouseLeave, DataGridView2.MouseLeave
         Me.Cursor = Cursors.Default
         ToolTip1.RemoveAll()
         ' (-1, -1) forces the next move into the same header to rebuild the tooltip after leaving
