@@ -295,19 +295,19 @@ Partial Public Class Form1
                                 Dim iesi = True
                                 ' Only the text "0" turns the flag off. Any other value, such as
                                 ' "1", "nu" or "false", leaves it on.
-                                If ws.Cells(r, hdr.Item("Iesiri")).Value.ToString = "0" Then iesi = False
+                                If CStr(ws.Cells(r, hdr.Item("Iesiri")).Value) = "0" Then iesi = False
                                 ld.Item(CUI).IncludeOutgoing = iesi
                             End If
 
                             If hdr.Item("ZcuNUI") > -1 Then
                                 Dim znui = True
-                                If ws.Cells(r, hdr.Item("ZcuNUI")).Value.ToString = "0" Then znui = False
+                                If CStr(ws.Cells(r, hdr.Item("ZcuNUI")).Value) = "0" Then znui = False
                                 ld.Item(CUI).ShowZeroTaxpayers = znui
                             End If
 
                             If hdr.Item("Selectat") > -1 Then
                                 Dim sel As Boolean = True
-                                If ws.Cells(r, hdr.Item("Selectat")).Value.ToString = "0" Then sel = False
+                                If CStr(ws.Cells(r, hdr.Item("Selectat")).Value) = "0" Then sel = False
                                 ld.Item(CUI).amefs.Item(CStr(amef)).IsSelected = sel
                             End If
                             If hdr.Item("Gestiune") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).ManagerCode = CStr(ws.Cells(r, hdr.Item("Gestiune")).Value)
@@ -385,8 +385,8 @@ Partial Public Class Form1
                             Dim CUI As Int64 = Int64.Parse(CStr(ws.Cells(r, hdr.Item("CUI")).Value))
                             ' Periods in the month and location become "·", matching how keys are
                             ' stored and how the export reverses them.
-                            Dim luna As String = ws.Cells(r, hdr.Item("Luna")).Value.ToString().Replace(".", "·")
-                            Dim gestiune As String = ws.Cells(r, hdr.Item("Gestiune")).Value.ToString().Replace(".", "·")
+                            Dim luna As String = (ws.Cells(r, hdr.Item("Luna")).Value & "").Replace(".", "·")
+                            Dim gestiune As String = (ws.Cells(r, hdr.Item("Gestiune")).Value & "").Replace(".", "·")
 
                             ' Rows whose CUI has no row in the "amef" sheet are dropped, as are
                             ' rows with an empty month or location.
