@@ -8,7 +8,7 @@ Partial Public Class Form1
         ' OLE DB connections are FoxPro or SQL-schema targets. Anything else is taken as the
         ' Firebird ODBC connection.
         If c.GetType().Name = "OleDbConnection" Then
-            Dim m_insert As Match = New Regex("INSERT INTO (\w+) \((.+?)\) VALUES \((.+?)\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline).Match(q)
+            Dim m_insert As Match = New Regex("INSERT INTO (\w+) \((.+?)\) VALUES \(((?>'(?:''|[^'])*'|[^()']+|\((?<d>)|\)(?<-d>))*(?(d)(?!)))\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline).Match(q)
             If m_insert.Success Then
                 Dim tbl As String = m_insert.Groups(1).Value
                 ' The table match is case-sensitive, although the regex ignores case.
@@ -38,6 +38,7 @@ Partial Public Class Form1
                                 nullvals(tbl).Add("0")
                             End If
                         Loop
+                        r.Close()
                     End If
                     If nullcols(tbl).Count > 0 Then
                         ' Replace changes every copy of the column and value text in q. The extra
@@ -109,6 +110,8 @@ Partial Public Class Form1
                 End If
             Catch ex As Exception
                 err = drive & "FIRME.DBF - " & ex.Message
+                If crs IsNot Nothing Then crs.Close()
+                If conn IsNot Nothing Then conn.Close()
             End Try
 
         Else
@@ -118,7 +121,7 @@ Partial Public Class Form1
             Else
 
                 'cauta SAGA C
-                Do Until drive >= "Z" Or foldfound
+                Do Until Asc(drive) > Asc("Z") Or foldfound
                     If Directory.Exists(drive & folder) Then
                         foldfound = True
                     Else
@@ -169,6 +172,8 @@ Partial Public Class Form1
                     Catch ex As Exception
                         ' This replaces any earlier messages rather than appending.
                         err = drive & " - " & ex.Message
+                        If crs IsNot Nothing Then crs.Close()
+                        If conn IsNot Nothing Then conn.Close()
                     End Try
                 Else
                     err &= "Folderul """ & folder & """ nu există pe niciun disk și nici scurtătura nu există pe Desktop." & Environment.NewLine
@@ -180,7 +185,7 @@ Partial Public Class Form1
                     drive = "C"
                     folder = ":\SAGA PS.3.0"
                     foldfound = False
-                    Do Until drive >= "Z" Or foldfound
+                    Do Until Asc(drive) > Asc("Z") Or foldfound
                         If Directory.Exists(drive & folder) Then
                             foldfound = True
                         Else
@@ -229,6 +234,8 @@ Partial Public Class Form1
                             End If
                         Catch ex As Exception
                             err2 = drive & " - " & ex.Message
+                            If crs IsNot Nothing Then crs.Close()
+                            If conn IsNot Nothing Then conn.Close()
                         End Try
                     Else
                         err2 &= "Folderul """ & folder & """ nu există pe niciun disk și nici scurtătura nu există pe Desktop." & Environment.NewLine
