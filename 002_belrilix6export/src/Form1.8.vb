@@ -91,6 +91,7 @@ Partial Public Class Form1
                             cts = "Nedefinit"
                         Else
                             e.Result = {"E", "Contul vânzări cu TVA " & cz.Key & "% nedefinit în BelriLix pentru AMEF " & rz.TaxpayerId}
+                            conn.Close()
                             Exit Sub
                         End If
                         If cts <> "" Then
@@ -107,6 +108,7 @@ Partial Public Class Form1
                 End If
             Else
                 e.Result = {"E", "AMEF " & rz.TaxpayerId & " nedefinit în BelriLix"}
+                conn.Close()
                 Exit Sub
             End If
         Next
@@ -172,7 +174,7 @@ Partial Public Class Form1
                 Next
                 If ccn <> "" Then
                     e.Result = {"E", "Tipurile " & ccn & "nu sunt definite în SAGA PS"}
-                    rdr.Close()
+                    If rdr IsNot Nothing Then rdr.Close()
                     conn.Close()
                     Exit Sub
                 End If
