@@ -31,13 +31,13 @@ Partial Public Class Form1
 
             ' The delete also covers the single per-month file name, besides one file per
             ' register.
-            fName = locf & Me._currentFirm.Id & "_" & myLuna & ".txt"
+            fName = locf & Me._currentFirm.Id & "_" & myLuna & ".xlsx"
             If System.IO.File.Exists(fName) Then
                 Try
-                    ' A file that cannot be deleted is skipped silently.
                     System.IO.File.Delete(fName)
                 Catch ex As Exception
-
+                    e.Result = {"E", ex.Message}
+                    Exit Sub
                 End Try
             End If
 
@@ -47,7 +47,8 @@ Partial Public Class Form1
                     Try
                         System.IO.File.Delete(fName)
                     Catch ex As Exception
-
+                        e.Result = {"E", ex.Message}
+                        Exit Sub
                     End Try
                 End If
             Next
@@ -119,6 +120,9 @@ Partial Public Class Form1
                         End Select
                     End If
 
+                    ' NUMERAR is merged into Cash so both add into one total. Cash is never
+                    ' written as a payment line in the text file.
+                    If tip_incasare = "NUMERAR" Then tip_incasare = "Cash"
                     If _currentFirm.SoftwareName = "WME" Then
                         If _currentFirm.amefs(r.TaxpayerId).CashLines.ContainsKey(kvp.Key) Then
                             If Not amefs(r.TaxpayerId).casl.ContainsKey(tip_incasare) Then
@@ -130,9 +134,6 @@ Partial Public Class Form1
                             Exit Sub
                         End If
                     End If
-                    ' NUMERAR is merged into Cash so both add into one total. Cash is never
-                    ' written as a payment line in the text file.
-                    If tip_incasare = "NUMERAR" Then tip_incasare = "Cash"
                     If Not amefs(r.TaxpayerId).zets(r.ZNumber).incas.ContainsKey(tip_incasare) Then
                         amefs(r.TaxpayerId).zets(r.ZNumber).incas.Add(tip_incasare, 0)
                     End If
@@ -154,7 +155,7 @@ Partial Public Class Form1
                             If _currentFirm.lunas(myLuna).gests(ggg).conts.ContainsKey("371_" & kvpZ.Key) AndAlso _currentFirm.lunas(myLuna).gests(ggg).conts.ContainsKey("378_" & kvpZ.Key) Then
                                 ' The markup ratio is account 378 over account 371 for this month,
                                 ' manager and VAT rate. For example, 2500 / 10000 = 0.25.
-                                ada = _currentFirm.lunas(myLuna).gests(ggg).conts("378_" & kvpZ.Key) / _currentFirm.lunas(myLuna).gests(ggg).conts("371_" & kvpZ.Key)
+                                If _currentFirm.lunas(myLuna).gests(ggg).conts("371_" & kvpZ.Key) <> 0 Then ada = _currentFirm.lunas(myLuna).gests(ggg).conts("378_" & kvpZ.Key) / _currentFirm.lunas(myLuna).gests(ggg).conts("371_" & kvpZ.Key)
                                 If ada <> 0 Then
                                     msg = "OK"
                                 Else
@@ -287,9 +288,9 @@ Partial Public Class Form1
                 ' year at positions 0-3 and the month at 5-6.
                 strTXT = "[InfoPachet]" & vbCrLf & "AnLucru=" & myLuna.Substring(0, 4) & vbCrLf & "LunaLucru=" & myLuna.Substring(5, 2) & vbCrLf & "TipDocument=MONETAR" & vbCrLf & "TotalMonetare=" & nzet & vbCrLf & vbCrLf & strTXT
 
-                Dim sw As New System.IO.StreamWriter(locf & Me._currentFirm.Id & "_" & Me.myLuna & "_" & kvp_amef.Key & ".txt")
-                sw.Write(strTXT)
-                sw.Close()
+                Using sw As New System.IO.StreamWriter(locf & Me._currentFirm.Id & "_" & Me.myLuna & "_" & kvp_amef.Key & ".txt")
+                    sw.Write(strTXT)
+                End Using
                 ex += 1
                 ' amefs is not empty inside this loop, so the division is defined.
                 _backgroundWorker.ReportProgress(ex / amefs.Count * 100, {0, "Export " & kvp_amef.Key})
