@@ -207,6 +207,29 @@ Public Class DialogJobs
             Assert.Equal("office@furnizor.ro", firma().email)
         End Using
     End Sub
+    ''' <summary>
+    ''' A contract edited in Dialog7 (Modifică) to the number of another contract of the company is
+    ''' refused; the contract edited stays, with its activities.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog7KeepsAContractRenamedToATakenNumber()
+        Using s As New Setup
+            Cf(s, 18547290, "Clientul Exemplu SA")
+            Dim c = Cf(s, 1590082, "Furnizorul Test SRL")
+            c.abos.Add("C-1", New proces.oAbo With {.furnizor = 18547290, .nume = "Mentenanță", .acts = New List(Of proces.oAct) From {New proces.oAct With {.nume = "Ore suport"}}})
+            c.abos.Add("C-2", New proces.oAbo With {.furnizor = 18547290, .nume = "Chirie"})
+            Using d As New Dialog7 With {.myCf = c}, a As New Answers(d)
+                d.Show()
+                SetFld(d, "myClickAb", New KeyValuePair(Of String, proces.oAbo)("C-1", c.abos("C-1")))
+                Inv(d, "AbModifica_Click", Nothing, EventArgs.Empty)
+                CType(Fld(d, "bcontract"), Control).Text = "C-2"
+                Inv(d, "btnSavAb_Click", Nothing, EventArgs.Empty)
+                Assert.Contains("Există deja un contract cu acest număr!", a.Seen.Single)
+                Assert.Equal({"C-1", "C-2"}, c.abos.Keys.ToArray)
+                Assert.Equal("Ore suport", c.abos("C-1").acts.Single.nume)
+            End Using
+        End Using
+    End Sub
     <Fact>
     Public Sub Dialog5ImportsTheSpvMessagesOfAFolder()
         Using s As New Setup
