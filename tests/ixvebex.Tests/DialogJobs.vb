@@ -230,6 +230,31 @@ Public Class DialogJobs
             End Using
         End Using
     End Sub
+    ''' <summary>
+    ''' An activity edited in Dialog7 (Modifică) and moved to another contract of the company is
+    ''' saved once, under the contract chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog7MovesAnEditedActivityToTheContractChosen()
+        Using s As New Setup
+            Cf(s, 18547290, "Clientul Exemplu SA")
+            Dim c = Cf(s, 1590082, "Furnizorul Test SRL")
+            Dim act As New proces.oAct With {.nume = "Ore suport", .val = 100}
+            c.abos.Add("C-1", New proces.oAbo With {.furnizor = 18547290, .nume = "Mentenanță", .acts = New List(Of proces.oAct) From {act}})
+            c.abos.Add("C-2", New proces.oAbo With {.furnizor = 18547290, .nume = "Chirie"})
+            Using d As New Dialog7 With {.myCf = c}, a As New Answers(d)
+                d.Show()
+                SetFld(d, "myClickAb", New KeyValuePair(Of String, proces.oAbo)("C-1", c.abos("C-1")))
+                SetFld(d, "myClickAc", act)
+                Inv(d, "AcModifica_Click", Nothing, EventArgs.Empty)
+                CType(Fld(d, "ccontract"), ComboBox).SelectedItem = "Chirie · C-2"
+                Inv(d, "btnSavAc_Click", Nothing, EventArgs.Empty)
+                Assert.Empty(a.Seen)
+                Assert.Empty(c.abos("C-1").acts)
+                Assert.Equal("Ore suport", c.abos("C-2").acts.Single.nume)
+            End Using
+        End Using
+    End Sub
     <Fact>
     Public Sub Dialog5ImportsTheSpvMessagesOfAFolder()
         Using s As New Setup
