@@ -181,6 +181,9 @@ Partial Public Class Form1
         TiparesteDeclaratiiToate.Enabled = True
         TiparesteRecipiseToate.Enabled = True
         TiparesteToate.Enabled = True
+        If e.Error IsNot Nothing Then
+            pr.probleme("Tipărirea declarațiilor a fost întreruptă: " & e.Error.Message)
+        End If
     End Sub
 
     Private Sub AscundeLista_Click(sender As Object, e As EventArgs) Handles AscundeToate.Click, AscundeLista.Click, ArataToate.Click, ArataLista.Click
