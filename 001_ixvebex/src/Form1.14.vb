@@ -230,6 +230,7 @@ Partial Public Class Form1
    Private Sub TrMarcheazaCaNou_Click(sender As Object, e As EventArgs) Handles TrMarcheazaCaNou.Click
       ' The toggle is based on the value loaded at the click, not on the current database value.
       pr.db.GetCollection(Of oTr)("tr").UpdateOne(Builders(Of oTr).Filter.Eq("_id", myClickTr._id), Builders(Of oTr).Update.Set("nou", Not myClickTr.nou))
+      showtabel(False)
    End Sub
 
    Private Sub TrCorectie_Click(sender As Object, e As EventArgs) Handles TrCorectie.Click
