@@ -156,6 +156,36 @@ Public Class FormularJobs
     End Sub
 
     ''' <summary>
+    ''' The same "Document de plată" as a payment order (OP): the sum with its cents and in words.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog9WritesThePaymentOrderSumInWords()
+        Using s As New Setup
+            ServerJobs.UpdateCheck(s.pr)
+            Dim cf = Firma(s.pr)
+            cf.trez = "703" : cf.activa = True : cf.iban.Add("RO65TREZ7035069XXX001234")
+            s.pr.db.GetCollection(Of proces.oCf)("cf").ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", cf._id), cf)
+            Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .firma = cf.firma, .tip = "D112", .luna = "2024.05", .stare_tip = 20}
+            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1001.5D})
+            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
+            Dim fls As List(Of String)
+            Using d As New Dialog9 With {.myDe = de}, a As New Answers(d)
+                d.Show()
+                CType(Fld(d, "ftip"), ComboBox).SelectedValue = "OP"
+                Try
+                    Inv(d, "genereaza", Fld(d, "btngenPDF"), EventArgs.Empty)
+                Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
+                End Try
+                Assert.Empty(a.Seen)
+                fls = CType(Fld(d, "opfv"), opfvls).fls
+            End Using
+            Dim text = PdfText(fls.Single)
+            Assert.Contains("1001,50", text)
+            Assert.Contains("unamieunulei,50bani", text)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' print_decl and print_recip as the print menu and bgt_recipisa queue them: with firecip (the
     ''' default) an A4200's PDF and receipt get the company and the cash register's name stamped at
     ''' the top; with thepr the receipt is redrawn for the thermal printer's paper.
