@@ -166,6 +166,15 @@ Public Class ServerJobs
     End Sub
 
     <Fact>
+    Public Sub RateQuotedPer100UnitsIsKeptPerUnit()
+        Using s As New Setup
+            UpdateCheck(s.pr)
+            ' The stand-in's HUF rate, 1.3274 RON, is quoted for 100 forints.
+            Assert.Equal(0.013274D, s.pr.cursvalutar("HUF"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PaymentSmsSentThroughGateway()
         Using s As New Setup
             s.pr.mySet.users.Add("contabil", New proces.oUser With {.smsgw = "sendsms.ro", .smsuser = "firma", .smspass = "secret"})
