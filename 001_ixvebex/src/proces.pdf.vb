@@ -209,9 +209,15 @@ Partial Public Class proces
                                 If mesaj = "" Then Thread.Sleep(100)
                             Loop Until mesaj <> "" Or Date.Now > timeout
                         End If 'captarea mesajului
+                        Try
+                            If Not IsNothing(prSign) AndAlso Not prSign.HasExited Then prSign.Kill()
+                        Catch ex As Exception
+                        End Try
+                        If Not IsNothing(prSign) Then prSign.Dispose()
 
                         If mesaj = "ok" Then
                             Dim stream As FileStream = New FileStream(folder & "s.pdf", FileMode.Create)
+                            Try
                             Dim stamper As PdfStamper = PdfStamper.CreateSignature(reader, stream, Nothing)
                             Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
                             ' Fixed box on page 1, in PDF points.
@@ -222,7 +228,9 @@ Partial Public Class proces
                             MakeSignature.SignDetached(appearance, myTkn.externalSignature, myTkn.chain, Nothing, Nothing, Nothing, 0, CryptoStandard.CMS)
 
                             stamper.Close()
-                            stream.Close()
+                            Finally
+                                stream.Close()
+                            End Try
                             reader.Close()
                         End If
 
