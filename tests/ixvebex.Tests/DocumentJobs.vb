@@ -113,6 +113,19 @@ Public Class DocumentJobs
             Assert.Equal(New Date(2025, 2, 25), de.recip_data.toRomanianTime.Date)
         End Using
     End Sub
+    ''' <summary>A PDF moved in (a drop with Move) whose SPV companion can't be read is stored nowhere, so it stays.</summary>
+    <Fact>
+    Public Sub MovedPdfWithAnUnreadableSpvStays()
+        Using s As New Setup
+            Dim pdf = Path.Combine(s.dir, "mesaj.pdf")
+            MakePdf(pdf, "Mesaj SPV")
+            File.WriteAllText(Path.Combine(s.dir, "mesaj.spv"), "")
+            Dim e As New DoWorkEventArgs(New Object() {New List(Of String) From {pdf}, True, "de"})
+            s.pr.bg_drag(Nothing, e)
+            Assert.Contains("mesaj.pdf", CStr(e.Result))
+            Assert.True(File.Exists(pdf))
+        End Using
+    End Sub
     ''' <summary>A monthly subscription from last month: bgt_facturare bills that month (fxml.genxml).</summary>
     <Fact>
     Public Sub SubscriptionBecomesAnInvoice()
