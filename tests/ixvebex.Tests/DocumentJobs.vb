@@ -126,6 +126,22 @@ Public Class DocumentJobs
             Assert.True(File.Exists(pdf))
         End Using
     End Sub
+    ''' <summary>A request in the I/O folder for the latest invoice (ULTIM) is answered with it (bgt_folderio).</summary>
+    <Fact>
+    Public Sub IoFolderRequestForTheLatestInvoiceGetsIt()
+        Using s As New Setup
+            For Each id In {"FV-0041", "FV-0042"}
+                s.pr.db.GetCollection(Of proces.oFa)("fa").InsertOne(New proces.oFa With {._id = ObjectId.GenerateNewId, .cui = 1590082, .fact_id = id, .stare_tip = 20})
+            Next
+            s.pr.mySet.iofolder = s.dir
+            File.WriteAllText(Path.Combine(s.dir, "in_1.txt"), "F;1590082;;;;ULTIM;N" & Environment.NewLine)
+            Worker(s.pr)
+            Inv(s.pr, "bgt_folderio")
+            Dim reply = File.ReadAllText(Path.Combine(s.dir, "out_1.txt"))
+            Assert.Contains(";FV-0042;", reply)
+            Assert.DoesNotContain("FV-0041", reply)
+        End Using
+    End Sub
     ''' <summary>A monthly subscription from last month: bgt_facturare bills that month (fxml.genxml).</summary>
     <Fact>
     Public Sub SubscriptionBecomesAnInvoice()
