@@ -167,4 +167,19 @@ Public Class DeclaratiiJobs
             Assert.Equal(su, cf.cert)
         End Using
     End Sub
+
+    ''' <summary>Two certificates that both list a company not yet stored: bgt_certs adds it once.</summary>
+    <Fact>
+    Public Sub CompanyListedByTwoCertificatesIsAdded()
+        Using s As New Setup
+            Dim su = AnafJobs.Start(s.pr)
+            ' A second certificate with rights on the same companies (the stand-in knows one).
+            Dim mc As SortedDictionary(Of String, proces.oCert) = AnafJobs.Camp(s.pr, "myCerts")
+            mc("Z " & su) = New proces.oCert With {.sn = mc(su).sn, .su = "Z " & su, .ii = mc(su).ii, .ex = mc(su).ex, .cert = mc(su).cert, .pk = True, .va = True}
+            AnafJobs.Run(s.pr, "bgt_certs")
+            Dim cf = s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 1590082L)).FirstOrDefault
+            Assert.NotNull(cf)
+            Assert.True(cf.spv)
+        End Using
+    End Sub
 End Class
