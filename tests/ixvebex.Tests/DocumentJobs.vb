@@ -165,6 +165,33 @@ Public Class DocumentJobs
         End Using
     End Sub
     ''' <summary>
+    ''' A one-off act dated later waits for its day, also when another act of the same company
+    ''' gives an activity now: bgt_activitati creates it once its day has come.
+    ''' </summary>
+    <Fact>
+    Public Sub OneOffActWaitsForItsDay()
+        Using s As New Setup
+            Dim client As New proces.oCf With {._id = 18547290, .firma = "Clientul Exemplu SA", .activa = True}
+            Dim abo As New proces.oAbo With {.furnizor = 1590082, .nume = "Contabilitate"}
+            abo.acts.Add(New proces.oAct With {.nume = "Bilant", .per = 1, .zi = 1})
+            abo.acts.Add(New proces.oAct With {.nume = "Inventar", .per = -1, .data = Date.Today.AddDays(10)})
+            client.abos.Add("C-12", abo)
+            Dim cfc = s.pr.db.GetCollection(Of proces.oCf)("cf")
+            cfc.InsertOne(client)
+            s.pr.db.GetCollection(Of proces.oUp)("up").InsertOne(New proces.oUp With {._id = "gf", .stare_tip = 2})
+            Worker(s.pr)
+            Inv(s.pr, "bgt_activitati")
+            Dim ac = s.pr.db.GetCollection(Of proces.oAc)("ac")
+            Assert.Equal("Bilant", ac.Find(FilterDefinition(Of proces.oAc).Empty).Single.activitate)
+            ' Its day comes.
+            client = cfc.Find(Builders(Of proces.oCf).Filter.Eq("_id", 18547290L)).Single
+            client.abos("C-12").acts(1).data = Date.Today
+            cfc.ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", 18547290L), client)
+            Inv(s.pr, "bgt_activitati")
+            Assert.Equal(1L, ac.CountDocuments(Builders(Of proces.oAc).Filter.Eq("activitate", "Inventar")))
+        End Using
+    End Sub
+    ''' <summary>
     ''' A PDF queued for signing (tip SIGN) is signed by bgt_semnare with the company's certificate
     ''' (the test certificate, its token opened by tksetpin); pdfsig checks the signature.
     ''' </summary>
