@@ -111,9 +111,9 @@ Public Class Form1Jobs
     End Sub
 
     ''' <summary>Runs an export job as the export button's worker would, and gives its Result.</summary>
-    Private Function RunJob(name As String) As String()
+    Private Function RunJob(name As String, Optional argument As String = "") As String()
         GetType(Form1).GetField("_backgroundWorker", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, New BackgroundWorker With {.WorkerReportsProgress = True})
-        Dim e As New DoWorkEventArgs("")
+        Dim e As New DoWorkEventArgs(argument)
         Invoke(name, Nothing, e)
         Return e.Result
     End Function
@@ -200,6 +200,21 @@ Public Class Form1Jobs
         Dim xlsx = Path.Combine(dir, Cui & "_2026-10.xlsx")
         Assert.Equal(466D, SheetSum(xlsx, "Vanzare_cu_TVA"))
         Assert.Equal(225D, SheetSum(xlsx, "Achizitie_fara_TVA"))
+    End Sub
+
+    <Fact>
+    Public Sub Winmentor_delete_removes_the_month_s_files()
+        f._currentFirm = Firm("Winmentor")
+        AddReceipts()
+        PickMonth("2026.11")
+        Assert.Equal({"", ""}, RunJob("export_winmentor_bw"))
+        Dim xlsx = Path.Combine(dir, Cui & "_2026-10.xlsx")
+        Assert.True(File.Exists(xlsx))
+
+        Assert.Equal({"", ""}, RunJob("export_winmentor_bw", "DEL"))
+
+        Assert.False(File.Exists(xlsx))
+        Assert.False(File.Exists(Path.Combine(dir, Cui & "_2026-10_1111.txt")))
     End Sub
 
     <Fact>
