@@ -203,6 +203,22 @@ Public Class Form1Jobs
     End Sub
 
     <Fact>
+    Public Sub Wme_takes_a_numerar_account_as_cash()
+        Dim c = Firm("WME")
+        c.amefs("1111").PaymentAccounts.Add("3", "NUMERAR")
+        c.amefs("1111").CashLines.Add("1", "5125")
+        c.amefs("1111").CashLines.Add("3", "5311")
+        f._currentFirm = c
+        AddReceipts()
+        PickMonth("2026.11")
+
+        Assert.Equal({"", ""}, RunJob("export_winmentor_bw"))
+
+        Dim txt = File.ReadAllText(Path.Combine(dir, Cui & "_2026-10_1111.txt"))
+        Assert.Contains("CARD=100.00" & vbCrLf & "CasaCARD=5125" & vbCrLf & "CasaCash=5311" & vbCrLf, txt)
+    End Sub
+
+    <Fact>
     Public Sub Winmentor_delete_removes_the_month_s_files()
         f._currentFirm = Firm("Winmentor")
         AddReceipts()
