@@ -137,6 +137,25 @@ Public Class MailJobs
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A message that failed (13) under the sender's address, retried from the sent-mail list
+    ''' (Dialog17), is queued again under the user key that bgt_emailtrimite sends it with.
+    ''' </summary>
+    <Fact>
+    Public Sub RetriedMessageKeepsItsSender()
+        Using s As New Setup
+            Dim user = contabil(s.pr)
+            Dim et As New proces.oEt With {._id = ObjectId.GenerateNewId, .expe = "contabil@belrilix.test", .dest = "client@belrilix.test", .tip = "Test", .mesaj = "x", .stare_tip = 13}
+            s.pr.db.GetCollection(Of proces.oEt)("et").InsertOne(et)
+            Using d As New Dialog17
+                d.et_retry(et)
+            End Using
+            et = s.pr.db.GetCollection(Of proces.oEt)("et").Find(FilterDefinition(Of proces.oEt).Empty).Single
+            Assert.Equal(3, et.stare_tip)
+            Assert.Equal(user, et.expe)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub InvoiceMailedToTheMailboxIsImported()
         Using s As New Setup
