@@ -362,6 +362,30 @@ Public Class DialogJobs
             Assert.NotEmpty(Directory.GetFiles(Directory.GetDirectories(bak).Single, "*", SearchOption.AllDirectories))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The search history of the sent-mail list (Dialog17) keeps 15 searches: a new one takes the
+    ''' place of the oldest.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchHistoryDropsTheOldest()
+        Using s As New Setup
+            Dim tx = s.pr.db.GetCollection(Of proces.oTx)("tx")
+            For i = 1 To 15
+                tx.InsertOne(New proces.oTx With {._id = ObjectId.GenerateNewId, .tip = "et", .text = "cautare " & i})
+            Next
+            Using d As New Dialog17
+                d.Show()
+                CType(Fld(d, "etfsearch"), Control).Text = "cautare noua"
+                Inv(d, "etfss_Click", Fld(d, "etfss"), EventArgs.Empty)
+            End Using
+            Dim texts = tx.Find(FilterDefinition(Of proces.oTx).Empty).ToList.Select(Function(t) t.text).ToList
+            Assert.Equal(15, texts.Count)
+            Assert.DoesNotContain("cautare 1", texts)
+            Assert.Contains("cautare 15", texts)
+            Assert.Contains("cautare noua", texts)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
