@@ -386,6 +386,25 @@ Public Class DialogJobs
             Assert.Contains("cautare noua", texts)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Typing in the company list of the report dialog (Dialog13) scrolls to the first company
+    ''' whose name starts with the typed text, not to a row whose check box reads "True".
+    ''' </summary>
+    <Fact>
+    Public Sub TypeAheadFindsTheCompanyNotTheCheckBox()
+        Using s As New Setup
+            For i = 1 To 30
+                Cf(s, 1000 + i, If(i <= 10, "Alfa ", If(i = 11, "Tudor ", "Zeta ")) & i.ToString("00"))
+            Next
+            Using d As New Dialog13 With {.tip = "R"}, a As New Answers(d)
+                d.Show()
+                Dim g As DataGridView = Fld(d, "DataGridView1")
+                Inv(d, "Dialog_KeyUp", g, New KeyEventArgs(Keys.T))
+                Assert.Equal("Tudor 11", g.Rows(g.FirstDisplayedScrollingRowIndex).Cells("firma").Value)
+            End Using
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
