@@ -88,7 +88,8 @@ Partial Public Class Form1
         Dim ttx = "Fișierele au fost încărcate"
         ' An empty result means success, and anything else is error text. A Nothing result also
         ' counts as success, since VB compares Nothing equal to an empty string.
-        If e.Result = "" Then
+        Dim res As String = If(e.Error Is Nothing, e.Result, e.Error.Message)
+        If res = "" Then
             ' The result message stays one second on success and three seconds on failure before
             ' drag_ttk hides it.
             drag_ttm.Interval = 1000
@@ -98,7 +99,7 @@ Partial Public Class Form1
             Dim lg As New proces.oLg With {._id = MongoDB.Bson.ObjectId.GenerateNewId,
                 .data = Now,
                 .cat = "FileSystem",
-                .des = "Eroare Drag&Drop " & e.Result,
+                .des = "Eroare Drag&Drop " & res,
                 .usn = pr.myUsername}
             ' The failure is written to the "lg" collection under the current user before the
             ' message is shown.
