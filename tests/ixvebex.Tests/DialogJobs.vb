@@ -283,6 +283,22 @@ Public Class DialogJobs
         End Using
     End Sub
     ''' <summary>
+    ''' Dialog5's check of a local server that does not answer asks the service manager (sc) about
+    ''' the service; where that cannot start, the check ends in the red failure text with the
+    ''' verify button back.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog5ReportsALocalServerThatDoesNotAnswer()
+        Using s As New Setup, a As New Answers
+            Dim d = Settings5(a)
+            a.Keep(d)
+            CType(Fld(d, "connstring"), Control).Text = "mongodb://localhost:1/belrilix"
+            Inv(d, "dbconn")
+            Assert.True(Pump(Function() CType(Fld(d, "btnconnverify"), Control).Enabled))
+            Assert.Equal(Drawing.Color.Red, CType(Fld(d, "connrez"), Control).ForeColor)
+        End Using
+    End Sub
+    ''' <summary>
     ''' Dialog5's Backup dumps the database with mongodump into a dated folder of the one picked;
     ''' Restaurare, given that folder, reads it back with mongorestore into the database, here lost
     ''' meanwhile (the tools as getmongopath finds them, see mono-env).
