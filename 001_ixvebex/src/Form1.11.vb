@@ -282,6 +282,7 @@ Partial Public Class Form1
         FaExportToate.Enabled = True
         SpExportToate.Enabled = True
         TrExportToate.Enabled = True
+        If e.Error IsNot Nothing Then pr.probleme(e.Error.Message)
     End Sub
 
     Private Sub StergeStatusPlati_Click(sender As Object, e As EventArgs) Handles StergeStatusPlati.Click
@@ -334,6 +335,7 @@ Partial Public Class Form1
     End Sub
     Private Sub reanalizeazatoate_ready(sender As System.Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
         ReanalizeazaToate.Enabled = True
+        If e.Error IsNot Nothing Then pr.probleme(e.Error.Message)
         ' The table is refreshed only after the whole loop has finished.
         showtabel(False)
     End Sub
