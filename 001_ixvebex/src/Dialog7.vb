@@ -52,10 +52,10 @@ Partial Public Class Dialog7
     Dim myClickAc As proces.oAct
 
     ''' <summary>
-    ''' The array stays Nothing until it is assigned. Indexing it or reading Length before then
-    ''' throws.
+    ''' The month names of the vector's "Termen" choice (vter), so a month number 1 to 12 indexes
+    ''' its name directly.
     ''' </summary>
-    Dim luns() As String
+    Dim luns() As String = {"", "ianuarie", "februarie", "martie", "aprilie", "mai", "iunie", "iulie", "august", "septembrie", "octombrie", "noiembrie", "decembrie"}
     ''' <summary>
     ''' The list stays Nothing until it is assigned. A Contains or For Each on it before then throws
     ''' NullReferenceException.
