@@ -208,6 +208,20 @@ Public Class DialogJobs
         End Using
     End Sub
     ''' <summary>
+    ''' Dialog7's fiscal vector shows an obligation's month by name: a quarterly D100 due in April.
+    ''' </summary>
+    <Fact>
+    Public Sub Dialog7ShowsTheMonthOfAnObligation()
+        Using s As New Setup
+            Dim c = Cf(s, 1590082, "Furnizorul Test SRL")
+            c.vector.Add(New proces.oVect With {.cat = 1, .obe = "100", .per = 3, .ter = 4})
+            Using d As New Dialog7 With {.myCf = c}, a As New Answers(d)
+                d.Show()
+                Assert.Equal("aprilie", CType(Fld(d, "DataGridView1"), DataGridView).Rows(0).Cells("ter").Value)
+            End Using
+        End Using
+    End Sub
+    ''' <summary>
     ''' A contract edited in Dialog7 (Modifică) to the number of another contract of the company is
     ''' refused; the contract edited stays, with its activities.
     ''' </summary>
