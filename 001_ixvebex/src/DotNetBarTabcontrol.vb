@@ -1,5 +1,5 @@
 ''' <summary>
-''' The tab control of the designers of Form1.6, Dialog5.2, Dialog7.3, Dialog25 and Dialog27.2:
+''' The tab control of the designers of Form1.GridRefresh, Dialog5.Fields, Dialog7.Vector, Dialog25 and Dialog27.Fields:
 ''' a plain TabControl whose tabs may stand on the left (Alignment), their captions drawn level.
 ''' </summary>
 Public Class DotNetBarTabcontrol

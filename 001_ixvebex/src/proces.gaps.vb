@@ -1,7 +1,7 @@
 Imports MongoDB.Bson
 
 Partial Public Class proces
-    ''' <summary>Code lists read from AppData by proces.3.vb: treasury codes, obligations, declarations, transport operations.</summary>
+    ''' <summary>Code lists read from AppData by proces.UpdateDocs.vb: treasury codes, obligations, declarations, transport operations.</summary>
     Public trez_cdb As New Dictionary(Of String, String)
     Public trez_obl As New Dictionary(Of String, oObl)
     Public decl_cdb As New Dictionary(Of String, String)

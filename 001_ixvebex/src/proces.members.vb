@@ -14,13 +14,13 @@ Partial Public Class proces
     ''' <summary>
     ''' The declarations whose payment obligations analyse_xml reads into plati and opfvls turns
     ''' into payment orders. In the vector their obligations are defined directly (category 2), so
-    ''' they are refused as declaration entries (Dialog7.2, Dialog7.3) and get no outside-vector
-    ''' declaration row (Dialog13.5).
+    ''' they are refused as declaration entries (Dialog7.Load, Dialog7.Vector) and get no outside-vector
+    ''' declaration row (Dialog13.VectorReport).
     ''' </summary>
     Public opfv_tipuri As String() = {"D100", "D101", "D101G", "D108", "D112", "D114", "D212", "D300", "D301", "D307", "D311", "D398", "D710"}
 
     ''' <summary>
-    ''' The text of an ANAF receipt (recipisa), read by proces.31 when the text holds "Index " and
+    ''' The text of an ANAF receipt (recipisa), read by proces.AnalyseDeclaration when the text holds "Index " and
     ''' "i depus ". Groups: 1 upload index, 2 date dd.MM.yyyy, 3 form code, 4 "declaratie unica"
     ''' when the form is named so (it becomes D212), 5 "rectificativ" for a correcting filing,
     ''' 6 month or quarter (Q1-Q4), empty for an annual period, 7 year, 8 CUI/CIF.

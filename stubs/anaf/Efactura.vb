@@ -1,5 +1,5 @@
 ' Stand-in for the tax authority's e-Factura web services (RO e-Factura, FCTEL/rest), as ixvebex
-' calls them (proces.20-22, Dialog19): upload, stareMesaj, descarcare, listaMesajePaginatieFactura
+' calls them (proces.InvoiceUpload, InvoiceAnswer and InvoiceSync, Dialog19): upload, stareMesaj, descarcare, listaMesajePaginatieFactura
 ' and validare/FACT1|FCN, on the certificate hosts (webserviceapl/webservicesp.anaf.ro) and on
 ' api.anaf.ro with an OAuth Bearer token. Each environment (prod, test) keeps its uploads under
 ' <data>/efactura/<env>/: <index>.xml is the file as received, <index>.txt what was found in it

@@ -1,5 +1,5 @@
 ' Stand-in for the tax authority's e-Transport web services (ETRANSPORT/ws/v1), as ixvebex calls
-' them (proces.23-24, Dialog25, Dialog27): upload/ETRANSP/<cui>[/<ver>], stareMesaj/<index> and
+' them (proces.TransportUpload and TransportSync, Dialog25, Dialog27): upload/ETRANSP/<cui>[/<ver>], stareMesaj/<index> and
 ' lista/<days>/<cui>, on webserviceapl.anaf.ro and on api.anaf.ro with an OAuth Bearer token. A
 ' notification (notificare) gets an upload index and a UIT (a correction keeps the UIT it
 ' corrects); a confirmation, a change of vehicle or a deletion (Dialog25) goes through the same

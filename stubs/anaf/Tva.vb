@@ -1,5 +1,5 @@
 ' Stand-in for the tax authority's VAT payers registry (PlatitorTvaRest/api/v8/ws/tva), as
-' ixvebex asks it (proces.36 get_tva; c2fa, j2cf, Dialog7, Dialog27, Dialog13): a POST of a JSON
+' ixvebex asks it (proces.AmefAndVatLookup get_tva; c2fa, j2cf, Dialog7, Dialog27, Dialog13): a POST of a JSON
 ' array of {"cui":N,"data":"yyyy-MM-dd"}, at most 100, answered with each company's general data
 ' and its state on the date asked (VAT registration, VAT on receipt, inactivity, deregistration).
 ' The companies come from the registry files read on each request: stubs/anaf/data/tva/*.xml (next to

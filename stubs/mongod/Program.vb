@@ -7,7 +7,7 @@
 ' when the first argument is "mongodump" / "mongorestore" (mono mongod.exe mongodump --db=...).
 ' The programs look for them as <mongopath>\bin\mongodump(.exe) and <mongopath>\bin\mongorestore,
 ' where mongopath is the greatest folder under C:\Program Files\MongoDB\Server\ that holds
-' bin\mongo.exe (proces.10.vb getmongopath).
+' bin\mongo.exe (proces.Dukintegrator.vb getmongopath).
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading

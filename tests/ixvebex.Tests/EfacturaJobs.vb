@@ -9,7 +9,7 @@ Imports MongoDB.Driver.GridFS
 Imports Xunit
 
 ''' <summary>
-''' The e-Factura jobs of the background worker (proces.20-22) against the tax authority's
+''' The e-Factura jobs of the background worker (proces.InvoiceUpload, InvoiceAnswer and InvoiceSync) against the tax authority's
 ''' stand-in (BELRILIX_TEST_HOSTS), through the program's own import and job routines.
 ''' </summary>
 Public Class EfacturaJobs

@@ -4,7 +4,7 @@ Imports MongoDB.Driver
 Imports Xunit
 
 ''' <summary>
-''' The e-Transport jobs of the background worker (proces.23-24) against the tax authority's
+''' The e-Transport jobs of the background worker (proces.TransportUpload and TransportSync) against the tax authority's
 ''' stand-in, on a declaration composed in Dialog27.
 ''' </summary>
 Public Class EtransportJobs
