@@ -126,7 +126,7 @@ Partial Public Class Form1
         End If
 
         _backgroundWorker.ReportProgress(0, {2, "Calcul"})
-        ' SortedDictionary makes the export and delete order follow TaxpayerId.
+        ' SortedDictionary makes the export and delete order follow Nui.
         Dim zets As New SortedDictionary(Of String, oAmef_ciel)
         ' Date range is half-open, from selLuna inclusive to selendLuna exclusive. Only reports
         ' with nrB above myZzero are read.
@@ -142,45 +142,45 @@ Partial Public Class Form1
         For Each z In amii
             ' A report from an AMEF unknown to the firm aborts the whole run, before anything is
             ' written.
-            If Not _currentFirm.amefs.ContainsKey(z.TaxpayerId) Then
-                e.Result = {"E", "AMEF " & z.TaxpayerId & " nedefinit în BelriLix"}
+            If Not _currentFirm.amefs.ContainsKey(z.Nui) Then
+                e.Result = {"E", "AMEF " & z.Nui & " nedefinit în BelriLix"}
                 myCmd.Close() : cnSql.Close()
                 Exit Sub
-            ElseIf _currentFirm.amefs(z.TaxpayerId).IsSelected Then
-                If Not zets.ContainsKey(z.TaxpayerId) Then zets.Add(z.TaxpayerId, New oAmef_ciel)
-                If Not zets(z.TaxpayerId).zets.ContainsKey(z.ZNumber) Then
+            ElseIf _currentFirm.amefs(z.Nui).IsSelected Then
+                If Not zets.ContainsKey(z.Nui) Then zets.Add(z.Nui, New oAmef_ciel)
+                If Not zets(z.Nui).zets.ContainsKey(z.ZNumber) Then
                     ' The note date comes from the first report seen for that Z number. nzets
                     ' counts distinct Z numbers and drives the progress percentage.
-                    zets(z.TaxpayerId).zets.Add(z.ZNumber, New oZet_saga() With {.data = z.data_RO.ToString("yyyy-MM-dd")})
+                    zets(z.Nui).zets.Add(z.ZNumber, New oZet_saga() With {.data = z.data_RO.ToString("yyyy-MM-dd")})
                     nzets += 1
                 End If
-                zets(z.TaxpayerId).gest = _currentFirm.amefs(z.TaxpayerId).ManagerCode
-                zets(z.TaxpayerId).client = _currentFirm.amefs(z.TaxpayerId).client
-                zets(z.TaxpayerId).zets(z.ZNumber).ReceiptCount += z.ItemCount
+                zets(z.Nui).gest = _currentFirm.amefs(z.Nui).ManagerCode
+                zets(z.Nui).client = _currentFirm.amefs(z.Nui).client
+                zets(z.Nui).zets(z.ZNumber).ReceiptCount += z.ItemCount
                 For Each item In z.PaymentLines
                     Dim taga = ""
-                    If _currentFirm.amefs(z.TaxpayerId).PaymentAccounts.ContainsKey(item.Key) Then
-                        taga = _currentFirm.amefs(z.TaxpayerId).PaymentAccounts(item.Key)
-                    ElseIf Not gestiuniIncomplete.Contains(afis_incas(item.Key - 1) & "-" & z.TaxpayerId) Then
-                        gestiuniIncomplete &= afis_incas(item.Key - 1) & "-" & z.TaxpayerId & ", "
+                    If _currentFirm.amefs(z.Nui).PaymentAccounts.ContainsKey(item.Key) Then
+                        taga = _currentFirm.amefs(z.Nui).PaymentAccounts(item.Key)
+                    ElseIf Not gestiuniIncomplete.Contains(afis_incas(item.Key - 1) & "-" & z.Nui) Then
+                        gestiuniIncomplete &= afis_incas(item.Key - 1) & "-" & z.Nui & ", "
                     End If
                     ' A payment type without an account is left out of the notes. It is only
                     ' reported as information at the end.
                     If taga = "" Then
                         'nu exista contul de plata corespunzator tipului de incasare - incasarea nu se exporta
                     Else
-                        If Not zets(z.TaxpayerId).zets(z.ZNumber).incasari.ContainsKey(item.Key) Then
-                            zets(z.TaxpayerId).zets(z.ZNumber).incasari.Add(item.Key, New oInc_saga() With {.cont = taga})
+                        If Not zets(z.Nui).zets(z.ZNumber).incasari.ContainsKey(item.Key) Then
+                            zets(z.Nui).zets(z.ZNumber).incasari.Add(item.Key, New oInc_saga() With {.cont = taga})
                         End If
-                        zets(z.TaxpayerId).zets(z.ZNumber).incasari(item.Key).total += item.Value
+                        zets(z.Nui).zets(z.ZNumber).incasari(item.Key).total += item.Value
                     End If
                 Next
                 For Each tva In z.coteZ
                     Dim cont = ""
-                    If _currentFirm.amefs(z.TaxpayerId).Quotas.ContainsKey(tva.Key) Then
-                        cont = _currentFirm.amefs(z.TaxpayerId).Quotas(tva.Key)
+                    If _currentFirm.amefs(z.Nui).Quotas.ContainsKey(tva.Key) Then
+                        cont = _currentFirm.amefs(z.Nui).Quotas(tva.Key)
                     Else
-                        e.Result = {"E", "Contul vânzări cu TVA " & tva.Key & "% nedefinit în BelriLix pentru AMEF " & z.TaxpayerId}
+                        e.Result = {"E", "Contul vânzări cu TVA " & tva.Key & "% nedefinit în BelriLix pentru AMEF " & z.Nui}
                         myCmd.Close() : cnSql.Close()
                         Exit Sub
                     End If
@@ -194,14 +194,14 @@ Partial Public Class Form1
                     If cont = "" Then
                         'cota TVA nu e asociata unui cont si nu se exporta (altele)
                     Else
-                        If Not zets(z.TaxpayerId).zets(z.ZNumber).iesiri.ContainsKey(tva.Key) Then
-                            zets(z.TaxpayerId).zets(z.ZNumber).iesiri.Add(tva.Key, New oIes_saga())
+                        If Not zets(z.Nui).zets(z.ZNumber).iesiri.ContainsKey(tva.Key) Then
+                            zets(z.Nui).zets(z.ZNumber).iesiri.Add(tva.Key, New oIes_saga())
                         End If
-                        zets(z.TaxpayerId).zets(z.ZNumber).iesiri(tva.Key).cont = cont
-                        zets(z.TaxpayerId).zets(z.ZNumber).iesiri(tva.Key).total += tva.Value.valOp
-                        zets(z.TaxpayerId).zets(z.ZNumber).iesiri(tva.Key).Vat += tva.Value.Vat
-                        zets(z.TaxpayerId).zets(z.ZNumber).total += tva.Value.valOp
-                        zets(z.TaxpayerId).zets(z.ZNumber).Vat += tva.Value.Vat
+                        zets(z.Nui).zets(z.ZNumber).iesiri(tva.Key).cont = cont
+                        zets(z.Nui).zets(z.ZNumber).iesiri(tva.Key).total += tva.Value.valOp
+                        zets(z.Nui).zets(z.ZNumber).iesiri(tva.Key).Vat += tva.Value.Vat
+                        zets(z.Nui).zets(z.ZNumber).total += tva.Value.valOp
+                        zets(z.Nui).zets(z.ZNumber).Vat += tva.Value.Vat
                     End If
                 Next
             End If

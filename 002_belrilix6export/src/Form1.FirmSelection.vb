@@ -168,11 +168,11 @@ Partial Public Class Form1
             If csDict.ContainsKey(rz.FirmId) Then
                 frmDict(rz.FirmId).firma = csDict.Item(rz.FirmId)
             End If
-            If Not frmDict(rz.FirmId).amefs.ContainsKey(rz.TaxpayerId) Then
+            If Not frmDict(rz.FirmId).amefs.ContainsKey(rz.Nui) Then
                 Dim amef As New oAmef
-                frmDict(rz.FirmId).amefs.Add(rz.TaxpayerId, amef)
+                frmDict(rz.FirmId).amefs.Add(rz.Nui, amef)
             End If
-            frmDict(rz.FirmId).amefs(rz.TaxpayerId).IsUtilityClient = True
+            frmDict(rz.FirmId).amefs(rz.Nui).IsUtilityClient = True
         Next
 
         For Each fm As KeyValuePair(Of Long, CompanyProfile) In frmDict

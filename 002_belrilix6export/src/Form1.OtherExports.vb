@@ -67,13 +67,13 @@ Partial Public Class Form1
                                                                                                Builders(Of Receipt).Filter.Lt("data", selendLuna))).ToList()
 
         For Each rz As Receipt In myrz
-            If Not _currentFirm.amefs.ContainsKey(rz.TaxpayerId) Then
-                e.Result = {"E", "AMEF " & rz.TaxpayerId & " nedefinit în BelriLix"}
+            If Not _currentFirm.amefs.ContainsKey(rz.Nui) Then
+                e.Result = {"E", "AMEF " & rz.Nui & " nedefinit în BelriLix"}
                 Exit Sub
             End If
 
-            If _currentFirm.amefs.Item(rz.TaxpayerId).IsSelected Then
-                myshet &= rz.Id & ";" & rz.FirmId & ";" & rz.TaxpayerId & ";" & rz.data_RO.ToString("yyyy-MM-dd") & ";" & rz.ZNumber & ";" & rz.ItemCount
+            If _currentFirm.amefs.Item(rz.Nui).IsSelected Then
+                myshet &= rz.Id & ";" & rz.FirmId & ";" & rz.Nui & ";" & rz.data_RO.ToString("yyyy-MM-dd") & ";" & rz.ZNumber & ";" & rz.ItemCount
 
                 For Each c In afis_cotas
                     myshet &= ";"
@@ -182,15 +182,15 @@ Partial Public Class Form1
                                                                                                Builders(Of Receipt).Filter.Lt("data", selendLuna))).ToList()
 
             For Each rz As Receipt In myrz
-                If Not _currentFirm.amefs.ContainsKey(rz.TaxpayerId) Then
-                    e.Result = {"E", "AMEF " & rz.TaxpayerId & " nedefinit în BelriLix"}
+                If Not _currentFirm.amefs.ContainsKey(rz.Nui) Then
+                    e.Result = {"E", "AMEF " & rz.Nui & " nedefinit în BelriLix"}
                     Exit Sub
                 End If
 
-                If _currentFirm.amefs.Item(rz.TaxpayerId).IsSelected Then
+                If _currentFirm.amefs.Item(rz.Nui).IsSelected Then
                     ct += 1
                     mylin.Clear()
-                    mylin.AddRange({rz.Id, rz.FirmId, rz.TaxpayerId, rz.data_RO, rz.ZNumber, rz.ItemCount})
+                    mylin.AddRange({rz.Id, rz.FirmId, rz.Nui, rz.data_RO, rz.ZNumber, rz.ItemCount})
 
                     For Each c In afis_cotas
                         If rz.coteZ.ContainsKey(c.ToString) AndAlso Math.Round(rz.coteZ.Item(c.ToString).valOp, 2) > myZzero Then

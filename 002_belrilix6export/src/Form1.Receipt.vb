@@ -45,7 +45,7 @@ Partial Public Class Form1
         End Property
 
         <MongoDB.Bson.Serialization.Attributes.BsonElement("nui")>
-        Public Property TaxpayerId As Long
+        Public Property Nui As Long
             Get
                 Return _uniqueNumber
             End Get

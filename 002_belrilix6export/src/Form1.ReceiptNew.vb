@@ -2,7 +2,7 @@ Partial Public Class Form1
     Partial Public Class Receipt
         Public Sub New()
             FirmId = 0
-            TaxpayerId = 0
+            Nui = 0
             [Date] = Date.MinValue
             ZNumber = 0
             recip_id = 0

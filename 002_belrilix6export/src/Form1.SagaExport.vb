@@ -48,17 +48,17 @@ Partial Public Class Form1
 
         cont_inctot = ""
         For Each rz As Receipt In rzs
-            If _currentFirm.amefs.ContainsKey(rz.TaxpayerId) Then
-                If _currentFirm.amefs(rz.TaxpayerId).IsSelected Then
-                    If Not amefs.ContainsKey(rz.TaxpayerId) Then
-                        amefs.Add(rz.TaxpayerId, New oAmef_saga)
+            If _currentFirm.amefs.ContainsKey(rz.Nui) Then
+                If _currentFirm.amefs(rz.Nui).IsSelected Then
+                    If Not amefs.ContainsKey(rz.Nui) Then
+                        amefs.Add(rz.Nui, New oAmef_saga)
                     End If
-                    If Not amefs(rz.TaxpayerId).zets.ContainsKey(rz.ZNumber) Then
-                        amefs(rz.TaxpayerId).zets.Add(rz.ZNumber, New oZet_saga With {.data = rz.data_RO.ToString("yyyy-MM-dd")})
+                    If Not amefs(rz.Nui).zets.ContainsKey(rz.ZNumber) Then
+                        amefs(rz.Nui).zets.Add(rz.ZNumber, New oZet_saga With {.data = rz.data_RO.ToString("yyyy-MM-dd")})
                         nre += 1
                     End If
-                    amefs(rz.TaxpayerId).acti = _currentFirm.amefs(rz.TaxpayerId).Activity
-                    amefs(rz.TaxpayerId).zets(rz.ZNumber).ReceiptCount += rz.ItemCount
+                    amefs(rz.Nui).acti = _currentFirm.amefs(rz.Nui).Activity
+                    amefs(rz.Nui).zets(rz.ZNumber).ReceiptCount += rz.ItemCount
                     For Each pl As KeyValuePair(Of String, Decimal) In rz.PaymentLines
                         Dim cti As String = ""
                         If IsPostSale Then
@@ -68,46 +68,46 @@ Partial Public Class Form1
                                 cti = "0000000000000002"
                             End If
                         Else
-                            If _currentFirm.amefs(rz.TaxpayerId).PaymentAccounts.ContainsKey(pl.Key) Then
-                                cti = _currentFirm.amefs(rz.TaxpayerId).PaymentAccounts(pl.Key)
+                            If _currentFirm.amefs(rz.Nui).PaymentAccounts.ContainsKey(pl.Key) Then
+                                cti = _currentFirm.amefs(rz.Nui).PaymentAccounts(pl.Key)
                             Else
-                                If Not cont_inctot.Contains(afis_incas(pl.Key - 1) & "-" & rz.TaxpayerId) Then
-                                    cont_inctot += afis_incas(pl.Key - 1) & "-" & rz.TaxpayerId & ", "
+                                If Not cont_inctot.Contains(afis_incas(pl.Key - 1) & "-" & rz.Nui) Then
+                                    cont_inctot += afis_incas(pl.Key - 1) & "-" & rz.Nui & ", "
                                 End If
                             End If
                         End If
                         If cti <> "" Then
-                            If Not amefs(rz.TaxpayerId).zets(rz.ZNumber).incasari.ContainsKey(pl.Key) Then
-                                amefs(rz.TaxpayerId).zets(rz.ZNumber).incasari.Add(pl.Key, New oInc_saga With {.cont = cti})
+                            If Not amefs(rz.Nui).zets(rz.ZNumber).incasari.ContainsKey(pl.Key) Then
+                                amefs(rz.Nui).zets(rz.ZNumber).incasari.Add(pl.Key, New oInc_saga With {.cont = cti})
                             End If
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).incasari(pl.Key).total += pl.Value
+                            amefs(rz.Nui).zets(rz.ZNumber).incasari(pl.Key).total += pl.Value
                         End If
                     Next
                     For Each cz As KeyValuePair(Of String, ReceiptLine) In rz.coteZ
                         Dim cts As String = ""
-                        If _currentFirm.amefs(rz.TaxpayerId).Quotas.ContainsKey(cz.Key) Then
-                            cts = _currentFirm.amefs(rz.TaxpayerId).Quotas(cz.Key)
+                        If _currentFirm.amefs(rz.Nui).Quotas.ContainsKey(cz.Key) Then
+                            cts = _currentFirm.amefs(rz.Nui).Quotas(cz.Key)
                         ElseIf IsPostSale Then
                             cts = "Nedefinit"
                         Else
-                            e.Result = {"E", "Contul vânzări cu TVA " & cz.Key & "% nedefinit în BelriLix pentru AMEF " & rz.TaxpayerId}
+                            e.Result = {"E", "Contul vânzări cu TVA " & cz.Key & "% nedefinit în BelriLix pentru AMEF " & rz.Nui}
                             conn.Close()
                             Exit Sub
                         End If
                         If cts <> "" Then
-                            If Not amefs(rz.TaxpayerId).zets(rz.ZNumber).iesiri.ContainsKey(cz.Key) Then
-                                amefs(rz.TaxpayerId).zets(rz.ZNumber).iesiri.Add(cz.Key, New oIes_saga)
+                            If Not amefs(rz.Nui).zets(rz.ZNumber).iesiri.ContainsKey(cz.Key) Then
+                                amefs(rz.Nui).zets(rz.ZNumber).iesiri.Add(cz.Key, New oIes_saga)
                             End If
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).iesiri(cz.Key).cont = cts
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).iesiri(cz.Key).total += cz.Value.valOp
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).iesiri(cz.Key).Vat += cz.Value.Vat
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).total += cz.Value.valOp
-                            amefs(rz.TaxpayerId).zets(rz.ZNumber).Vat += cz.Value.Vat
+                            amefs(rz.Nui).zets(rz.ZNumber).iesiri(cz.Key).cont = cts
+                            amefs(rz.Nui).zets(rz.ZNumber).iesiri(cz.Key).total += cz.Value.valOp
+                            amefs(rz.Nui).zets(rz.ZNumber).iesiri(cz.Key).Vat += cz.Value.Vat
+                            amefs(rz.Nui).zets(rz.ZNumber).total += cz.Value.valOp
+                            amefs(rz.Nui).zets(rz.ZNumber).Vat += cz.Value.Vat
                         End If
                     Next
                 End If
             Else
-                e.Result = {"E", "AMEF " & rz.TaxpayerId & " nedefinit în BelriLix"}
+                e.Result = {"E", "AMEF " & rz.Nui & " nedefinit în BelriLix"}
                 conn.Close()
                 Exit Sub
             End If

@@ -67,17 +67,17 @@ Partial Public Class Form1
         For Each zz In zzz
             ' Every device with receipts gets an entry, but only selected devices collect rates
             ' and payment types, so unselected rows never turn yellow.
-            If Not amefsupdate.ContainsKey(zz.TaxpayerId) Then amefsupdate.Add(zz.TaxpayerId, New oAmef())
-            If sidzs.Contains(zz.TaxpayerId) Then
+            If Not amefsupdate.ContainsKey(zz.Nui) Then amefsupdate.Add(zz.Nui, New oAmef())
+            If sidzs.Contains(zz.Nui) Then
                 zdisp = zdisp + 1
                 For Each pl In zz.PaymentLines
-                    If Not amefsupdate(zz.TaxpayerId).PaymentAccounts.ContainsKey(pl.Key) Then
-                        amefsupdate(zz.TaxpayerId).PaymentAccounts.Add(pl.Key, 1)
+                    If Not amefsupdate(zz.Nui).PaymentAccounts.ContainsKey(pl.Key) Then
+                        amefsupdate(zz.Nui).PaymentAccounts.Add(pl.Key, 1)
                     End If
                 Next
                 For Each ct In zz.coteZ
-                    If Not amefsupdate(zz.TaxpayerId).Quotas.ContainsKey(ct.Key) Then
-                        amefsupdate(zz.TaxpayerId).Quotas.Add(ct.Key, 1)
+                    If Not amefsupdate(zz.Nui).Quotas.ContainsKey(ct.Key) Then
+                        amefsupdate(zz.Nui).Quotas.Add(ct.Key, 1)
                     End If
                 Next
             End If

@@ -70,38 +70,38 @@ Partial Public Class Form1
         For Each r In qrz
             ' This runs before the IsSelected check, so one undefined register aborts the whole
             ' export, even when that register is not selected.
-            If Not _currentFirm.amefs.ContainsKey(r.TaxpayerId) Then
-                e.Result = {"E", "AMEF " & r.TaxpayerId & " nedefinit în BelriLix"}
+            If Not _currentFirm.amefs.ContainsKey(r.Nui) Then
+                e.Result = {"E", "AMEF " & r.Nui & " nedefinit în BelriLix"}
                 Exit Sub
             End If
 
-            If _currentFirm.amefs(r.TaxpayerId).IsSelected Then
+            If _currentFirm.amefs(r.Nui).IsSelected Then
 
-                If _currentFirm.amefs(r.TaxpayerId).ManagerCode = "" Then
-                    e.Result = {"E", "Gestiune nedefinită în BelriLix pentru AMEF " & r.TaxpayerId}
+                If _currentFirm.amefs(r.Nui).ManagerCode = "" Then
+                    e.Result = {"E", "Gestiune nedefinită în BelriLix pentru AMEF " & r.Nui}
                     Exit Sub
                 End If
-                If _currentFirm.SoftwareName = "Winmentor" AndAlso _currentFirm.amefs(r.TaxpayerId).casalei = "" Then
-                    e.Result = {"E", "Casa lei nedefinită în BelriLix pentru AMEF " & r.TaxpayerId}
+                If _currentFirm.SoftwareName = "Winmentor" AndAlso _currentFirm.amefs(r.Nui).casalei = "" Then
+                    e.Result = {"E", "Casa lei nedefinită în BelriLix pentru AMEF " & r.Nui}
                     Exit Sub
                 End If
-                Dim ggg As String = _currentFirm.amefs(r.TaxpayerId).ManagerCode.Replace(".", "·")
-                If Not amefs.ContainsKey(r.TaxpayerId) Then
-                    amefs.Add(r.TaxpayerId, New oAmef_wm With {.gest = ggg})
+                Dim ggg As String = _currentFirm.amefs(r.Nui).ManagerCode.Replace(".", "·")
+                If Not amefs.ContainsKey(r.Nui) Then
+                    amefs.Add(r.Nui, New oAmef_wm With {.gest = ggg})
                 End If
-                If Not amefs(r.TaxpayerId).zets.ContainsKey(r.ZNumber) Then
-                    amefs(r.TaxpayerId).zets.Add(r.ZNumber, New WmDailyReport With {.data = r.data_RO.ToString("yyyy-MM-dd")})
+                If Not amefs(r.Nui).zets.ContainsKey(r.ZNumber) Then
+                    amefs(r.Nui).zets.Add(r.ZNumber, New WmDailyReport With {.data = r.data_RO.ToString("yyyy-MM-dd")})
                 End If
-                amefs(r.TaxpayerId).zets(r.ZNumber).ReceiptCount += r.ItemCount
+                amefs(r.Nui).zets(r.ZNumber).ReceiptCount += r.ItemCount
                 For Each kvp In r.PaymentLines
                     Dim tip_incasare As String = ""
-                    If _currentFirm.amefs(r.TaxpayerId).PaymentAccounts.ContainsKey(kvp.Key) Then
-                        tip_incasare = _currentFirm.amefs(r.TaxpayerId).PaymentAccounts(kvp.Key)
+                    If _currentFirm.amefs(r.Nui).PaymentAccounts.ContainsKey(kvp.Key) Then
+                        tip_incasare = _currentFirm.amefs(r.Nui).PaymentAccounts(kvp.Key)
                         If _currentFirm.SoftwareName = "Winmentor" Then
                             ' For Winmentor, a configured account must name one of these five
                             ' payment types, or the export stops.
-                            If Not {"Cash", "NUMERAR", "CARD", "BONVALORIC", "CEC"}.Contains(_currentFirm.amefs(r.TaxpayerId).PaymentAccounts(kvp.Key)) Then
-                                e.Result = {"E", "Tip de încasare necunoscut (" & _currentFirm.amefs(r.TaxpayerId).PaymentAccounts(kvp.Key) & ") pentru AMEF " & r.TaxpayerId}
+                            If Not {"Cash", "NUMERAR", "CARD", "BONVALORIC", "CEC"}.Contains(_currentFirm.amefs(r.Nui).PaymentAccounts(kvp.Key)) Then
+                                e.Result = {"E", "Tip de încasare necunoscut (" & _currentFirm.amefs(r.Nui).PaymentAccounts(kvp.Key) & ") pentru AMEF " & r.Nui}
                                 Exit Sub
                             End If
                         End If
@@ -124,28 +124,28 @@ Partial Public Class Form1
                     ' written as a payment line in the text file.
                     If tip_incasare = "NUMERAR" Then tip_incasare = "Cash"
                     If _currentFirm.SoftwareName = "WME" Then
-                        If _currentFirm.amefs(r.TaxpayerId).CashLines.ContainsKey(kvp.Key) Then
-                            If Not amefs(r.TaxpayerId).casl.ContainsKey(tip_incasare) Then
-                                amefs(r.TaxpayerId).casl.Add(tip_incasare, _currentFirm.amefs(r.TaxpayerId).CashLines(kvp.Key))
+                        If _currentFirm.amefs(r.Nui).CashLines.ContainsKey(kvp.Key) Then
+                            If Not amefs(r.Nui).casl.ContainsKey(tip_incasare) Then
+                                amefs(r.Nui).casl.Add(tip_incasare, _currentFirm.amefs(r.Nui).CashLines(kvp.Key))
                             End If
                         Else
                             ' Payment code n is shown through afis_incas(n - 1).
-                            e.Result = {"E", "Casa" & afis_incas(CInt(kvp.Key - 1)) & " nedefinită în BelriLix pentru AMEF " & r.TaxpayerId}
+                            e.Result = {"E", "Casa" & afis_incas(CInt(kvp.Key - 1)) & " nedefinită în BelriLix pentru AMEF " & r.Nui}
                             Exit Sub
                         End If
                     End If
-                    If Not amefs(r.TaxpayerId).zets(r.ZNumber).incas.ContainsKey(tip_incasare) Then
-                        amefs(r.TaxpayerId).zets(r.ZNumber).incas.Add(tip_incasare, 0)
+                    If Not amefs(r.Nui).zets(r.ZNumber).incas.ContainsKey(tip_incasare) Then
+                        amefs(r.Nui).zets(r.ZNumber).incas.Add(tip_incasare, 0)
                     End If
-                    amefs(r.TaxpayerId).zets(r.ZNumber).incas(tip_incasare) += kvp.Value
+                    amefs(r.Nui).zets(r.ZNumber).incas(tip_incasare) += kvp.Value
                 Next
                 For Each kvpZ In r.coteZ
-                    If Not amefs(r.TaxpayerId).zets(r.ZNumber).cots.ContainsKey(kvpZ.Key) Then
-                        If Not _currentFirm.amefs(r.TaxpayerId).Quotas.ContainsKey(kvpZ.Key) Then
-                            e.Result = {"E", "Cod Intern vânzări cu TVA " & kvpZ.Key & "% nedefinit în BelriLix pentru AMEF " & r.TaxpayerId}
+                    If Not amefs(r.Nui).zets(r.ZNumber).cots.ContainsKey(kvpZ.Key) Then
+                        If Not _currentFirm.amefs(r.Nui).Quotas.ContainsKey(kvpZ.Key) Then
+                            e.Result = {"E", "Cod Intern vânzări cu TVA " & kvpZ.Key & "% nedefinit în BelriLix pentru AMEF " & r.Nui}
                             Exit Sub
                         End If
-                        amefs(r.TaxpayerId).zets(r.ZNumber).cots.Add(kvpZ.Key, New WmQuotaLine With {.item = _currentFirm.amefs(r.TaxpayerId).Quotas(kvpZ.Key)})
+                        amefs(r.Nui).zets(r.ZNumber).cots.Add(kvpZ.Key, New WmQuotaLine With {.item = _currentFirm.amefs(r.Nui).Quotas(kvpZ.Key)})
                     End If
                     Dim ada As Decimal = 0
                     Dim msg As String = ""
@@ -173,15 +173,15 @@ Partial Public Class Form1
 
                     ' The ratio depends only on month, manager and rate, so rewriting it for each
                     ' receipt keeps the same value.
-                    amefs(r.TaxpayerId).zets(r.ZNumber).cots(kvpZ.Key).Markup = ada
+                    amefs(r.Nui).zets(r.ZNumber).cots(kvpZ.Key).Markup = ada
                     ' Purchase cost is the net sale times (1 - markup). For example, valOp 119
                     ' with Vat 19 and markup 0.25 gives (119 - 19) * 0.75 = 75. A zero or negative
                     ' markup adds nothing, which later zeroes val_ns.
-                    If ada > 0 Then amefs(r.TaxpayerId).zets(r.ZNumber).cots(kvpZ.Key).Purchases += (kvpZ.Value.valOp - kvpZ.Value.Vat) * (1 - ada)
-                    amefs(r.TaxpayerId).zets(r.ZNumber).cots(kvpZ.Key).val += kvpZ.Value.valOp
+                    If ada > 0 Then amefs(r.Nui).zets(r.ZNumber).cots(kvpZ.Key).Purchases += (kvpZ.Value.valOp - kvpZ.Value.Vat) * (1 - ada)
+                    amefs(r.Nui).zets(r.ZNumber).cots(kvpZ.Key).val += kvpZ.Value.valOp
                     ' One status code is appended per receipt line, so the text repeats the code
                     ' once for each contributing receipt.
-                    amefs(r.TaxpayerId).zets(r.ZNumber).cots(kvpZ.Key).err += msg
+                    amefs(r.Nui).zets(r.ZNumber).cots(kvpZ.Key).err += msg
                 Next
             End If
         Next
