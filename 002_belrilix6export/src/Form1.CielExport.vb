@@ -156,7 +156,7 @@ Partial Public Class Form1
                 End If
                 zets(z.Nui).gest = _currentFirm.amefs(z.Nui).ManagerCode
                 zets(z.Nui).client = _currentFirm.amefs(z.Nui).client
-                zets(z.Nui).zets(z.ZNumber).ReceiptCount += z.ItemCount
+                zets(z.Nui).zets(z.ZNumber).ReceiptCount += z.ReceiptCount
                 For Each item In z.PaymentLines
                     Dim taga = ""
                     If _currentFirm.amefs(z.Nui).PaymentAccounts.ContainsKey(item.Key) Then

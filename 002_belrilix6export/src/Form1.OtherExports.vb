@@ -73,7 +73,7 @@ Partial Public Class Form1
             End If
 
             If _currentFirm.amefs.Item(rz.Nui).IsSelected Then
-                myshet &= rz.Id & ";" & rz.FirmId & ";" & rz.Nui & ";" & rz.data_RO.ToString("yyyy-MM-dd") & ";" & rz.ZNumber & ";" & rz.ItemCount
+                myshet &= rz.Id & ";" & rz.FirmId & ";" & rz.Nui & ";" & rz.data_RO.ToString("yyyy-MM-dd") & ";" & rz.ZNumber & ";" & rz.ReceiptCount
 
                 For Each c In afis_cotas
                     myshet &= ";"
@@ -190,7 +190,7 @@ Partial Public Class Form1
                 If _currentFirm.amefs.Item(rz.Nui).IsSelected Then
                     ct += 1
                     mylin.Clear()
-                    mylin.AddRange({rz.Id, rz.FirmId, rz.Nui, rz.data_RO, rz.ZNumber, rz.ItemCount})
+                    mylin.AddRange({rz.Id, rz.FirmId, rz.Nui, rz.data_RO, rz.ZNumber, rz.ReceiptCount})
 
                     For Each c In afis_cotas
                         If rz.coteZ.ContainsKey(c.ToString) AndAlso Math.Round(rz.coteZ.Item(c.ToString).valOp, 2) > myZzero Then

@@ -16,7 +16,7 @@ Partial Public Class Form1
         Private _zetNumber As Integer
         Private _recip_id As Long
         Private _recip_data As Date
-        Private _itemCount As Integer
+        Private _receiptCount As Integer
         Private _total2 As Decimal
         Private _coteZ As SortedDictionary(Of String, ReceiptLine)
         Private _payments As SortedDictionary(Of String, Decimal)
@@ -97,12 +97,12 @@ Partial Public Class Form1
         End Property
 
         <MongoDB.Bson.Serialization.Attributes.BsonElement("nrB")>
-        Public Property ItemCount As Integer
+        Public Property ReceiptCount As Integer
             Get
-                Return _itemCount
+                Return _receiptCount
             End Get
             Set(value As Integer)
-                _itemCount = value
+                _receiptCount = value
             End Set
         End Property
 

@@ -7,7 +7,7 @@ Partial Public Class Form1
             ZNumber = 0
             recip_id = 0
             recip_data = Date.MinValue
-            ItemCount = 0
+            ReceiptCount = 0
             Total = 0
             coteZ = New SortedDictionary(Of String, ReceiptLine)
             PaymentLines = New SortedDictionary(Of String, Decimal)

@@ -58,7 +58,7 @@ Partial Public Class Form1
                         nre += 1
                     End If
                     amefs(rz.Nui).acti = _currentFirm.amefs(rz.Nui).Activity
-                    amefs(rz.Nui).zets(rz.ZNumber).ReceiptCount += rz.ItemCount
+                    amefs(rz.Nui).zets(rz.ZNumber).ReceiptCount += rz.ReceiptCount
                     For Each pl As KeyValuePair(Of String, Decimal) In rz.PaymentLines
                         Dim cti As String = ""
                         If IsPostSale Then

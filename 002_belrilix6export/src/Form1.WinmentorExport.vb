@@ -92,7 +92,7 @@ Partial Public Class Form1
                 If Not amefs(r.Nui).zets.ContainsKey(r.ZNumber) Then
                     amefs(r.Nui).zets.Add(r.ZNumber, New WmDailyReport With {.data = r.data_RO.ToString("yyyy-MM-dd")})
                 End If
-                amefs(r.Nui).zets(r.ZNumber).ReceiptCount += r.ItemCount
+                amefs(r.Nui).zets(r.ZNumber).ReceiptCount += r.ReceiptCount
                 For Each kvp In r.PaymentLines
                     Dim tip_incasare As String = ""
                     If _currentFirm.amefs(r.Nui).PaymentAccounts.ContainsKey(kvp.Key) Then

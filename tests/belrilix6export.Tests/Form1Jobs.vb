@@ -74,7 +74,7 @@ Public Class Form1Jobs
     End Sub
 
     Private Function Z(nui As Long, zet As Integer, data As Date, nrB As Integer, cote As Object(), pl As Object()) As Receipt
-        Dim r As New Receipt With {.Id = Cui & "_" & nui & "_" & zet, .FirmId = Cui, .Nui = nui, .ZNumber = zet, .[Date] = data, .ItemCount = nrB}
+        Dim r As New Receipt With {.Id = Cui & "_" & nui & "_" & zet, .FirmId = Cui, .Nui = nui, .ZNumber = zet, .[Date] = data, .ReceiptCount = nrB}
         For i = 0 To cote.Length - 1 Step 3
             r.coteZ.Add(cote(i), New ReceiptLine With {.valOp = cote(i + 1), .Vat = cote(i + 2)})
         Next
