@@ -17,7 +17,7 @@ Partial Public Class Form1
         Private _recip_id As Long
         Private _recip_data As Date
         Private _receiptCount As Integer
-        Private _total2 As Decimal
+        Private _total As Decimal
         Private _coteZ As SortedDictionary(Of String, ReceiptLine)
         Private _payments As SortedDictionary(Of String, Decimal)
 
@@ -109,10 +109,10 @@ Partial Public Class Form1
         <MongoDB.Bson.Serialization.Attributes.BsonElement("totB")>
         Public Property Total As Decimal
             Get
-                Return _total2
+                Return _total
             End Get
             Set(value As Decimal)
-                _total2 = value
+                _total = value
             End Set
         End Property
 
