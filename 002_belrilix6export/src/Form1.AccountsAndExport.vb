@@ -80,7 +80,7 @@ Partial Public Class Form1
 
                         ' Booleans are written as 1 or 0, the same "0" test the import uses.
                         If fm.IncludeOutgoing Then iesi = 1
-                        If fm.ShowZeroTaxpayers Then znui = 1
+                        If fm.ZWithNui Then znui = 1
                         If amef.Value.IsSelected Then sel = 1
 
                         oir.Clear()
@@ -302,7 +302,7 @@ Partial Public Class Form1
                             If hdr.Item("ZcuNUI") > -1 Then
                                 Dim znui = True
                                 If CStr(ws.Cells(r, hdr.Item("ZcuNUI")).Value) = "0" Then znui = False
-                                ld.Item(CUI).ShowZeroTaxpayers = znui
+                                ld.Item(CUI).ZWithNui = znui
                             End If
 
                             If hdr.Item("Selectat") > -1 Then

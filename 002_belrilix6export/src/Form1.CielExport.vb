@@ -214,9 +214,9 @@ Partial Public Class Form1
                 For Each zet In ame.Value.zets
                     Dim nume = ""
                     ' The note number must be built exactly as in the add branch, or deletion will
-                    ' not find the notes. Without ShowZeroTaxpayers, leading zeros are dropped
+                    ' not find the notes. Without ZWithNui, leading zeros are dropped
                     ' ("0042" gives "Z42"), and a non-numeric key gives "Z0".
-                    If _currentFirm.ShowZeroTaxpayers Then
+                    If _currentFirm.ZWithNui Then
                         nume = "Z" & zet.Key & "-" & ame.Key
                     Else
                         Dim znui As Integer = 0
@@ -249,7 +249,7 @@ Partial Public Class Form1
             For Each ame In zets
                 For Each zet In ame.Value.zets
                     Dim nume = ""
-                    If _currentFirm.ShowZeroTaxpayers Then
+                    If _currentFirm.ZWithNui Then
                         nume = "Z" & zet.Key & "-" & ame.Key
                     Else
                         Dim znui As Integer = 0

@@ -264,7 +264,7 @@ Partial Public Class Form1
                 fsoft.Text = ""
             End If
             fiesiri.Checked = _currentFirm.IncludeOutgoing
-            NoNuiCheckBox.Checked = _currentFirm.ShowZeroTaxpayers
+            NoNuiCheckBox.Checked = _currentFirm.ZWithNui
             Dim i As Integer = 0
             For Each amef As KeyValuePair(Of String, oAmef) In _currentFirm.amefs
 
@@ -332,7 +332,7 @@ Partial Public Class Form1
         updatemyFm()
     End Sub
     Private Sub fznui_Click(sender As Object, e As EventArgs) Handles NoNuiCheckBox.Click
-        _currentFirm.ShowZeroTaxpayers = NoNuiCheckBox.Checked
+        _currentFirm.ZWithNui = NoNuiCheckBox.Checked
         updatemyFm()
     End Sub
 

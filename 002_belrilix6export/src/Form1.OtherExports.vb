@@ -305,7 +305,7 @@ irSet:
         <BsonElement("iesi")>
         Public Property IncludeOutgoing As Boolean = True
         <BsonElement("znui")>
-        Public Property ShowZeroTaxpayers As Boolean = True
+        Public Property ZWithNui As Boolean = True
         Public Property amefs As New SortedDictionary(Of String, oAmef)
         Public Property lunas As New SortedDictionary(Of String, oLuna)
     End Class

@@ -117,7 +117,7 @@ Partial Public Class Form1
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 For Each zet As KeyValuePair(Of String, oZet_saga) In amef.Value.zets
                     Dim pch_ndp As String = ""
-                    If _currentFirm.ShowZeroTaxpayers Then
+                    If _currentFirm.ZWithNui Then
                         pch_ndp = "Z" & zet.Key & "-" & amef.Key
                     Else
                         Dim xx As Integer = 0
@@ -303,7 +303,7 @@ Partial Public Class Form1
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 For Each zet As KeyValuePair(Of String, oZet_saga) In amef.Value.zets
                     Dim pch_ndp As String = ""
-                    If _currentFirm.ShowZeroTaxpayers Then
+                    If _currentFirm.ZWithNui Then
                         pch_ndp = "Z" & zet.Key & "-" & amef.Key
                     Else
                         Dim xx As Integer = 0

@@ -244,7 +244,7 @@ Public Class Form1Jobs
         a.lunas.Add("2026-10", New oLuna)
         a.lunas("2026-10").gests.Add("G·1", New oGest)
         a.lunas("2026-10").gests("G·1").conts.Add("371_19", 1000.5D)
-        Dim b As New CompanyProfile With {.Id = 87654321, .firma = "Beta SA", .SoftwareName = "Saga", .IncludeOutgoing = False, .ShowZeroTaxpayers = False}
+        Dim b As New CompanyProfile With {.Id = 87654321, .firma = "Beta SA", .SoftwareName = "Saga", .IncludeOutgoing = False, .ZWithNui = False}
         b.amefs.Add("3333", New oAmef With {.IsUtilityClient = True, .client = "4111.1", .Activity = "A1"})
         b.amefs("3333").Quotas.Add("0", "707")
         b.amefs("3333").PaymentAccounts.Add("3", "5311")
