@@ -219,9 +219,9 @@ Partial Public Class Form1
                     If _currentFirm.ZWithNui Then
                         nume = "Z" & zet.Key & "-" & ame.Key
                     Else
-                        Dim znui As Integer = 0
-                        Integer.TryParse(zet.Key, znui)
-                        nume = "Z" & znui.ToString
+                        Dim znr As Integer = 0
+                        Integer.TryParse(zet.Key, znr)
+                        nume = "Z" & znr.ToString
                     End If
 
                     ' Matches by number and date. The auto-number row and the child notes are
@@ -252,9 +252,9 @@ Partial Public Class Form1
                     If _currentFirm.ZWithNui Then
                         nume = "Z" & zet.Key & "-" & ame.Key
                     Else
-                        Dim znui As Integer = 0
-                        Integer.TryParse(zet.Key, znui)
-                        nume = "Z" & znui.ToString
+                        Dim znr As Integer = 0
+                        Integer.TryParse(zet.Key, znr)
+                        nume = "Z" & znr.ToString
                     End If
 
                     ' A Z already present with the same number and date is skipped, so a rerun
