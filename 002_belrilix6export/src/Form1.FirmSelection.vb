@@ -148,9 +148,9 @@ Partial Public Class Form1
             ' made in this pass.
             frmJson.Add(fm.Id, fm.ToJson)
             For Each amef As KeyValuePair(Of String, oAmef) In fm.amefs
-                ' Every taxpayer flag is cleared first, so only taxpayers found in receipts end up
+                ' Every used flag is cleared first, so only AMEFs found in receipts end up
                 ' flagged.
-                amef.Value.IsUtilityClient = False
+                amef.Value.IsUsed = False
             Next
             frmDict.Add(fm.Id, fm)
         Next
@@ -172,7 +172,7 @@ Partial Public Class Form1
                 Dim amef As New oAmef
                 frmDict(rz.FirmId).amefs.Add(rz.Nui, amef)
             End If
-            frmDict(rz.FirmId).amefs(rz.Nui).IsUtilityClient = True
+            frmDict(rz.FirmId).amefs(rz.Nui).IsUsed = True
         Next
 
         For Each fm As KeyValuePair(Of Long, CompanyProfile) In frmDict
@@ -294,8 +294,8 @@ Partial Public Class Form1
                 Next
 
                 Dim rgb As Color = Color.LightGray
-                ' Green marks a taxpayer seen in receipts during the last load.
-                If amef.Value.IsUtilityClient Then rgb = Color.PaleGreen
+                ' Green marks an AMEF seen in receipts during the last load.
+                If amef.Value.IsUsed Then rgb = Color.PaleGreen
                 DataGridView1.Rows(i).DefaultCellStyle.BackColor = rgb
                 i += 1
             Next

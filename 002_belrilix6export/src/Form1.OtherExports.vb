@@ -312,7 +312,7 @@ irSet:
 
     Public Class oAmef
         <BsonElement("util")>
-        Public Property IsUtilityClient As Boolean = False
+        Public Property IsUsed As Boolean = False
         <BsonElement("sel")>
         Public Property IsSelected As Boolean = True
         Public Property client As String = ""

@@ -237,15 +237,15 @@ Public Class Form1Jobs
     Public Sub Conturi_xlsx_round_trips_through_the_database()
         ' Two firms as Form1's load keeps them: named in cf, with Z reports in rz for each AMEF.
         Dim a = Firm("Winmentor")
-        a.amefs("1111").IsUtilityClient = True
+        a.amefs("1111").IsUsed = True
         a.amefs("1111").PaymentAccounts.Add("1", "CARD")
         a.amefs("1111").CashLines.Add("3", "5311.1")
-        a.amefs("2222").IsUtilityClient = True
+        a.amefs("2222").IsUsed = True
         a.lunas.Add("2026-10", New oLuna)
         a.lunas("2026-10").gests.Add("G·1", New oGest)
         a.lunas("2026-10").gests("G·1").conts.Add("371_19", 1000.5D)
         Dim b As New CompanyProfile With {.Id = 87654321, .firma = "Beta SA", .SoftwareName = "Saga", .IncludeOutgoing = False, .ZWithNui = False}
-        b.amefs.Add("3333", New oAmef With {.IsUtilityClient = True, .client = "4111.1", .Activity = "A1"})
+        b.amefs.Add("3333", New oAmef With {.IsUsed = True, .client = "4111.1", .Activity = "A1"})
         b.amefs("3333").Quotas.Add("0", "707")
         b.amefs("3333").PaymentAccounts.Add("3", "5311")
         Dim fm = f.Database.GetCollection(Of CompanyProfile)("fm")
