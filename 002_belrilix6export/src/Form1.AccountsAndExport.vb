@@ -93,7 +93,7 @@ Partial Public Class Form1
                             znui,
                             amef.Key,
                             sel,
-                            amef.Value.ManagerCode,
+                            amef.Value.WarehouseCode,
                             amef.Value.client,
                             amef.Value.Activity,
                             amef.Value.casalei
@@ -310,7 +310,7 @@ Partial Public Class Form1
                                 If CStr(ws.Cells(r, hdr.Item("Selectat")).Value) = "0" Then sel = False
                                 ld.Item(CUI).amefs.Item(CStr(amef)).IsSelected = sel
                             End If
-                            If hdr.Item("Gestiune") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).ManagerCode = CStr(ws.Cells(r, hdr.Item("Gestiune")).Value)
+                            If hdr.Item("Gestiune") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).WarehouseCode = CStr(ws.Cells(r, hdr.Item("Gestiune")).Value)
                             If hdr.Item("Client") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).client = CStr(ws.Cells(r, hdr.Item("Client")).Value)
                             If hdr.Item("Activitate") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).Activity = CStr(ws.Cells(r, hdr.Item("Activitate")).Value)
                             If hdr.Item("CasaLei") > -1 Then ld.Item(CUI).amefs.Item(CStr(amef)).casalei = CStr(ws.Cells(r, hdr.Item("CasaLei")).Value)

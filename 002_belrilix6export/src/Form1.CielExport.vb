@@ -31,18 +31,18 @@ Partial Public Class Form1
         Dim nzets As Integer = 0
         Dim conturiInc As String = ""
         Dim vatquotas As New Dictionary(Of Integer, Integer) 'id-urile cotelor TVA in Ciel
-        ' This overwrites ManagerCode in place with the Ciel Worksite Id, which is later inserted
+        ' This overwrites WarehouseCode in place with the Ciel Worksite Id, which is later inserted
         ' unquoted as WorksiteId. AMEFs that are not selected, or have no code, get "1".
         For Each ame In _currentFirm.amefs
-            If ame.Value.IsSelected AndAlso ame.Value.ManagerCode <> "" Then
-                myCmd = DbQuery("SELECT Id FROM Worksites WHERE Name='" & Replace(ame.Value.ManagerCode, "'", "''") & "'", cnSql)
+            If ame.Value.IsSelected AndAlso ame.Value.WarehouseCode <> "" Then
+                myCmd = DbQuery("SELECT Id FROM Worksites WHERE Name='" & Replace(ame.Value.WarehouseCode, "'", "''") & "'", cnSql)
                 If myCmd.Read Then
-                    ame.Value.ManagerCode = myCmd("Id")
+                    ame.Value.WarehouseCode = myCmd("Id")
                 Else 'punct de lucru nedefinit in Ciel
-                    conturiInc &= ame.Value.ManagerCode & ", "
+                    conturiInc &= ame.Value.WarehouseCode & ", "
                 End If
             Else
-                ame.Value.ManagerCode = "1"
+                ame.Value.WarehouseCode = "1"
             End If
         Next
         ' Every missing worksite is collected first, so the message lists all of them at once.
@@ -154,7 +154,7 @@ Partial Public Class Form1
                     zets(z.Nui).zets.Add(z.ZNumber, New oZet_saga() With {.data = z.data_RO.ToString("yyyy-MM-dd")})
                     nzets += 1
                 End If
-                zets(z.Nui).gest = _currentFirm.amefs(z.Nui).ManagerCode
+                zets(z.Nui).gest = _currentFirm.amefs(z.Nui).WarehouseCode
                 zets(z.Nui).client = _currentFirm.amefs(z.Nui).client
                 zets(z.Nui).zets(z.ZNumber).ReceiptCount += z.ReceiptCount
                 For Each item In z.PaymentLines

@@ -188,7 +188,7 @@ Partial Public Class Form1
                 For Each gest As KeyValuePair(Of String, oGest) In luna.Value.gests
                     tcn += gest.Value.conts.Count
                 Next
-                ' A month is dropped when none of its managers hold any account.
+                ' A month is dropped when none of its warehouses hold any account.
                 If tcn = 0 Then del_luna.Add(luna.Key)
             Next
             For Each lk As String In del_luna
@@ -272,7 +272,7 @@ Partial Public Class Form1
                 DataGridView1.Rows.Add()
                 DataGridView1.Rows(i).Cells("amid").Value = amef.Key
                 DataGridView1.Rows(i).Cells("amsel").Value = amef.Value.IsSelected
-                DataGridView1.Rows(i).Cells("amgest").Value = amef.Value.ManagerCode
+                DataGridView1.Rows(i).Cells("amgest").Value = amef.Value.WarehouseCode
                 DataGridView1.Rows(i).Cells("amclient").Value = amef.Value.client
                 DataGridView1.Rows(i).Cells("amcasalei").Value = amef.Value.casalei
                 DataGridView1.Rows(i).Cells("amacti").Value = amef.Value.Activity

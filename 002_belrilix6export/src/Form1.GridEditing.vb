@@ -126,9 +126,9 @@ Partial Public Class Form1
             _currentFirm.amefs(amid).casalei = cell
         End If
         cell = DataGridView1.Rows(e.RowIndex).Cells("amgest").Value
-        If cell <> _currentFirm.amefs(amid).ManagerCode Then
+        If cell <> _currentFirm.amefs(amid).WarehouseCode Then
             doUpdate = True
-            _currentFirm.amefs(amid).ManagerCode = cell
+            _currentFirm.amefs(amid).WarehouseCode = cell
         End If
         ' One column per shown VAT rate, named "amtva" plus the rate, e.g. amtva19. A value of "0"
         ' counts as empty and removes the stored code.

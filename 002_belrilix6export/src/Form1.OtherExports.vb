@@ -317,7 +317,7 @@ irSet:
         Public Property IsSelected As Boolean = True
         Public Property client As String = ""
         <BsonElement("gest")>
-        Public Property ManagerCode As String = ""
+        Public Property WarehouseCode As String = ""
         Public Property casalei As String = ""
         <BsonElement("acti")>
         Public Property Activity As String = ""

@@ -236,7 +236,7 @@ Partial Public Class Form1
                 Exit Sub
             End If
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
-                amef.Value.gest_cod = _currentFirm.amefs(amef.Key).ManagerCode
+                amef.Value.gest_cod = _currentFirm.amefs(amef.Key).WarehouseCode
                 If amef.Value.gest_cod <> "" Then
                     rdr = DbQuery("SELECT denumire FROM gestiuni WHERE cod='" & amef.Value.gest_cod & "'", conn)
                     If rdr.Read Then

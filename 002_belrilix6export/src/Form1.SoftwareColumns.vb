@@ -6,7 +6,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Rebuilds the window for the firm's accounting software and month: column visibility,
     ''' highlights of the rates and payment types found in the month's receipts, the header checkbox
-    ''' state and, for Winmentor/WME, the per-manager account rows.
+    ''' state and, for Winmentor/WME, the per-warehouse account rows.
     ''' </summary>
     Private Sub gest_change()
         DataGridView1.Visible = _currentFirm.SoftwareName <> ""
@@ -158,10 +158,10 @@ Partial Public Class Form1
                 _currentFirm.lunas.Add(myLuna, New oLuna)
             End If
             For Each am In _currentFirm.amefs
-                If am.Value.ManagerCode <> "" Then
-                    ' Dots in the manager code are stored as middle dots; the key must keep this
+                If am.Value.WarehouseCode <> "" Then
+                    ' Dots in the warehouse code are stored as middle dots; the key must keep this
                     ' form so later lookups match, and it is turned back at display.
-                    gest = am.Value.ManagerCode.Replace(".", "·")
+                    gest = am.Value.WarehouseCode.Replace(".", "·")
                     If Not ggasite.Contains(gest) Then ggasite.Add(gest)
                     If Not _currentFirm.lunas(myLuna).gests.ContainsKey(gest) Then
                         updthis = True
@@ -169,7 +169,7 @@ Partial Public Class Form1
                     End If
                 End If
             Next
-            ' Managers no longer used by any device are dropped from the month. They are gathered
+            ' Warehouses no longer used by any device are dropped from the month. They are gathered
             ' first because removing from a collection while enumerating it throws.
             For Each gst In _currentFirm.lunas(myLuna).gests
                 If Not ggasite.Contains(gst.Key) Then ggstscos.Add(gst.Key)
@@ -180,7 +180,7 @@ Partial Public Class Form1
                     _currentFirm.lunas(myLuna).gests.Remove(mygs)
                 Next
             End If
-            ' Saves only when the month or its manager list changed.
+            ' Saves only when the month or its warehouse list changed.
             If updthis Then updatemyFm()
 
             ' cnt now serves as the DataGridView2 row index; it matches Rows.Add because the grid

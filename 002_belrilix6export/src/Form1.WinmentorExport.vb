@@ -77,7 +77,7 @@ Partial Public Class Form1
 
             If _currentFirm.amefs(r.Nui).IsSelected Then
 
-                If _currentFirm.amefs(r.Nui).ManagerCode = "" Then
+                If _currentFirm.amefs(r.Nui).WarehouseCode = "" Then
                     e.Result = {"E", "Gestiune nedefinită în BelriLix pentru AMEF " & r.Nui}
                     Exit Sub
                 End If
@@ -85,7 +85,7 @@ Partial Public Class Form1
                     e.Result = {"E", "Casa lei nedefinită în BelriLix pentru AMEF " & r.Nui}
                     Exit Sub
                 End If
-                Dim ggg As String = _currentFirm.amefs(r.Nui).ManagerCode.Replace(".", "·")
+                Dim ggg As String = _currentFirm.amefs(r.Nui).WarehouseCode.Replace(".", "·")
                 If Not amefs.ContainsKey(r.Nui) Then
                     amefs.Add(r.Nui, New oAmef_wm With {.gest = ggg})
                 End If
@@ -154,7 +154,7 @@ Partial Public Class Form1
                         If _currentFirm.lunas(myLuna).gests.ContainsKey(ggg) Then
                             If _currentFirm.lunas(myLuna).gests(ggg).conts.ContainsKey("371_" & kvpZ.Key) AndAlso _currentFirm.lunas(myLuna).gests(ggg).conts.ContainsKey("378_" & kvpZ.Key) Then
                                 ' The markup ratio is account 378 over account 371 for this month,
-                                ' manager and VAT rate. For example, 2500 / 10000 = 0.25.
+                                ' warehouse and VAT rate. For example, 2500 / 10000 = 0.25.
                                 If _currentFirm.lunas(myLuna).gests(ggg).conts("371_" & kvpZ.Key) <> 0 Then ada = _currentFirm.lunas(myLuna).gests(ggg).conts("378_" & kvpZ.Key) / _currentFirm.lunas(myLuna).gests(ggg).conts("371_" & kvpZ.Key)
                                 If ada <> 0 Then
                                     msg = "OK"
@@ -171,7 +171,7 @@ Partial Public Class Form1
                         msg = "Luna_nedefinita"
                     End If
 
-                    ' The ratio depends only on month, manager and rate, so rewriting it for each
+                    ' The ratio depends only on month, warehouse and rate, so rewriting it for each
                     ' receipt keeps the same value.
                     amefs(r.Nui).zets(r.ZNumber).cots(kvpZ.Key).Markup = ada
                     ' Purchase cost is the net sale times (1 - markup). For example, valOp 119

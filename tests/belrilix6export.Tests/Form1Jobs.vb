@@ -86,7 +86,7 @@ Public Class Form1Jobs
 
     Private Function Firm(soft As String) As CompanyProfile
         Dim c As New CompanyProfile With {.Id = Cui, .firma = "Test SRL", .SoftwareName = soft, .Location = dir & "/"}
-        c.amefs.Add("1111", New oAmef With {.ManagerCode = "G.1", .casalei = "5311"})
+        c.amefs.Add("1111", New oAmef With {.WarehouseCode = "G.1", .casalei = "5311"})
         c.amefs("1111").Quotas.Add("19", "ART19")
         c.amefs("1111").Quotas.Add("9", "ART9")
         c.amefs.Add("2222", New oAmef With {.IsSelected = False})
@@ -177,7 +177,7 @@ Public Class Form1Jobs
     <Fact>
     Public Sub Winmentor_writes_a_txt_per_amef_and_the_xlsx()
         Dim c = Firm("Winmentor")
-        ' Balances of October for manager G.1 at 19%: markup 250 / 1000 = 25%.
+        ' Balances of October for warehouse G.1 at 19%: markup 250 / 1000 = 25%.
         c.lunas.Add("2026-10", New oLuna)
         c.lunas("2026-10").gests.Add("G·1", New oGest)
         c.lunas("2026-10").gests("G·1").conts.Add("371_19", 1000D)
