@@ -88,17 +88,17 @@ Partial Public Class Form1
             For Each ctot In afis_cotas
                 ' Starting from the row's default colour resets cells highlighted on an earlier
                 ' pass.
-                Dim fukw = DataGridView1.Rows(i).DefaultCellStyle.BackColor
+                Dim cotaColor = DataGridView1.Rows(i).DefaultCellStyle.BackColor
                 ' Quotas is keyed by the rate as text, hence CStr.
-                If (amefsupdate.ContainsKey(sid)) AndAlso amefsupdate(sid).Quotas.ContainsKey(CStr(ctot)) Then fukw = Color.Yellow
-                DataGridView1.Rows(i).Cells("amtva" & ctot).Style.BackColor = fukw
+                If (amefsupdate.ContainsKey(sid)) AndAlso amefsupdate(sid).Quotas.ContainsKey(CStr(ctot)) Then cotaColor = Color.Yellow
+                DataGridView1.Rows(i).Cells("amtva" & ctot).Style.BackColor = cotaColor
             Next
             For pl As Integer = 1 To 9
-                Dim fukwpl = DataGridView1.Rows(i).DefaultCellStyle.BackColor
+                Dim plColor = DataGridView1.Rows(i).DefaultCellStyle.BackColor
                 ' The ampl and amcasa cells for the same payment type share one colour.
-                If amefsupdate.ContainsKey(sid) AndAlso amefsupdate(sid).PaymentAccounts.ContainsKey(CStr(pl)) Then fukwpl = Color.Yellow
-                DataGridView1.Rows(i).Cells("ampl" & pl).Style.BackColor = fukwpl
-                DataGridView1.Rows(i).Cells("amcasa" & pl).Style.BackColor = fukwpl
+                If amefsupdate.ContainsKey(sid) AndAlso amefsupdate(sid).PaymentAccounts.ContainsKey(CStr(pl)) Then plColor = Color.Yellow
+                DataGridView1.Rows(i).Cells("ampl" & pl).Style.BackColor = plColor
+                DataGridView1.Rows(i).Cells("amcasa" & pl).Style.BackColor = plColor
             Next
         Next
 
