@@ -497,7 +497,7 @@ Partial Public Class Form1
     Public Sub bw_ProgressChanged(sender As Object, e As ProgressChangedEventArgs)
 
         ProgressIndicator.Value = e.ProgressPercentage
-        ProgressIndicator.Style = CType(CInt(e.UserState(0)), ProgressBarStyle)
+        ProgressIndicator.Style = CType(e.UserState(0), ProgressBarStyle)
         StatusLabel2.Text = CStr(e.UserState(1))
 
     End Sub
