@@ -472,7 +472,7 @@ Public Class Dialog6
     End Sub
     Public Sub gen_ProgressChanged(sender As Object, e As ProgressChangedEventArgs)
         pgr.Value = e.ProgressPercentage
-        ' UserState is {style, text}. The worker passes 0, which is ProgressBarStyle.Blocks.
+        ' UserState is {style, text}.
         pgr.Style = e.UserState(0)
         sta.Text = e.UserState(1)
     End Sub
@@ -517,7 +517,7 @@ Public Class Dialog6
         ' the bar shows (3 / 12) * 100 = 25.
         Dim tot = cfs.Count
         For Each co In cfs
-            bgw.ReportProgress((i / tot) * 100, {0, co.Value.firma})
+            bgw.ReportProgress((i / tot) * 100, {ProgressBarStyle.Blocks, co.Value.firma})
             If sels.Contains(co.Key) Then
                 ' Every selected client reopens the same downloaded template, so the stream must
                 ' be rewound each time.
@@ -560,7 +560,7 @@ Public Class Dialog6
                 Return
             End If
         Next
-        bgw.ReportProgress(100, {0, "Gata"})
+        bgw.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
         Process.Start(outf)
     End Sub
     Private Function numeFisier(s As String) As String

@@ -10,7 +10,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub export_ciel_bw(sender As Object, e As DoWorkEventArgs)
         e.Result = {"", ""}
-        _backgroundWorker.ReportProgress(0, {2, "Conectare la Ciel"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Conectare la Ciel"})
 
         Dim cnSql = Nothing, myCmd = Nothing
         Dim cont_4427 As String = ""
@@ -26,7 +26,7 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        _backgroundWorker.ReportProgress(0, {2, "Conturi"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Conturi"})
 
         Dim nzets As Integer = 0
         Dim conturiInc As String = ""
@@ -125,7 +125,7 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        _backgroundWorker.ReportProgress(0, {2, "Calcul"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Calcul"})
         ' SortedDictionary makes the export and delete order follow Nui.
         Dim zets As New SortedDictionary(Of String, oAmef_ciel)
         ' Date range is half-open, from selLuna inclusive to selendLuna exclusive. Only reports
@@ -209,7 +209,7 @@ Partial Public Class Form1
 
         ' e.Argument "DEL" deletes notes exported earlier. Any other value adds notes.
         If e.Argument = "DEL" Then 'stergere z-uri generate si salvate in Ciel
-            _backgroundWorker.ReportProgress(0, {2, "Ștergere"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Ștergere"})
             For Each ame In zets
                 For Each zet In ame.Value.zets
                     Dim nume = ""
@@ -234,16 +234,16 @@ Partial Public Class Form1
                         DbExecute("DELETE FROM AccountingNotes WHERE ParentId=" & myId, cnSql)
                         DbExecute("DELETE FROM AccountingNoteParents WHERE Id=" & myId, cnSql)
                     Loop
-                    _backgroundWorker.ReportProgress(0, {2, "Șters " & nume})
+                    _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Șters " & nume})
                 Next
             Next
-            _backgroundWorker.ReportProgress(100, {0, "Gata"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
         Else 'adaugare
             Dim nrz As Integer = 0
             Dim nz As Integer = 0
             Dim ct As DateTime = Date.Now
             Dim nowDate As String = ct.ToString("yyyy-MM-dd HH:mm:ss")
-            _backgroundWorker.ReportProgress(0, {2, "Export..."})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
             nullcols.Clear()
             nullvals.Clear()
             For Each ame In zets
@@ -317,11 +317,11 @@ Partial Public Class Form1
                         nrz += 1
                         ' Skipped, already exported Z numbers are not counted, so progress can
                         ' stay below 100 until the final report.
-                        _backgroundWorker.ReportProgress(nrz / nzets * 100, {0, "Export " & nume})
+                        _backgroundWorker.ReportProgress(nrz / nzets * 100, {ProgressBarStyle.Blocks, "Export " & nume})
                     End If
                 Next
             Next
-            _backgroundWorker.ReportProgress(100, {0, nrz & " Z-uri exportate"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, nrz & " Z-uri exportate"})
         End If
 
         myCmd.Close() : cnSql.Close()

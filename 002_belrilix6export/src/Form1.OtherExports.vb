@@ -32,7 +32,7 @@ Partial Public Class Form1
         Dim ct As Integer = 0
 
         If e.Argument = "DEL" Then
-            _backgroundWorker.ReportProgress(0, {2, "Ștergere"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Ștergere"})
 
             If File.Exists(myfile) Then
                 Try
@@ -44,12 +44,12 @@ Partial Public Class Form1
                 End Try
             End If
 
-            _backgroundWorker.ReportProgress(100, {0, "Gata"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
 
             Exit Sub
         End If
 
-        _backgroundWorker.ReportProgress(0, {2, "Export..."})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
 
         Dim myshet As String = "IdR;CUI;AMEF;Data;IdZ;NrB"
         For Each c In afis_cotas
@@ -105,7 +105,7 @@ Partial Public Class Form1
             Exit Sub
         End Try
 
-        _backgroundWorker.ReportProgress(100, {0, ct & " Z-uri exportate"})
+        _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, ct & " Z-uri exportate"})
 
         Process.Start("explorer.exe", myloc)
     End Sub
@@ -126,7 +126,7 @@ Partial Public Class Form1
         Dim ct As Integer = 1
 
         If e.Argument = "DEL" Then
-            _backgroundWorker.ReportProgress(0, {2, "Ștergere"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Ștergere"})
 
             If File.Exists(myfile) Then
                 Try
@@ -138,12 +138,12 @@ Partial Public Class Form1
                 End Try
             End If
 
-            _backgroundWorker.ReportProgress(100, {0, "Gata"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
 
             Exit Sub
         End If
 
-        _backgroundWorker.ReportProgress(0, {2, "Export..."})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
 
         Dim exfile As New System.IO.FileInfo(myfile)
 
@@ -247,7 +247,7 @@ Partial Public Class Form1
             End Try
         End Using
 
-        _backgroundWorker.ReportProgress(100, {0, ct - 1 & " Z-uri exportate"})
+        _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, ct - 1 & " Z-uri exportate"})
     End Sub
 
     Private Sub export_ready(sender As Object, e As RunWorkerCompletedEventArgs)

@@ -14,7 +14,7 @@ Partial Public Class Form1
         Dim rdr = Nothing
         Dim cont_inctot As String = ""
         e.Result = {"", ""}
-        _backgroundWorker.ReportProgress(0, {2, "Conectare la SAGA"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Conectare la SAGA"})
         conn = sagaconn("")
         If TypeOf conn Is String Then
             e.Result = {"E", conn.ToString}
@@ -24,7 +24,7 @@ Partial Public Class Form1
             e.Result = {"E", "Conexiune eșuată la baza de date SAGA"}
             Exit Sub
         End If
-        _backgroundWorker.ReportProgress(0, {2, "Calcul"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Calcul"})
         Dim amefs As New SortedDictionary(Of String, oAmef_saga)
         Dim rzs As List(Of Receipt) = Database.GetCollection(Of Receipt)("rz").Find(Builders(Of Receipt).Filter.And(
                                                                   Builders(Of Receipt).Filter.Eq(Of Long)("cui", _currentFirm.Id),
@@ -113,7 +113,7 @@ Partial Public Class Form1
             End If
         Next
         If e.Argument = "DEL" Then
-            _backgroundWorker.ReportProgress(0, {2, "Ștergere"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Ștergere"})
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 For Each zet As KeyValuePair(Of String, oZet_saga) In amef.Value.zets
                     Dim pch_ndp As String = ""
@@ -133,12 +133,12 @@ Partial Public Class Form1
                     End While
                     DbExecute("DELETE FROM registru WHERE ndp='" & pch_ndp & "' AND data={d '" & zet.Value.data & "'}", conn)
                     DbExecute("DELETE FROM iesiri WHERE nr_iesire='" & pch_ndp & "' AND data={d '" & zet.Value.data & "'}", conn)
-                    _backgroundWorker.ReportProgress(0, {2, "Șters " & pch_ndp})
+                    _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Șters " & pch_ndp})
                 Next
             Next
-            _backgroundWorker.ReportProgress(100, {0, "Gata"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
         Else
-            _backgroundWorker.ReportProgress(0, {2, "Conturi"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Conturi"})
             For Each amef As KeyValuePair(Of String, oAmef) In _currentFirm.amefs
                 If amef.Value.IsSelected AndAlso amef.Value.client <> "" Then
                     rdr = DbQuery("SELECT analitic FROM clienti WHERE cod='" & amef.Value.client & "' OR denumire='" & amef.Value.client & "' OR analitic ='" & amef.Value.client & "'", conn)
@@ -259,7 +259,7 @@ Partial Public Class Form1
                 conn.Close()
                 Exit Sub
             End If
-            _backgroundWorker.ReportProgress(0, {2, "Client PF"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Client PF"})
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 amef.Value.client_analitic = _currentFirm.amefs(amef.Key).client
                 If amef.Value.client_analitic <> "" Then
@@ -299,7 +299,7 @@ Partial Public Class Form1
             If rdr.Read Then
                 nr_ie = rdr("id_numar")
             End If
-            _backgroundWorker.ReportProgress(0, {2, "Export..."})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 For Each zet As KeyValuePair(Of String, oZet_saga) In amef.Value.zets
                     Dim pch_ndp As String = ""
@@ -367,12 +367,12 @@ Partial Public Class Form1
                             End If
                         Next
                         nr_zz += 1
-                        _backgroundWorker.ReportProgress(CInt(nr_zz / nre * 100), {0, "Export " & pch_ndp})
+                        _backgroundWorker.ReportProgress(CInt(nr_zz / nre * 100), {ProgressBarStyle.Blocks, "Export " & pch_ndp})
                     End If
                 Next
             Next
             DbExecute("UPDATE societ SET id_numar=" & nr_ie, conn)
-            _backgroundWorker.ReportProgress(100, {0, nr_zz & " Z-uri exportate"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, nr_zz & " Z-uri exportate"})
         End If
         If rdr IsNot Nothing Then rdr.Close()
         conn.Close()

@@ -27,7 +27,7 @@ Partial Public Class Form1
         ' "DEL" only removes earlier exports for this month, then returns without reading the
         ' database.
         If e.Argument = "DEL" Then
-            _backgroundWorker.ReportProgress(0, {2, "Ștergere"})
+            _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Ștergere"})
 
             ' The delete also covers the single per-month file name, besides one file per
             ' register.
@@ -53,11 +53,11 @@ Partial Public Class Form1
                 End If
             Next
 
-            _backgroundWorker.ReportProgress(100, {0, "Gata"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, "Gata"})
             Exit Sub
         End If
 
-        _backgroundWorker.ReportProgress(0, {2, "Calcul"})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Calcul"})
 
         Dim amefs As New SortedDictionary(Of String, oAmef_wm)
 
@@ -186,7 +186,7 @@ Partial Public Class Form1
             End If
         Next
 
-        _backgroundWorker.ReportProgress(0, {2, "Export..."})
+        _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
 
         Using pckg As New ExcelPackage
             Dim wks = pckg.Workbook.Worksheets.Add("Sheet1")
@@ -293,7 +293,7 @@ Partial Public Class Form1
                 End Using
                 ex += 1
                 ' amefs is not empty inside this loop, so the division is defined.
-                _backgroundWorker.ReportProgress(ex / amefs.Count * 100, {0, "Export " & kvp_amef.Key})
+                _backgroundWorker.ReportProgress(ex / amefs.Count * 100, {ProgressBarStyle.Blocks, "Export " & kvp_amef.Key})
 
             Next
 
@@ -324,7 +324,7 @@ Partial Public Class Form1
             wks.Cells.AutoFitColumns()
 
 
-            _backgroundWorker.ReportProgress(100, {0, ex & " AMEF exportate"})
+            _backgroundWorker.ReportProgress(100, {ProgressBarStyle.Blocks, ex & " AMEF exportate"})
 
             Try
                 pckg.SaveAs(New System.IO.FileInfo(locf & Me._currentFirm.Id & "_" & Me.myLuna & ".xlsx"))
