@@ -241,8 +241,7 @@ Partial Public Class Form1
         Else 'adaugare
             Dim nrz As Integer = 0
             Dim nz As Integer = 0
-            Dim ct As DateTime = Date.Now
-            Dim nowDate As String = ct.ToString("yyyy-MM-dd HH:mm:ss")
+            Dim nowDate As String = Date.Now.ToString("yyyy-MM-dd HH:mm:ss")
             _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Export..."})
             nullcols.Clear()
             nullvals.Clear()
