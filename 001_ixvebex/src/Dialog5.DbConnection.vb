@@ -86,12 +86,12 @@ Partial Public Class Dialog5
                 mongo_gb = 0
             End Try
             Try
-                Dim nmcolGrymoa As List(Of String) = db.ListCollectionNames.ToList
-                nmcolGrymoa.Sort()
+                Dim nmcol As List(Of String) = db.ListCollectionNames.ToList
+                nmcol.Sort()
 
                 ver = ver & Environment.NewLine
 
-                For Each mycol As String In nmcolGrymoa
+                For Each mycol As String In nmcol
                     Dim nm As String = ""
                     Dim gr As Long = 0
                     Select Case mycol
