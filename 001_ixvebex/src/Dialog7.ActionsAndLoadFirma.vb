@@ -395,15 +395,15 @@ Partial Public Class Dialog7
         femaildecl.Text = myCf.emaildecl
         ftel.Text = myCf.tel
 
-        Dim ceoName As String = myCf.cert
+        Dim certNume As String = myCf.cert
         ' The text from "(" onward and the character before it are dropped. When "(" is the first
         ' character, nothing is dropped.
-        Dim ind As Integer = ceoName.IndexOf("(")
-        If ind > 0 Then ceoName = ceoName.Substring(0, ind - 1)
+        Dim ind As Integer = certNume.IndexOf("(")
+        If ind > 0 Then certNume = certNume.Substring(0, ind - 1)
         ' A certificate name with no lowercase letters is cleared. For example, "ION POP (x)"
         ' becomes "ION POP", which equals its upper case, so cert becomes "". An empty cert stays
         ' empty.
-        If ceoName = ceoName.ToUpper Then
+        If certNume = certNume.ToUpper Then
             myCf.cert = ""
         End If
         fcert.Text = myCf.cert
