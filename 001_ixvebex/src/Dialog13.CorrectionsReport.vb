@@ -35,7 +35,7 @@ Partial Public Class Dialog13
             pf = per + ".01"
             ps = per + ".12"
         End If
-        Dim iTextRowCounter As Integer = 0
+        Dim ncf As Integer = 0
 
         bgw.ReportProgress(0, New Object() {0, "Centralizare firme"})
         Dim cds As New List(Of oRdf)
@@ -54,8 +54,8 @@ Partial Public Class Dialog13
             ' selection check. VB "/" is floating division, so 5 of 20 gives 23.75, which is
             ' rounded to an Integer. The value stays at most 95, leaving the last steps for file
             ' generation.
-            bgw.ReportProgress(iTextRowCounter / cfs.Count * 95, New Object() {0, cf.Value.firma})
-            iTextRowCounter += 1
+            bgw.ReportProgress(ncf / cfs.Count * 95, New Object() {0, cf.Value.firma})
+            ncf += 1
             If Not sels.Contains(cf.Key) Then
                 Continue For
             End If

@@ -23,7 +23,7 @@ Partial Public Class Dialog13
         ' rf ends with a dot, and the pdf and xlsx extensions are appended to it later.
         rf = p.outfolder(False) & "raport_declaratii_" & p.timest(DateTime.Now) & "."
         Dim luni As String() = {"Ian", "Feb", "Mar", "Apr", "Mai", "Iun", "Iul", "Aug", "Sep", "Oct", "Noi", "Dec"}
-        Dim iTextRowCounter As Integer = 0
+        Dim ncf As Integer = 0
 
         bgw.ReportProgress(0, New Object() {0, "Centralizare declarații"})
         Dim des0 As New Dictionary(Of Long, List(Of proces.oDe))
@@ -38,11 +38,11 @@ Partial Public Class Dialog13
         Next
         Dim cds As New List(Of oRdr)
         For Each cf As KeyValuePair(Of Long, proces.oCf) In cfs
-            If pas(iTextRowCounter, cfs.Count, cf.Value.firma) Then
+            If pas(ncf, cfs.Count, cf.Value.firma) Then
                 e.Cancel = True
                 Exit Sub
             End If
-            iTextRowCounter += 1
+            ncf += 1
             If Not sels.Contains(cf.Key) Then Continue For
             Dim cd As New oRdr With {.nume = cf.Value.firma, .cui = cf.Value._id, .res = cf.Value.res}
             If des0.ContainsKey(cf.Key) Then
