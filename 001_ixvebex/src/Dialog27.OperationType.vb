@@ -5,20 +5,20 @@ Partial Public Class Dialog27
         If loaded Then
             loaded = False
             ' A type other than 10, 20 or 30 keeps only the code 9999, if ex.cso_d has it.
-            Dim len = {"9999"}
+            Dim coduri = {"9999"}
             Dim tipOperatiune = codTipOperatiune.SelectedValue
             If tipOperatiune = "10" Then
-                len = {"101", "201", "301", "401", "501", "601", "703", "801", "802", "901", "1001", "1101", "9901"}
+                coduri = {"101", "201", "301", "401", "501", "601", "703", "801", "802", "901", "1001", "1101", "9901"}
             ElseIf tipOperatiune = "20" Then
-                len = {"101", "301", "703", "801", "802", "9901"}
+                coduri = {"101", "301", "703", "801", "802", "9901"}
             ElseIf tipOperatiune = "30" Then
-                len = {"101", "704", "705", "9901"}
+                coduri = {"101", "704", "705", "9901"}
             End If
             Dim cso_d = New Dictionary(Of String, String)
             ' ex.cso_d and ex.cso_ro are parallel arrays. Codes must be unique, or Dictionary.Add
             ' throws.
             For i = 0 To ex.cso_d.Length - 1
-                If Array.IndexOf(len, ex.cso_d(i)) >= 0 Then
+                If Array.IndexOf(coduri, ex.cso_d(i)) >= 0 Then
                     cso_d.Add(ex.cso_d(i), ex.cso_ro(i))
                 End If
             Next
