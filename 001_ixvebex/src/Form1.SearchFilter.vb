@@ -591,10 +591,10 @@ xit2:
                 re = New Regex("([1-9]\d{9}(?:_\d{4}_\d{4})?)")
                 Dim amef As Match = re.Match(txt)
                 Do While amef.Success
-                    Dim Fla As String = amef.Groups(1).Value
-                    If pr.verif_nui(Fla) Then
-                        wamef.Add(Fla)
-                        txt = txt.Replace(Fla, "")
+                    Dim Fnui As String = amef.Groups(1).Value
+                    If pr.verif_nui(Fnui) Then
+                        wamef.Add(Fnui)
+                        txt = txt.Replace(Fnui, "")
                         If tb.Find(amef.Groups(0).Value) <> -1 Then
                             tb.SelectionColor = Color.Green
                         End If
@@ -610,9 +610,9 @@ xit2:
                 re = New Regex("([\dA-Z]{14}\d{2})")
                 Dim uit As Match = re.Match(txt)
                 Do While uit.Success
-                    Dim Fla As String = uit.Groups(1).Value
-                    wfld.Add(New oFld With {.key = "recip_uit", .val = Fla, .typ = "s"})
-                    txt = txt.Replace(Fla, "")
+                    Dim Fuit As String = uit.Groups(1).Value
+                    wfld.Add(New oFld With {.key = "recip_uit", .val = Fuit, .typ = "s"})
+                    txt = txt.Replace(Fuit, "")
                     If tb.Find(uit.Groups(0).Value) <> -1 Then
                         tb.SelectionColor = Color.Green
                     End If
