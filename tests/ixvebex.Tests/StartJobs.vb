@@ -4,7 +4,7 @@ Imports MongoDB.Driver
 Imports Xunit
 
 ''' <summary>
-''' The start behind the licence check (issue 4): with the test certificate licensed, start2 in
+''' The start behind the licence check: with the test certificate licensed, start2 in
 ''' active mode shows the main window and starts the background worker, which runs its jobs; and
 ''' what stops the running program to start it again (reload, restart).
 ''' </summary>
