@@ -459,6 +459,6 @@ Partial Public Class proces
     Public Function timedt(s As Long) As DateTime
         ' This is the inverse of timest with whole-second precision. The result is always marked
         ' Utc.
-        Return New DateTime(s * CLng(10000000) + 621355968000000000, DateTimeKind.Utc)
+        Return New DateTime(s * 10000000 + 621355968000000000, DateTimeKind.Utc)
     End Function
 End Class
