@@ -39,8 +39,7 @@ Public Class Dialog10
                     ' A receipt date equal to the default Date value counts as absent and leaves
                     ' the cell empty.
                     If de.recip_data <> Nothing Then
-                        Dim dataloc As Date = de.recip_data.toRomanianTime
-                        sdata = dataloc.ToString("yyyy-MM-dd")
+                        sdata = de.recip_data.toRomanianTime.ToString("yyyy-MM-dd")
                     End If
                     DataGridView1.Rows(crt).Cells("data").Value = sdata
                     DataGridView1.Rows(crt).DefaultCellStyle.BackColor = Form1.tabelrowcolor(de.stare_tip, de.hide, False)

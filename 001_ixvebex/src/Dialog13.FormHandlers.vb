@@ -224,9 +224,8 @@ Partial Public Class Dialog13
         End If
         Dim luna As String = fluna.Text
         If fdata.Visible Then
-            Dim dat As Date = fdata.Value
             ' For a four-digit year "yyy" prints all digits, so 14 July 2023 gives "14.07.2023".
-            luna = dat.ToString("dd.MM.yyy")
+            luna = fdata.Value.ToString("dd.MM.yyy")
         End If
         ' The argument array layout differs by tip. The worker must unpack it in the order built
         ' here.

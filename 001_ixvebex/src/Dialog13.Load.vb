@@ -123,8 +123,7 @@ Partial Public Class Dialog13
         ' adds "YYYY.01" and then, for non-list reports, a year-only "YYYY" entry.
         If Array.IndexOf({"V", "A", "D", "C", "F4109", "D100", "D112", "S", "REC"}, tip) >= 0 Or alist Then
             fluna.Visible = True
-            Dim yy As Date = Date.Today
-            Dim y1 As Date = New Date(yy.Year + 1, 1, 1), y0 As Date = New Date(2018, 1, 1)
+            Dim y1 As Date = New Date(Date.Today.Year + 1, 1, 1), y0 As Date = New Date(2018, 1, 1)
             ' Debts reach back further than the other reports.
             If tip = "D" Then y0 = New Date(2004, 1, 1)
             fluna.Items.Clear()

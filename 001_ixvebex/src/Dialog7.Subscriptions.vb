@@ -171,8 +171,7 @@ Partial Public Class Dialog7
         If DataGridView3.Rows(n).Cells("psel").Value Then myCf.prts.Add(DataGridView3.Rows(n).Cells(0).Value)
         If DataGridView3.Rows(n).Cells("esel").Value Then myCf.emls.Add(DataGridView3.Rows(n).Cells(0).Value)
       Next
-      Dim f = Form1.myFiltersCf
-      Form1.pr.db.GetCollection(Of oCf)("cf").UpdateMany(f, Builders(Of oCf).Update.Set("prts", myCf.prts).Set("emls", myCf.emls))
+      Form1.pr.db.GetCollection(Of oCf)("cf").UpdateMany(Form1.myFiltersCf, Builders(Of oCf).Update.Set("prts", myCf.prts).Set("emls", myCf.emls))
     End If
   End Sub
 
