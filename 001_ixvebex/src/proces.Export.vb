@@ -454,11 +454,11 @@ Partial Public Class proces
         ' 621355968000000000 is the DateTime tick count at 1970-01-01 00:00:00, and there are
         ' 10,000,000 ticks per second. The Kind of d is ignored. For example, 1970-01-01 00:01:30
         ' gives 90.
-        Return Long.Parse(Math.Floor((d.Ticks - 621355968000000000) / 10000000))
+        Return Long.Parse(Math.Floor((d.Ticks - 621355968000000000) / TimeSpan.TicksPerSecond))
     End Function
     Public Function timedt(s As Long) As DateTime
         ' This is the inverse of timest with whole-second precision. The result is always marked
         ' Utc.
-        Return New DateTime(s * 10000000 + 621355968000000000, DateTimeKind.Utc)
+        Return New DateTime(s * TimeSpan.TicksPerSecond + 621355968000000000, DateTimeKind.Utc)
     End Function
 End Class
