@@ -3,7 +3,7 @@ Imports MongoDB.Driver
 Imports MongoDB.Driver.Builders
 Imports MongoDB.Driver.Linq
 Imports MongoDB.Bson
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 
 Imports OfficeOpenXml
 Imports OfficeOpenXml.Style

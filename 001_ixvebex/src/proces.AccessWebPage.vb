@@ -11,7 +11,7 @@ Imports SharpCompress
 Imports MailKit
 Imports MimeKit
 Imports System.Threading
-Imports BetterFolderBrowser
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports MailKit.Net.Smtp
 Imports MailKit.Net.Pop3
 Imports DnsClient

@@ -1,7 +1,7 @@
 Imports IO = System.IO
 Imports MongoDB.Bson
 Imports MongoDB.Driver
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports MongoDB.Driver.Core
 Imports MongoDB.Driver.GridFS
 Imports System.IO

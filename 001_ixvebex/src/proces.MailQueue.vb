@@ -1,6 +1,6 @@
 Imports IO = System.IO
 Imports ixvebex.Form1
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Globalization

@@ -11,7 +11,7 @@ Imports MongoDB.Bson
 Imports MongoDB.Bson.Serialization.Attributes
 Imports itSharp = iTextSharp.text
 Imports System.Threading.Thread
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports tdAnrol
 Imports eFact.efact
 

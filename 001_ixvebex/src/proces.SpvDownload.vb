@@ -4,7 +4,7 @@ Imports System.Web
 Imports System.Web.Script
 Imports System.Web.Script.Serialization
 Imports System.Xml
-Imports BetterFolderBrowser
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports ExcelLibrary.SpreadSheet
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf

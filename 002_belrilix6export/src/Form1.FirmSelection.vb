@@ -9,7 +9,7 @@ Imports System.Web
 
 Imports System.Security.Cryptography
 Imports System.Text
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports OfficeOpenXml
 Imports System.IO
 Imports System.Math

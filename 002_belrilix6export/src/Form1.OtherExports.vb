@@ -1,5 +1,5 @@
 Imports System.IO
-Imports BetterFolderBrowserNS
+Imports WK.Libraries.BetterFolderBrowserNS
 Imports MongoDB.Driver
 Imports MongoDB.Driver.Core
 Imports MongoDB.Bson.Serialization.Attributes

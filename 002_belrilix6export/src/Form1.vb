@@ -4,7 +4,7 @@ Imports System.Net.Mail
 Imports System.Globalization
 
 Imports OfficeOpenXml
-Imports BFB = BetterFolderBrowser.BetterFolderBrowser
+Imports BFB = WK.Libraries.BetterFolderBrowserNS.BetterFolderBrowser
 Imports mongo = MongoDB.Driver
 Imports bson = MongoDB.Bson
 
