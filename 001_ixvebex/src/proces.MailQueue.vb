@@ -918,7 +918,7 @@ Partial Public Class proces
                         ' near the edge is still found.
                         Dim lmi As List(Of oEm) = myem.Find(Builders(Of oEm).Filter.And(
                             Builders(Of oEm).Filter.Eq("dest", kvp.Value.email),
-                            Builders(Of oEm).Filter.Gte("data", CDate(Date.Now.AddDays(-31).ToUniversalTime)))).ToList
+                            Builders(Of oEm).Filter.Gte("data", Date.Now.AddDays(-31).ToUniversalTime))).ToList
                         For Each oz As oEm In lmi
                             Dim mkvu As New MailKit.UniqueId(CUInt(oz.uid))
                             If uid.Contains(mkvu) Then uid.Remove(mkvu)
