@@ -7,7 +7,7 @@ Imports ExcelLibrary.CompoundDocumentFormat
 Imports ExcelLibrary.SpreadSheet
 Imports System.Web.HttpUtility
 Imports System.ComponentModel
-Imports SharpCompress.Archive
+Imports SharpCompress.Archives
 Imports SharpCompress.Common
 Imports System.Net.Security
 Imports System.Security.Cryptography.X509Certificates

@@ -16,8 +16,8 @@ Imports MailKit.Net.Smtp
 
 Imports SharpCompress
 Imports SharpCompress.Common
-Imports SharpCompress.Reader
-Imports SharpCompress.Archive
+Imports SharpCompress.Readers
+Imports SharpCompress.Archives
 
 Imports iTextSharp.text
 Imports iTextSharp.text.pdf
