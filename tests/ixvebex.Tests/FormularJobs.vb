@@ -120,6 +120,31 @@ Public Class FormularJobs
     End Sub
 
     ''' <summary>
+    ''' "Generează" in Dialog9 ("Document de plată") as tip, for a D112 of the company with these
+    ''' obligations: the files written.
+    ''' </summary>
+    Private Function Dialog9Files(s As Setup, tip As String, ParamArray plati As proces.oPlata()) As List(Of String)
+        ServerJobs.UpdateCheck(s.pr)
+        Dim cf = Firma(s.pr)
+        cf.trez = "703" : cf.activa = True : cf.iban.Add("RO65TREZ7035069XXX001234")
+        s.pr.db.GetCollection(Of proces.oCf)("cf").ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", cf._id), cf)
+        Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .firma = cf.firma, .tip = "D112", .luna = "2024.05", .stare_tip = 20}
+        de.plati.AddRange(plati)
+        s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
+        Using d As New Dialog9 With {.myDe = de}, a As New Answers(d)
+            d.Show()
+            CType(Fld(d, "ftip"), ComboBox).SelectedValue = tip
+            Try
+                Inv(d, "genereaza", Fld(d, "btngenPDF"), EventArgs.Empty)
+            Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
+                ' The written order is then opened, which Mono refuses here (see the README).
+            End Try
+            Assert.Empty(a.Seen)
+            Return CType(Fld(d, "opfv"), opfvls).fls
+        End Using
+    End Function
+
+    ''' <summary>
     ''' A D112's "Document de plată" (Dialog9) as an electronic multiple order: the latest F1129 of
     ''' forms.txt filled from the company's treasury account to the account that trez_obl names for
     ''' the obligations, in the company's treasury.
@@ -127,26 +152,9 @@ Public Class FormularJobs
     <Fact>
     Public Sub Dialog9FillsTheF1129ForADeclaration()
         Using s As New Setup
-            ServerJobs.UpdateCheck(s.pr)
-            Dim cf = Firma(s.pr)
-            cf.trez = "703" : cf.activa = True : cf.iban.Add("RO65TREZ7035069XXX001234")
-            s.pr.db.GetCollection(Of proces.oCf)("cf").ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", cf._id), cf)
-            Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .firma = cf.firma, .tip = "D112", .luna = "2024.05", .stare_tip = 20}
-            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1000})
-            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "480", .val = 225})
-            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
-            Dim fls As List(Of String)
-            Using d As New Dialog9 With {.myDe = de}, a As New Answers(d)
-                d.Show()
-                CType(Fld(d, "ftip"), ComboBox).SelectedValue = "OPME"
-                Try
-                    Inv(d, "genereaza", Fld(d, "btngenPDF"), EventArgs.Empty)
-                Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
-                    ' The written order is then opened, which Mono refuses here (see the README).
-                End Try
-                Assert.Empty(a.Seen)
-                fls = CType(Fld(d, "opfv"), opfvls).fls
-            End Using
+            Dim fls = Dialog9Files(s, "OPME",
+                New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1000},
+                New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "480", .val = 225})
             Dim x = XfaData(fls.Single)
             Assert.Equal({"1590082", "TEST BELRILIX SRL", "F1129_A1.0.0", "1225.00"}, {"cif", "DenPlatitor", "universalCode", "Suma_opm"}.Select(Function(t) Val(x, t)))
             ' The template's empty row first, then the obligations summed per account (the company's default).
@@ -161,25 +169,7 @@ Public Class FormularJobs
     <Fact>
     Public Sub Dialog9WritesThePaymentOrderSumInWords()
         Using s As New Setup
-            ServerJobs.UpdateCheck(s.pr)
-            Dim cf = Firma(s.pr)
-            cf.trez = "703" : cf.activa = True : cf.iban.Add("RO65TREZ7035069XXX001234")
-            s.pr.db.GetCollection(Of proces.oCf)("cf").ReplaceOne(Builders(Of proces.oCf).Filter.Eq("_id", cf._id), cf)
-            Dim de As New proces.oDe With {._id = ObjectId.GenerateNewId, .cui = 1590082, .firma = cf.firma, .tip = "D112", .luna = "2024.05", .stare_tip = 20}
-            de.plati.Add(New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1001.5D})
-            s.pr.db.GetCollection(Of proces.oDe)("de").InsertOne(de)
-            Dim fls As List(Of String)
-            Using d As New Dialog9 With {.myDe = de}, a As New Answers(d)
-                d.Show()
-                CType(Fld(d, "ftip"), ComboBox).SelectedValue = "OP"
-                Try
-                    Inv(d, "genereaza", Fld(d, "btngenPDF"), EventArgs.Empty)
-                Catch ex As Win32Exception When ex.StackTrace.Contains("Process.Start")
-                End Try
-                Assert.Empty(a.Seen)
-                fls = CType(Fld(d, "opfv"), opfvls).fls
-            End Using
-            Dim text = PdfText(fls.Single)
+            Dim text = PdfText(Dialog9Files(s, "OP", New proces.oPlata With {.cui = 1590082, .buget = "5503XXXXXX", .oblig = "602", .val = 1001.5D}).Single)
             Assert.Contains("1001,50", text)
             Assert.Contains("unamieunulei,50bani", text)
         End Using
