@@ -104,7 +104,7 @@ Public Class Dialog10
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
         ' The grid is read-only, so the tick column (index 1, "sel") is toggled here by hand.
-        If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 Then
+        If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 AndAlso (IsNothing(bgw) OrElse Not bgw.IsBusy) Then
             DataGridView1.Rows(hti.RowIndex).Cells("sel").Value = Not DataGridView1.Rows(hti.RowIndex).Cells("sel").Value
             recalcul()
         End If
@@ -114,6 +114,7 @@ Public Class Dialog10
         DataGridView1.ClearSelection()
     End Sub
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If Not IsNothing(bgw) AndAlso bgw.IsBusy Then Exit Sub
         ' headcb has AutoCheck off, so its state is toggled here. From Indeterminate it goes to
         ' Checked.
         If headcb.CheckState = CheckState.Checked Then
