@@ -98,7 +98,7 @@ Public Class Dialog12
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
         ' Column 1 is the read-only tick column, so the toggle is done here by hand.
-        If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 Then
+        If e.Button = MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 AndAlso (IsNothing(bgw) OrElse Not bgw.IsBusy) Then
             DataGridView1.Rows(hti.RowIndex).Cells("sel").Value = Not DataGridView1.Rows(hti.RowIndex).Cells("sel").Value
             recalcul()
         End If
@@ -108,6 +108,7 @@ Public Class Dialog12
         DataGridView1.ClearSelection()
     End Sub
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If Not IsNothing(bgw) AndAlso bgw.IsBusy Then Exit Sub
         ' headcb has AutoCheck off, so the state is set here; Indeterminate goes to Checked.
         If headcb.CheckState = CheckState.Checked Then
             headcb.CheckState = CheckState.Unchecked
