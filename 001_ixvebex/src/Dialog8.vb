@@ -96,6 +96,7 @@ Public Class Dialog8
     End Sub
 
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If bgw.IsBusy Then Exit Sub
         ' headcb has AutoCheck off, so it is toggled here. Indeterminate goes to Checked.
         If headcb.CheckState = CheckState.Checked Then headcb.CheckState = CheckState.Unchecked Else headcb.CheckState = CheckState.Checked
         For i = 0 To DataGridView1.Rows.Count - 1 : DataGridView1.Rows(i).Cells("sel").Value = sender.Checked : Next
@@ -104,7 +105,7 @@ Public Class Dialog8
 
     Private Sub DataGridView1_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseClick
         Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 Then
+        If e.Button = Windows.Forms.MouseButtons.Left AndAlso hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 AndAlso Not bgw.IsBusy Then
             ' The grid is ReadOnly, so column 1 ("sel") is toggled only through this click
             ' handler.
             DataGridView1.Rows(hti.RowIndex).Cells("sel").Value = Not DataGridView1.Rows(hti.RowIndex).Cells("sel").Value
