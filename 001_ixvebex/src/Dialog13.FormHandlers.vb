@@ -53,6 +53,7 @@ Partial Public Class Dialog13
         sskey.Visible = False
     End Sub
     Private Sub headcb_Click(sender As Object, e As EventArgs) Handles headcb.Click
+        If bgw.IsBusy Then Exit Sub
         ' The check state is toggled by hand. From Indeterminate it goes to Checked, so a partial
         ' selection becomes a full one.
         If headcb.CheckState = CheckState.Checked Then
@@ -71,7 +72,7 @@ Partial Public Class Dialog13
         ' Column 1 is the "sel" check box. It is toggled here from the hit test instead of by cell
         ' editing.
         If e.Button = MouseButtons.Left AndAlso
-            hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 Then
+            hti.Type = DataGridViewHitTestType.Cell AndAlso hti.ColumnIndex = 1 AndAlso Not bgw.IsBusy Then
             DataGridView1.Rows(hti.RowIndex).Cells("sel").Value = Not DataGridView1.Rows(hti.RowIndex).Cells("sel").Value
             ' A manual change no longer matches the filter. Unchecking fltcf leaves the rows as
             ' they are, because its handler acts only when checked.
