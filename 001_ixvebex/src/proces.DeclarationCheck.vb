@@ -133,11 +133,7 @@ Partial Public Class proces
                             ' These two validator messages are accepted as passing.
                             If eroare.Contains("continut nepermis (spatii)") Or eroare.Contains("urmeaza sa fie prelucrat") Then eroare = "ok"
                         End If
-                        Try
-                            If Not IsNothing(pr) AndAlso Not pr.HasExited Then pr.Kill()
-                        Catch ex As Exception
-                        End Try
-                        If Not IsNothing(pr) Then pr.Dispose()
+                        procstop(pr)
                         ' Order matters here. The accepted messages were first turned into "ok" so
                         ' they survive this test, and only then is "ok" cleared to mean passed.
                         ' Empty text at this point means the validator never answered in time,

@@ -159,11 +159,7 @@ Partial Public Class proces
                             If stare = "" Then Thread.Sleep(100)
                         Loop Until stare <> "" Or DateTime.Now > t_end
                     End If
-                    Try
-                        If Not IsNothing(pj) AndAlso Not pj.HasExited Then pj.Kill()
-                    Catch ex As Exception
-                    End Try
-                    If Not IsNothing(pj) Then pj.Dispose()
+                    procstop(pj)
                     If File.Exists(dest & "r.txt") Then File.Delete(dest & "r.txt")
                     ' Empty here means neither output appeared before the deadlines.
                     If stare = "" Then stare = "fără rezultat de la DUKIntegrator"
@@ -350,6 +346,19 @@ Partial Public Class proces
         ' An empty result means there is nothing to report.
         If res <> "" Then probleme(res)
         Form1.Button_VerificareD394.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Ends a validator or signer process that is still running once its result was read or its
+    ''' deadline passed, and releases it. Nothing is done for a process that never started.
+    ''' </summary>
+    Private Sub procstop(p As Process)
+        If IsNothing(p) Then Return
+        Try
+            If Not p.HasExited Then p.Kill()
+        Catch ex As Exception
+        End Try
+        p.Dispose()
     End Sub
 
     Public Function str_dia(ByVal s As String) As String

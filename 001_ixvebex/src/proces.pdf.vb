@@ -209,11 +209,7 @@ Partial Public Class proces
                                 If mesaj = "" Then Thread.Sleep(100)
                             Loop Until mesaj <> "" Or Date.Now > timeout
                         End If 'captarea mesajului
-                        Try
-                            If Not IsNothing(prSign) AndAlso Not prSign.HasExited Then prSign.Kill()
-                        Catch ex As Exception
-                        End Try
-                        If Not IsNothing(prSign) Then prSign.Dispose()
+                        procstop(prSign)
 
                         If mesaj = "ok" Then
                             Dim stream As FileStream = New FileStream(folder & "s.pdf", FileMode.Create)
