@@ -154,7 +154,7 @@ Public Class Dialog10
             myd.drs = drs
             myd.ShowDialog()
         ElseIf Not IsNothing(e.Error) Then
-            MessageBox.Show(e.Error.Message)
+            Form1.pr.probleme(e.Error.Message)
         End If
         pgr.Style = ProgressBarStyle.Continuous
         btnemail.Enabled = True

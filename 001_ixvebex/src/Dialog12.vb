@@ -158,7 +158,7 @@ Public Class Dialog12
     Private Sub emails_ready(sender As Object, e As RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
         If e.Error IsNot Nothing Then
-            MessageBox.Show(e.Error.Message)
+            Form1.pr.probleme(e.Error.Message)
         ElseIf Not e.Cancelled Then
             Dim ft As New Dialog22
             ft.cat = "Email spv"

@@ -229,7 +229,7 @@ Public Class Dialog8
     End Sub
 
     Private Sub recalcul_ready(ByVal sender As System.Object, ByVal e As RunWorkerCompletedEventArgs)
-        If e.Error IsNot Nothing Then Me.pls.Clear() : MessageBox.Show(e.Error.Message, "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If e.Error IsNot Nothing Then Me.pls.Clear() : Form1.pr.probleme(e.Error.Message)
         Dim i As Integer = 0
         ' Existing grid rows are reused and extra ones removed afterwards. Row order follows
         ' insertion order in pls, and every row starts selected until recalcul filters it.
@@ -301,7 +301,7 @@ Public Class Dialog8
     Private Sub emails_ready(ByVal sender As System.Object, ByVal e As RunWorkerCompletedEventArgs)
         pgr.Style = ProgressBarStyle.Marquee
         If e.Error IsNot Nothing Then
-            MessageBox.Show(e.Error.Message, "IxveBex", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Form1.pr.probleme(e.Error.Message)
             Dim bucket As New GridFSBucket(Form1.pr.db)
             For Each fid As MongoDB.Bson.ObjectId In Me.dls
                 bucket.DeleteAsync(fid)
