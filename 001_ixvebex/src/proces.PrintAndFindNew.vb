@@ -290,10 +290,7 @@ Partial Public Class proces
     Private Sub bgt_findnew()
         Dim ss As String() = mySet.sfolder.Split({","}, StringSplitOptions.RemoveEmptyEntries)
         Dim i As Integer = 0
-        Dim n As Integer = 0
-        For Each s In ss
-            If (Not s.StartsWith("ftp://")) AndAlso Directory.Exists(s) Then n += 1
-        Next
+        Dim n As Integer = ss.Count(Function(x) (Not x.StartsWith("ftp://")) AndAlso Directory.Exists(x))
         For Each s In ss
             If (Not s.StartsWith("ftp://")) AndAlso Directory.Exists(s) Then
                 If i = 0 Then
