@@ -1,4 +1,4 @@
-Imports MongoDB.Bson
+﻿Imports MongoDB.Bson
 Imports MongoDB.Driver
 Imports MongoDB.Driver.GridFS
 Imports iTextSharp.text
@@ -277,10 +277,10 @@ Partial Public Class proces
                 Items.Add(hm, New oGi With {.Name = Name, .Description = Description, .unitCode = unitCode, .PriceAmount = PriceAmount})
             End If
             ' Items with the same name, description, mapped unit and price are merged. The running
-            ' total is rounded after each add with banker's rounding, so 0.4 plus 0.4 stays 0, and
-            ' 2.5 becomes 2.
+            ' total keeps the two decimals that a quantity is entered with (Dialog23), so half an
+            ' hour stays 0.5.
             Items(hm).Quantity = Decimal.Add(Items(hm).Quantity, Quantity)
-            Items(hm).Quantity = Math.Round(Items(hm).Quantity)
+            Items(hm).Quantity = Math.Round(Items(hm).Quantity, 2)
         End Sub
     End Class
 

@@ -142,7 +142,10 @@ Public Class DocumentJobs
             Assert.DoesNotContain("FV-0041", reply)
         End Using
     End Sub
-    ''' <summary>A monthly subscription from last month: bgt_facturare bills that month (fxml.genxml).</summary>
+    ''' <summary>
+    ''' A monthly subscription from last month: bgt_facturare bills that month (fxml.genxml), with
+    ''' the contract's pending activity of half an hour.
+    ''' </summary>
     <Fact>
     Public Sub SubscriptionBecomesAnInvoice()
         Using s As New Setup
@@ -152,16 +155,17 @@ Public Class DocumentJobs
             s.pr.db.GetCollection(Of proces.oCf)("cf").InsertMany({client,
                 New proces.oCf With {._id = 1590082, .firma = "Furnizorul Test SRL", .activa = True, .tiptva = 1, .adresa = "Jud. Brasov, Brasov, Str. Lunga nr. 5", .regcom = "J08/1/2000"}})
             s.pr.db.GetCollection(Of proces.oUp)("up").InsertOne(New proces.oUp With {._id = "gf", .stare_tip = 2})
+            s.pr.db.GetCollection(Of proces.oAc)("ac").InsertOne(New proces.oAc With {.furnizor = 1590082, .cui = 18547290, .contract = "C-12", .activitate = "Consultanta", .um = "oră", .cant = 0.5D, .tarif = 100D, .stare_tip = 21})
             s.pr.cursvalutar("RON") = 1D ' as the exchange-rate job leaves it
             Worker(s.pr)
             Inv(s.pr, "bgt_facturare")
             Dim fa = Only(Of proces.oFa)(s.pr, "fa")
             Assert.Equal("C-12", fa.fact_ctr)
-            Assert.Equal(595D, fa.fact_sum)
+            Assert.Equal(654.5D, fa.fact_sum) ' (500 + 0.5 h x 100) + 19% VAT
             Assert.Equal(luna, s.pr.db.GetCollection(Of proces.oCf)("cf").Find(Builders(Of proces.oCf).Filter.Eq("_id", 18547290L)).Single.abos("C-12").ult_luna)
             Dim pdf = Path.Combine(s.dir, "abonament.pdf")
             Call New exml(fa.file_XML, s.pr.db).buildFacturaPDF(pdf)
-            Has(PdfText(pdf), "Furnizorul Test SRL", "Clientul Exemplu SA", "Abonament contabilitate", "595,00", "Brașov")
+            Has(PdfText(pdf), "Furnizorul Test SRL", "Clientul Exemplu SA", "Abonament contabilitate", "654,50", "Brașov")
         End Using
     End Sub
     ''' <summary>
