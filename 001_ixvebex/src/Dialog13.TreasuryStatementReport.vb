@@ -101,7 +101,7 @@ Partial Public Class Dialog13
                         Next
                     End If
                 Catch ex As Exception
-
+                    e.Result &= ex.Message & " (" & mySp.firma & "). "
                 End Try
             End If
             crt += 1
