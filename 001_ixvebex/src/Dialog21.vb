@@ -196,7 +196,7 @@ Public Class Dialog21
         Dim bucketC As New GridFSBucket(myP.db)
 
         Dim cfs As New Dictionary(Of Long, proces.oCf)
-        Dim myQrs = cfsc.Find(Builders(Of proces.oCf).Filter.Eq("activa", True)).ToList
+        Dim myQrs = cfsc.Find(Builders(Of proces.oCf).Filter.Empty).ToList
         For Each itm In myQrs
             cfs.Add(itm._id, itm)
         Next
@@ -205,9 +205,8 @@ Public Class Dialog21
             If sels.Contains(it.Key) Then
                 Dim itv = it.Value
                 Dim cat As String = "TRANSPORTURI"
-                ' Every selected document's cui must be among the active clients loaded above, or
-                ' this lookup throws. The per-category address under "TRANSPORTURI" wins over the
-                ' client's general email.
+                ' All clients are loaded above, active or not. The per-category address under
+                ' "TRANSPORTURI" wins over the client's general email.
                 Dim dst As String = If(cfs(itv.cui).emailfi.ContainsKey(cat), cfs(itv.cui).emailfi(cat), cfs(itv.cui).email)
                 ' In all-documents mode, clients with no address are skipped. For a single client
                 ' the group is kept even with an empty address.

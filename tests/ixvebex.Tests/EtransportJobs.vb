@@ -78,4 +78,27 @@ Public Class EtransportJobs
             Assert.Equal(1, Tr(s).CountDocuments(Builders(Of proces.oTr).Filter.Eq("recip_uit", t.recip_uit)))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' "Transmite email" for all listed transports (Dialog21's worker) groups a declaration with its
+    ''' XML and PDF for its company's address, also when that company is no longer active.
+    ''' </summary>
+    <Fact>
+    Public Sub TransportOfAnInactiveCompanyIsGroupedForMail()
+        Using s As New Setup
+            EfacturaJobs.Active(s, Declarant)
+            Dim t = Compose(s, "B" & New Random().Next(100, 999) & "XYZ")
+            s.pr.db.GetCollection(Of proces.oCf)("cf").UpdateOne(Builders(Of proces.oCf).Filter.Eq("_id", Declarant),
+                Builders(Of proces.oCf).Update.Set("activa", False).Set("email", "client@belrilix.test"))
+            Dim d As New Dialog21
+            d.trs.Add(t._id.ToString, t)
+            d.sels.Add(t._id.ToString)
+            Dim bw As New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+            GetType(Dialog21).GetField("bgw", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(d, bw)
+            EfacturaJobs.Run(d, "emails_bw", bw, New ComponentModel.DoWorkEventArgs(s.pr))
+            Dim dr As Dialog22.oDr = CType(GetType(Dialog21).GetField("drs", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d), List(Of Dialog22.oDr)).Single
+            Assert.Equal("client@belrilix.test", dr.dest)
+            Assert.Equal(2, dr.ats.Count)
+        End Using
+    End Sub
 End Class
