@@ -222,6 +222,8 @@ Public Class Dialog25
                 End If
         End Select
         If Not bgw.IsBusy Then btntrimite.Enabled = True : pgr.Visible = False
+        ' The worker reads the ticks and the fields, so they stay as sent until the dialog closes.
+        If bgw.IsBusy Then DataGridView1.Enabled = False : headcb.Enabled = False : declPostAvarie.Enabled = False : DotNetBarTabcontrol1.Enabled = False
     End Sub
 
     Private Sub confirmare_bw(sender As Object, e As DoWorkEventArgs)
