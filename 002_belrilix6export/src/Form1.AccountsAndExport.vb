@@ -504,18 +504,28 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Anything other than an OleDbConnection is cast to OdbcConnection. With SequentialAccess the
-    ''' caller must read columns in order, and the caller also closes the reader.
+    ''' caller must read columns in order, and the caller also closes the reader. The values in ps
+    ''' go to the query's ? marks, in order.
     ''' </summary>
-    Private Function DbQuery(q As String, c As Object) As Object
+    Private Function DbQuery(q As String, c As Object, ParamArray ps() As Object) As Object
 
         If c.GetType().Name = "OleDbConnection" Then
-            DbQuery = New OleDb.OleDbCommand(q, CType(c, OleDb.OleDbConnection)).ExecuteReader(CommandBehavior.SequentialAccess)
+            DbQuery = DbParams(New OleDb.OleDbCommand(q, CType(c, OleDb.OleDbConnection)), ps).ExecuteReader(CommandBehavior.SequentialAccess)
         Else
             'For Odbc replace "SELECT TOP" with "SELECT FIRST" in query
             q = q.Replace("SELECT TOP", "SELECT FIRST")
-            DbQuery = New OdbcCommand(q, CType(c, OdbcConnection)).ExecuteReader(CommandBehavior.SequentialAccess)
+            DbQuery = DbParams(New OdbcCommand(q, CType(c, OdbcConnection)), ps).ExecuteReader(CommandBehavior.SequentialAccess)
         End If
 
+    End Function
+
+    Private Function DbParams(cmd As Common.DbCommand, ps() As Object) As Common.DbCommand
+        For Each p In ps
+            Dim dp = cmd.CreateParameter()
+            dp.Value = p
+            cmd.Parameters.Add(dp)
+        Next
+        Return cmd
     End Function
 
 End Class

@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class Form1
     Inherits Form
 
-    Private Function DbExecute(ByVal q As String, ByVal c As Object)
+    Private Function DbExecute(ByVal q As String, ByVal c As Object, ParamArray ps() As Object)
         ' OLE DB connections are FoxPro or SQL-schema targets. Anything else is taken as the
         ' Firebird ODBC connection.
         If c.GetType().Name = "OleDbConnection" Then
@@ -51,12 +51,12 @@ Partial Public Class Form1
             ' A batch ending in "AS Id" returns a value, such as a new row id, so it goes through
             ' ExecuteScalar.
             If q.EndsWith("AS Id") Then
-                Return New OleDb.OleDbCommand(q, c).ExecuteScalar
+                Return DbParams(New OleDb.OleDbCommand(q, c), ps).ExecuteScalar
             Else
-                Return New OleDb.OleDbCommand(q, c).ExecuteNonQuery
+                Return DbParams(New OleDb.OleDbCommand(q, c), ps).ExecuteNonQuery
             End If
         Else
-            Return New Odbc.OdbcCommand(q, c).ExecuteNonQuery
+            Return DbParams(New Odbc.OdbcCommand(q, c), ps).ExecuteNonQuery
         End If
     End Function
 

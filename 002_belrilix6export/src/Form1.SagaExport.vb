@@ -141,11 +141,11 @@ Partial Public Class Form1
             _backgroundWorker.ReportProgress(0, {ProgressBarStyle.Marquee, "Conturi"})
             For Each amef As KeyValuePair(Of String, oAmef) In _currentFirm.amefs
                 If amef.Value.IsSelected AndAlso amef.Value.client <> "" Then
-                    rdr = DbQuery("SELECT analitic FROM clienti WHERE cod='" & amef.Value.client & "' OR denumire='" & amef.Value.client & "' OR analitic ='" & amef.Value.client & "'", conn)
+                    rdr = DbQuery("SELECT analitic FROM clienti WHERE cod=? OR denumire=? OR analitic =?", conn, amef.Value.client, amef.Value.client, amef.Value.client)
                     If rdr.Read Then
                         amef.Value.client = rdr("analitic").Trim
                     Else
-                        rdr = DbQuery("SELECT COUNT(cont) As tot FROM conturi WHERE cont ='" & amef.Value.client & "'", conn)
+                        rdr = DbQuery("SELECT COUNT(cont) As tot FROM conturi WHERE cont =?", conn, amef.Value.client)
                         If rdr.Read Then
                             If rdr("tot") = 0 Then
                                 ccn += amef.Value.client & ", "
@@ -201,7 +201,7 @@ Partial Public Class Form1
                     End If
                 Next
                 For Each ctf As String In conts_fct
-                    rdr = DbQuery("SELECT COUNT(cont) As tot FROM conturi WHERE cont ='" & ctf & "'", conn)
+                    rdr = DbQuery("SELECT COUNT(cont) As tot FROM conturi WHERE cont =?", conn, ctf)
                     If rdr.Read Then
                         If rdr("tot") = 0 Then
                             ccn += ctf & ", "
@@ -222,7 +222,7 @@ Partial Public Class Form1
                 End If
             Next
             For Each ctf As String In conts_fct
-                rdr = DbQuery("SELECT COUNT(cod) As tot FROM bug_categorii WHERE cod ='" & ctf & "'", conn)
+                rdr = DbQuery("SELECT COUNT(cod) As tot FROM bug_categorii WHERE cod =?", conn, ctf)
                 If rdr.Read Then
                     If rdr("tot") = 0 Then
                         ccn += ctf & ", "
@@ -238,11 +238,11 @@ Partial Public Class Form1
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 amef.Value.gest_cod = _currentFirm.amefs(amef.Key).WarehouseCode
                 If amef.Value.gest_cod <> "" Then
-                    rdr = DbQuery("SELECT denumire FROM gestiuni WHERE cod='" & amef.Value.gest_cod & "'", conn)
+                    rdr = DbQuery("SELECT denumire FROM gestiuni WHERE cod=?", conn, amef.Value.gest_cod)
                     If rdr.Read Then
                         amef.Value.gest_denumire = rdr("denumire").Trim
                     Else
-                        rdr = DbQuery("SELECT cod,denumire FROM gestiuni WHERE denumire='" & amef.Value.gest_cod & "'", conn)
+                        rdr = DbQuery("SELECT cod,denumire FROM gestiuni WHERE denumire=?", conn, amef.Value.gest_cod)
                         If rdr.Read Then
                             amef.Value.gest_cod = rdr("cod").Trim
                             amef.Value.gest_denumire = rdr("denumire").Trim
@@ -263,12 +263,12 @@ Partial Public Class Form1
             For Each amef As KeyValuePair(Of String, oAmef_saga) In amefs
                 amef.Value.client_analitic = _currentFirm.amefs(amef.Key).client
                 If amef.Value.client_analitic <> "" Then
-                    rdr = DbQuery("SELECT cod,denumire FROM clienti WHERE analitic='" & amef.Value.client_analitic & "'", conn)
+                    rdr = DbQuery("SELECT cod,denumire FROM clienti WHERE analitic=?", conn, amef.Value.client_analitic)
                     If rdr.Read Then
                         amef.Value.client_cod = rdr("cod").Trim
                         amef.Value.client_denumire = rdr("denumire").Trim
                     Else
-                        rdr = DbQuery("SELECT denumire FROM conturi WHERE cont='" & amef.Value.client_analitic & "'", conn)
+                        rdr = DbQuery("SELECT denumire FROM conturi WHERE cont=?", conn, amef.Value.client_analitic)
                         If rdr.Read Then
                             amef.Value.client_cod = ""
                             amef.Value.client_denumire = "PERSOANE FIZICE"
@@ -315,9 +315,9 @@ Partial Public Class Form1
                         If _currentFirm.IncludeOutgoing Then
                             nr_ie += 1
                             If IsPostSale Then
-                                DbExecute("INSERT INTO iesiri (nr_iesire,id_iesire,cod,denumire,data,scadent,baza_tva,tva,validat,total,cont_cli,tip,tip_o,nr_bonuri) VALUES ('" & pch_ndp & "'," & nr_ie & ",'" & amef.Value.client_cod & "','" & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},{d '" & zet.Value.data & "'}," & (zet.Value.total - zet.Value.Vat).ToString("F2", _numberFormat) & "," & zet.Value.Vat.ToString("F2", _numberFormat) & ",'V'," & zet.Value.total.ToString("F2", _numberFormat) & ",'" & amef.Value.client_analitic & "','B','007'," & zet.Value.ReceiptCount & ")", conn)
+                                DbExecute("INSERT INTO iesiri (nr_iesire,id_iesire,cod,denumire,data,scadent,baza_tva,tva,validat,total,cont_cli,tip,tip_o,nr_bonuri) VALUES ('" & pch_ndp & "'," & nr_ie & ",?,?,{d '" & zet.Value.data & "'},{d '" & zet.Value.data & "'}," & (zet.Value.total - zet.Value.Vat).ToString("F2", _numberFormat) & "," & zet.Value.Vat.ToString("F2", _numberFormat) & ",'V'," & zet.Value.total.ToString("F2", _numberFormat) & ",?,'B','007'," & zet.Value.ReceiptCount & ")", conn, amef.Value.client_cod, amef.Value.client_denumire, amef.Value.client_analitic)
                             Else
-                                DbExecute("INSERT INTO iesiri (nr_iesire,id_iesire,cod,denumire,data,scadent,baza_tva,tva,validat,total,cont_cli,tip,nr_bonuri) VALUES ('" & pch_ndp & "'," & nr_ie & ",'" & amef.Value.client_cod & "','" & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},{d '" & zet.Value.data & "'}," & (zet.Value.total - zet.Value.Vat).ToString("F2", _numberFormat) & "," & zet.Value.Vat.ToString("F2", _numberFormat) & ",'V'," & zet.Value.total.ToString("F2", _numberFormat) & ",'" & amef.Value.client_analitic & "','B'," & zet.Value.ReceiptCount & ")", conn)
+                                DbExecute("INSERT INTO iesiri (nr_iesire,id_iesire,cod,denumire,data,scadent,baza_tva,tva,validat,total,cont_cli,tip,nr_bonuri) VALUES ('" & pch_ndp & "'," & nr_ie & ",?,?,{d '" & zet.Value.data & "'},{d '" & zet.Value.data & "'}," & (zet.Value.total - zet.Value.Vat).ToString("F2", _numberFormat) & "," & zet.Value.Vat.ToString("F2", _numberFormat) & ",'V'," & zet.Value.total.ToString("F2", _numberFormat) & ",?,'B'," & zet.Value.ReceiptCount & ")", conn, amef.Value.client_cod, amef.Value.client_denumire, amef.Value.client_analitic)
                             End If
                         End If
                         Dim nr_nt As Integer = nr_ie
@@ -334,11 +334,11 @@ Partial Public Class Form1
                                         contvanz = conts_tps(contvanz)
                                     End If
                                     nr_ie += 1
-                                    DbExecute("INSERT INTO ies_det (id_u,id_iesire,gestiune,den_gest,denumire,den_tip,um,tva_art,cantitate,pret_unitar,valoare,tva_ded,total,cont,categorie) VALUES (" & nr_ie & "," & nr_nt & ",'" & amef.Value.gest_cod & "','" & amef.Value.gest_denumire & "','Vanzare cu TVA" & iesi.Key & "% prin AMEF','" & tip_cont & "',''," & iesi.Key & ",1," & pl_tot & "," & pl_tot & "," & cota_tva & "," & cota_total & ",'" & contvanz & "','" & amef.Value.acti & "')", conn)
+                                    DbExecute("INSERT INTO ies_det (id_u,id_iesire,gestiune,den_gest,denumire,den_tip,um,tva_art,cantitate,pret_unitar,valoare,tva_ded,total,cont,categorie) VALUES (" & nr_ie & "," & nr_nt & ",?,?,'Vanzare cu TVA" & iesi.Key & "% prin AMEF',?,''," & iesi.Key & ",1," & pl_tot & "," & pl_tot & "," & cota_tva & "," & cota_total & ",?,?)", conn, amef.Value.gest_cod, amef.Value.gest_denumire, tip_cont, contvanz, amef.Value.acti)
                                     If Not IsPostSale Then
-                                        DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod)VALUES (" & nr_nt & ",'l','" & amef.Value.client_analitic & "','" & iesi.Value.cont & "'," & pl_tot & ",'Iesire " & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},'" & amef.Value.client_analitic & "','" & iesi.Value.cont & "','" & amef.Value.acti & "','" & pch_ndp & "','Iesiri','A','')", conn)
+                                        DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod)VALUES (" & nr_nt & ",'l',?,?," & pl_tot & ",?,{d '" & zet.Value.data & "'},?,?,?,'" & pch_ndp & "','Iesiri','A','')", conn, amef.Value.client_analitic, iesi.Value.cont, "Iesire " & amef.Value.client_denumire, amef.Value.client_analitic, iesi.Value.cont, amef.Value.acti)
                                         If iesi.Value.Vat > 0 Then
-                                            DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod)VALUES (" & nr_nt & ",'l','" & amef.Value.client_analitic & "','4427'," & cota_tva & ",'TVA " & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},'" & amef.Value.client_analitic & "','4427','" & amef.Value.acti & "','" & pch_ndp & "','Iesiri','A','')", conn)
+                                            DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod)VALUES (" & nr_nt & ",'l',?,'4427'," & cota_tva & ",?,{d '" & zet.Value.data & "'},?,'4427',?,'" & pch_ndp & "','Iesiri','A','')", conn, amef.Value.client_analitic, "TVA " & amef.Value.client_denumire, amef.Value.client_analitic, amef.Value.acti)
                                         End If
                                     End If
                                 End If
@@ -360,9 +360,9 @@ Partial Public Class Form1
                                     If zet.Value.total <> 0 Then
                                         cota_tva = Math.Round((inc.Value.total / zet.Value.total) * zet.Value.Vat, 2).ToString("F2", _numberFormat)
                                     End If
-                                    DbExecute("INSERT INTO registru (id_nota,ip,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,tip_o,cod,tva) VALUES (" & nr_ie & ",'IF'," & suma & ",'Incas. " & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},'" & inc.Value.cont & "','" & amef.Value.client_analitic & "','" & amef.Value.acti & "','" & pch_ndp & "','007','" & amef.Value.client_cod & "'," & cota_tva & ")", conn)
+                                    DbExecute("INSERT INTO registru (id_nota,ip,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,tip_o,cod,tva) VALUES (" & nr_ie & ",'IF'," & suma & ",?,{d '" & zet.Value.data & "'},?,?,?,'" & pch_ndp & "','007',?," & cota_tva & ")", conn, "Incas. " & amef.Value.client_denumire, inc.Value.cont, amef.Value.client_analitic, amef.Value.acti, amef.Value.client_cod)
                                 Else
-                                    DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod) VALUES (" & nr_ie & ",'l','" & inc.Value.cont & "','" & cont_cli & "'," & suma & ",'Incas. " & amef.Value.client_denumire & "',{d '" & zet.Value.data & "'},'" & inc.Value.cont & "','" & cont_cli & "','" & amef.Value.acti & "','" & pch_ndp & "','" & fel_i & "','A','" & amef.Value.client_cod & "')", conn)
+                                    DbExecute("INSERT INTO registru (id_nota,validat,cont_d,cont_c,suma,explicatie,data,id_cont_d,id_cont_c,categorie,ndp,fel_d,tip,cod) VALUES (" & nr_ie & ",'l',?,?," & suma & ",?,{d '" & zet.Value.data & "'},?,?,?,'" & pch_ndp & "','" & fel_i & "','A',?)", conn, inc.Value.cont, cont_cli, "Incas. " & amef.Value.client_denumire, inc.Value.cont, cont_cli, amef.Value.acti, amef.Value.client_cod)
                                 End If
                             End If
                         Next
