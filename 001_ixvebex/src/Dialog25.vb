@@ -221,9 +221,12 @@ Public Class Dialog25
                     Form1.pr.probleme("Completați corect și complet formularul!")
                 End If
         End Select
-        If Not bgw.IsBusy Then btntrimite.Enabled = True : pgr.Visible = False
-        ' The worker reads the ticks and the fields, so they stay as sent until the dialog closes.
-        If bgw.IsBusy Then DataGridView1.Enabled = False : headcb.Enabled = False : declPostAvarie.Enabled = False : DotNetBarTabcontrol1.Enabled = False
+        If Not bgw.IsBusy Then
+            btntrimite.Enabled = True : pgr.Visible = False
+        Else
+            ' The worker reads the ticks and the fields, so they stay as sent until the dialog closes.
+            DataGridView1.Enabled = False : headcb.Enabled = False : declPostAvarie.Enabled = False : DotNetBarTabcontrol1.Enabled = False
+        End If
     End Sub
 
     Private Sub confirmare_bw(sender As Object, e As DoWorkEventArgs)

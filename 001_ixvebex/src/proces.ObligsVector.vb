@@ -1,4 +1,4 @@
-﻿Imports MongoDB.Bson
+Imports MongoDB.Bson
 Imports MongoDB.Driver
 Imports MongoDB.Driver.GridFS
 Imports iTextSharp.text
