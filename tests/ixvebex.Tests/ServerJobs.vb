@@ -225,10 +225,13 @@ Public Class ServerJobs
             Dim e As New ComponentModel.DoWorkEventArgs(Nothing)
             Inv(MainForm(), "ar_bw", Nothing, e)
             Assert.Equal("", e.Result)
-            ' The program doesn't wait for regedit.
+            ' The program doesn't wait for regedit. Each look closes the key: Mono keeps an open key's
+            ' values as first read, and regedit creates the key before it writes them.
             Dim v As Object = Nothing
             Pump(Function()
-                     v = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(k)?.GetValue("bProtectedMode")
+                     Using r = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(k)
+                         v = r?.GetValue("bProtectedMode")
+                     End Using
                      Return v IsNot Nothing
                  End Function, 20)
             Assert.Equal(0, v)
